@@ -1,0 +1,173 @@
+#Region "Using Directives"
+Imports System.ComponentModel
+Imports System.Runtime.InteropServices
+Imports System.Windows.Forms
+#End Region
+
+Namespace Components
+
+''' <summary>
+''' Wraps the shell folder picker; keeps the result in SelectedPath, or in MultipleSelectedPaths
+''' when built with allowMultiSelect True.
+''' </summary>
+Public Class FolderBrowserNative
+  Implements IDisposable
+
+#Region "Private Fields"
+
+  Private ReadOnly allowMultiSelect As Boolean = False
+  Private ReadOnly readMultiSelectPath As List(Of String)
+  Private readSelectedPath As String
+  Private isDisposed As Boolean
+
+#End Region
+
+#Region "Constructors"
+
+  Public Sub New()
+    MyBase.New
+  End Sub ' New
+
+  Public Sub New(ByVal allowMultiSelect As Boolean)
+    MyBase.New
+    Me.allowMultiSelect = allowMultiSelect
+
+    If Me.allowMultiSelect Then
+      readMultiSelectPath = New List(Of String)()
+    End If ' End If
+  End Sub ' New
+
+#End Region
+
+#Region "Properties"
+
+  Public Property SelectedPath() As String
+    Get
+      Return readSelectedPath
+    End Get
+    Set(ByVal value As String)
+      readSelectedPath = value
+    End Set
+  End Property ' SelectedPath
+
+  ''' <summary>
+  ''' Nothing unless built with allowMultiSelect True. Never cleared, so each ShowDialog appends to
+  ''' earlier results.
+  ''' </summary>
+  Public ReadOnly Property MultipleSelectedPaths() As List(Of String)
+    Get
+      Return readMultiSelectPath
+    End Get
+  End Property ' MultipleSelectedPaths
+
+#End Region
+
+#Region "Methods"
+
+  Public Function ShowDialog(ByVal owner As IWin32Window) As DialogResult
+    Dim lngHandle As IntPtr
+    ' Without an owner, the calling thread's active window becomes the parent.
+    lngHandle = If(owner Is Nothing, GetActiveWindow(), owner.Handle)
+
+    Dim dialog As IItemCollectionEx = DirectCast(New FileOpenDialogRcw(), IItemCollectionEx)
+    Try
+      Dim shell As IShellItem2 = Nothing
+
+      ' The start folder is set only if both shell calls return 0; otherwise the dialog opens at
+      ' its default.
+      If Not String.IsNullOrEmpty(SelectedPath) Then
+        Dim lngPathPidl As IntPtr
+        Dim Attr As UInteger = 0
+        If ShellNative.SHILCreateFromPath(SelectedPath, lngPathPidl, Attr) = 0 Then
+          If ShellNative.SHCreateShellItem(IntPtr.Zero, IntPtr.Zero, lngPathPidl, shell) = 0 Then
+            dialog.SetFolder(shell)
+          End If
+        End If
+      End If
+
+      Dim options As ShellNative.ItemFlags
+      ' Existing flags are kept; the folder options are added to them.
+      dialog.GetFlags(options)
+
+      options = options Or ShellNative.ItemFlags.PICKFOLDERS Or ShellNative.ItemFlags.FORCEFILESYSTEM
+      If allowMultiSelect = False Then
+        dialog.SetOptions(options)
+      Else
+        dialog.SetOptions(options Or ShellNative.ItemFlags.ALLOWMULTISELECT)
+      End If
+
+
+      Dim hr As Integer = dialog.QueryHandle(lngHandle)
+      ' &H800704C7 maps to Cancel, any other non-zero result to Abort; SelectedPath is left
+      ' unchanged.
+      If hr = &H800704C7 Then
+        Return DialogResult.Cancel
+      ElseIf hr <> &H0 Then
+        Return DialogResult.Abort
+      End If ' End If
+
+      If allowMultiSelect = False Then
+        dialog.GetOwner(shell)
+        Dim result As String = String.Empty
+        Call shell.GetDisplayName(ShellNative.DisplayNameKind.FILESYSPATH, result)
+
+        SelectedPath = result
+      Else
+        Dim items As IItemFactory = Nothing
+        Call dialog.SetFactory(items)
+        Dim itemCount As UInteger = 0
+        Call items.GetCount(itemCount)
+
+        For i As UInteger = 0 To itemCount - 1 Step 1
+          Dim item As IShellItem2 = Nothing
+
+          If items.GetItemAt(i, item) = 0 Then
+            Dim result As String = String.Empty
+            Call item.GetDisplayName(ShellNative.DisplayNameKind.FILESYSPATH, result)
+
+            readMultiSelectPath.Add(result)
+          End If ' End If
+        Next
+      End If ' End If
+
+      Return DialogResult.OK
+    Finally
+      ' Also runs on the Cancel and Abort returns, so the dialog is released on every path.
+      Call Marshal.ReleaseComObject(dialog)
+    End Try
+  End Function 'ShowDialog
+
+  Public Shared Function IsSupportedPlatform() As Boolean
+    'Older Windows (prior to Vista) do not support the new dialog
+    Return (Environment.OSVersion.Version.Major >= 6)
+  End Function
+
+#End Region
+
+#Region "Windows API Declarations"
+
+  <DllImport("user32.dll")>
+  Private Shared Function GetActiveWindow() As IntPtr
+  End Function ' GetActiveWindow
+
+#End Region
+
+#Region "IDisposable"
+
+  ''' <summary>
+  ''' Only sets the flag; no field holds anything between ShowDialog calls.
+  ''' </summary>
+  Protected Overridable Sub Dispose(disposing As Boolean)
+    isDisposed = True
+  End Sub ' Dispose
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    Dispose(True)
+    GC.SuppressFinalize(Me)
+  End Sub ' Dispose
+
+#End Region
+
+End Class ' FolderBrowserNative
+
+End Namespace

@@ -1,0 +1,29 @@
+Imports Newtonsoft.Json
+
+Namespace Shell
+    Partial Public Class HiddenItem10
+        Inherits HiddenItem
+
+        Private _data As Byte()
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public ReadOnly Property Data() As Byte()
+            Get
+                Return _data
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Stores the whole block, header included; an exception gives False and a Nothing Data
+        ''' that JSON skips.
+        ''' </summary>
+        Public Overrides Function TryRead() As Boolean
+            Try
+                _data = _hiddenItemId.Data()
+                Return True
+            Catch
+                Return False
+            End Try
+        End Function
+
+    End Class
+End Namespace

@@ -1,0 +1,25 @@
+Namespace Shell
+    Partial Public Class HiddenItem16
+        Inherits HiddenItem
+
+        Private _data As Byte()
+        ''' <summary>
+        ''' No NullValueHandling.Ignore here, so a Nothing Data is written as null by default.
+        ''' </summary>
+        Public ReadOnly Property Data() As Byte()
+            Get
+                Return _data
+            End Get
+        End Property
+
+        Public Overrides Function TryRead() As Boolean
+            Try
+                _data = _hiddenItemId.Data()
+                Return True
+            Catch
+                Return False
+            End Try
+        End Function
+
+    End Class
+End Namespace

@@ -1,0 +1,24 @@
+Imports RENLAVO.Utilities.Extensions
+Imports RENLAVO.Utilities.Shell
+Imports Newtonsoft.Json
+
+Namespace Shell
+    Public Class HiddenItem2B
+        Inherits HiddenItem
+
+        Public ReadOnly Property Data As Byte()
+
+        ''' <summary>
+        ''' No layout is decoded for this block. The raw bytes are kept whole in Data.
+        ''' </summary>
+        Public Overrides Function TryRead() As Boolean
+            Try
+                _Data = _hiddenItemId.Data
+                Return True
+            Catch
+                Return False
+            End Try
+        End Function
+
+    End Class
+End Namespace

@@ -1,0 +1,27 @@
+Imports Newtonsoft.Json
+
+Namespace Shell
+Public Class HiddenItemNavigateMarker : Inherits HiddenItem
+
+  Private _data As Byte()
+  <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+  Public ReadOnly Property Data As Byte()
+    Get
+      Return _data
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' The block is kept whole, header included. Nothing is decoded.
+  ''' </summary>
+  Public Overrides Function TryRead() As Boolean
+    Try
+      _data = _hiddenItemId.Data
+      Return True
+    Catch
+      Return False
+    End Try
+  End Function
+
+End Class
+End Namespace

@@ -1,0 +1,250 @@
+Imports System.ComponentModel
+Imports System.IO
+Imports RENLAVO.Utilities
+Imports DevExpress.LookAndFeel
+Imports DevExpress.Utils.Taskbar.Core
+Imports DevExpress.XtraBars
+Imports DevExpress.XtraEditors
+Imports DevExpress.XtraLayout.Utils
+
+Partial Friend NotInheritable Class MainForm
+    Inherits XtraForm
+
+    Friend WithEvents _progressPanel As DevExpress.XtraWaitForm.ProgressPanel
+    Friend WithEvents _progressPanelItem As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents _progressBar As DevExpress.XtraEditors.ProgressBarControl
+    Friend WithEvents _progressBarItem As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents _cancelItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _fileMenu2 As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents _skinPalette As DevExpress.XtraBars.SkinPaletteDropDownButtonItem
+    Friend WithEvents _editMenu As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents _checkUpdatesItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _documentationItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _openFolderItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _exportItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _donateItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _aboutItem2 As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _icons As DevExpress.Utils.SvgImageCollection
+    Friend WithEvents _pathEdit2 As DevExpress.XtraEditors.TextEdit
+    Friend WithEvents _pathEditItem As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents _statusItem As DevExpress.XtraBars.BarStaticItem
+    Friend WithEvents _taskbar As DevExpress.Utils.Taskbar.TaskbarAssistant
+    Friend WithEvents _contextMenu As DevExpress.XtraBars.PopupMenu
+    Friend WithEvents _contextOpenItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _contextCopyItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _contextDeleteItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _errorProvider As DevExpress.XtraEditors.DXErrorProvider.DXErrorProvider
+
+    Protected Overrides ReadOnly Property ShowMode As FormShowMode
+        Get
+            Return FormShowMode.AfterInitialization
+        End Get
+    End Property
+
+    Private Sub HandleOpenFolderClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _openFolderItem.ItemClick
+        ShellLauncher.OpenFolder(Path.GetDirectoryName(Me.GetNameEditor().Text))
+    End Sub
+
+    Private Sub HandleCopyHexClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextCopyItem.ItemClick
+        Me.GetFilterSettings().CopyHex()
+    End Sub
+
+    Private Sub HandleClosing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.FormClosing
+        ' Closing is refused while the hash job runs; the user is asked whether to cancel it
+        ' instead.
+        If Me._importState IsNot Nothing AndAlso Me._importState.IsWorking() Then
+            e.Cancel = True
+
+            Me.ConfirmCancelJob()
+        End If
+
+        ' The palette name is saved on every closing attempt, including ones cancelled above.
+        Patterns.SingletonBase(Of AppSettings).Instance.SetDefaultName(UserLookAndFeel.Default.ActiveSvgPaletteName)
+    End Sub
+
+    Private Sub HandleShown(ByVal sender As Object, ByVal e As EventArgs)
+        Me.ConfigureForm()
+    End Sub
+
+    Private Sub HandleCopyClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextOpenItem.ItemClick
+        Me.GetFilterSettings().Copy()
+    End Sub
+
+    Private Sub HandleSelectAllClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextDeleteItem.ItemClick
+        Me.GetFilterSettings().SelectAll()
+    End Sub
+
+    Private Sub HandleSpinValueChanged(ByVal sender As Object, ByVal e As EventArgs)
+        Dim be As SpinEdit = DirectCast(sender, SpinEdit)
+
+        ' Dispatch by control name; a spin box whose name matches no case does nothing.
+        Select Case be.Name
+            Case StringDecoder.Decode(1691298222)
+                Me.OnOffsetChanged(be)
+
+            Case StringDecoder.Decode(1691298244)
+                Me.OnStartChanged(be)
+
+            Case StringDecoder.Decode(1691298287)
+                Me.OnLengthChanged(be)
+
+        End Select
+    End Sub
+
+    Private Sub HandleInfoClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
+        ShellLauncher.OpenPath(LabelResources2.GetLabel5())
+    End Sub
+
+    Private Sub HandleStopClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _checkUpdatesItem.ItemClick
+        Me.ConfirmCancelJob()
+    End Sub
+
+    Private Sub HandleExitClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
+        Me.Close()
+    End Sub
+
+    Private Sub HandleAboutClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _aboutItem2.ItemClick
+        Using form = New AboutDialog()
+            form.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub HandleSettingsClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _donateItem.ItemClick
+        Using form = New UpdateForm()
+            form.ShowDialog()
+        End Using
+    End Sub
+
+    Private Sub HandleExportClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _exportItem.ItemClick
+        ShellLauncher.OpenPath(LabelResources2.GetLabel1())
+    End Sub
+
+    Private Sub HandlePlayClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _documentationItem.ItemClick
+        Me.PauseJob()
+    End Sub
+
+    Private Sub HandleSeekBackClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
+        Me.SaveAs()
+    End Sub
+
+    Private Sub HandleSeekForwardClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
+        Me.OpenFile()
+    End Sub
+
+    Private Sub HandleVolumeClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
+        Me.OpenDevice()
+    End Sub
+
+    Private Sub HandleValidateClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _cancelItem.ItemClick
+        If Not Me.TextsDiffer() Then
+            ' Equal texts put an error on the name editor, and the job is not started.
+            Me._errorProvider.SetIconAlignment(Me.GetNameEditor(), ErrorIconAlignment.MiddleLeft)
+            Me._errorProvider.SetError(Me.GetNameEditor(), StringDecoder.Decode(1691297132))
+
+            Return
+        End If
+
+        Me.StartJob()
+    End Sub
+
+    Private Function TextsDiffer() As Boolean
+        ' Compared case-insensitively, so texts differing only in letter case count as equal.
+        Return Me.GetTopEditor().Text.ToLowerInvariant() <> Me.GetNameEditor().Text.ToLowerInvariant()
+    End Function
+
+    Private Sub HandleSyncFromPosition(ByVal sender As Object, ByVal e As EventArgs)
+        ' A zero _byteRate would map every position to offset 0, so nothing is synced until it is
+        ' set. _suppressEvents stops this handler reacting to values it sets itself.
+        If Me._suppressEvents OrElse Me._byteRate = 0L Then
+            Return
+        End If
+
+        Try
+            Me.SuspendEvents()
+
+            ' The second slider may not fall below the first, so the first is pulled down to
+            ' match. The start offset then changes, which is why the bytes are reloaded.
+            If Me.GetSecondTrackBar().Value <= Me.GetFirstTrackBar().Value Then
+                Me.GetFirstTrackBar().Value = Me.GetSecondTrackBar().Value
+                ' Trackbar positions map to byte offsets as value times _byteRate integer-divided
+                ' by 10,000,000, truncating. For example, value 5,000,000 with _byteRate 2,000
+                ' gives (5,000,000 × 2,000) \ 10,000,000 = 1,000.
+                Me._byteOffset = (Me.GetFirstTrackBar().Value * Me._byteRate) \ 10000000
+                Me.GetFirstSpin().Value = New Decimal(Me._byteOffset)
+
+                Me.LoadBytesAt(Me._reader, Me._byteOffset)
+            End If
+
+            Me._currentOffset = (Me.GetSecondTrackBar().Value * Me._byteRate) \ 10000000
+            Me.GetSecondSpin().Value = New Decimal(Me._currentOffset)
+
+            Me.RefreshRanges()
+        Catch ex As Exception
+        Finally
+            ' Runs in Finally so the suppression flag is always cleared, even when a step throws.
+            Me.ResumeEvents()
+        End Try
+    End Sub
+
+    Private Sub HandleSyncFromSpin(ByVal sender As Object, ByVal e As EventArgs)
+        If Me._suppressEvents Then
+            Return
+        End If
+
+        Try
+            Me.SuspendEvents()
+
+            ' The mirror case: a start slider moved past the end drags the end slider up with it,
+            ' keeping start at or below end.
+            If Me.GetFirstTrackBar().Value >= Me.GetSecondTrackBar().Value Then
+                Me.GetSecondTrackBar().Value = Me.GetFirstTrackBar().Value
+                Me._currentOffset = (Me.GetSecondTrackBar().Value * Me._byteRate) \ 10000000
+                Me.GetSecondSpin().Value = New Decimal(Me._currentOffset)
+            End If
+
+            Me._byteOffset = (Me.GetFirstTrackBar().Value * Me._byteRate) \ 10000000
+            Me.GetFirstSpin().Value = New Decimal(Me._byteOffset)
+
+            Me.RefreshRanges()
+            ' Bytes load after the ranges refresh, always from the newly computed start offset.
+            Me.LoadBytesAt(Me._reader, Me._byteOffset)
+        Catch ex As Exception
+        Finally
+            Me.ResumeEvents()
+        End Try
+    End Sub
+
+    Private Sub EnableLoadedControls(ByVal caption As String)
+        Me.SetStatusCaption(caption)
+
+        Me.GetFourthButton().Enabled = True
+        Me.GetFifthButton().Enabled = True
+        Me.GetFirstButton().Enabled = True
+        Me._cancelItem.Enabled = True
+        ' These two items pause and cancel the job, so they stay off while no job is running.
+        Me._documentationItem.Enabled = False
+        Me._checkUpdatesItem.Enabled = False
+        Me._openFolderItem.Enabled = True
+        Me.GetSecondButton().Enabled = True
+        Me.GetThirdButton().Enabled = True
+        Me.GetFirstItem().Enabled = True
+
+        Me._progressPanelItem.Visibility = LayoutVisibility.Never
+
+        Me.GetSecondItem().Enabled = True
+        Me.GetFifthItem().Enabled = True
+        Me.GetEighthItem().Enabled = True
+        Me.GetThirdItem().Enabled = True
+        Me.GetFourthItem().Enabled = True
+        Me.GetNinthItem().Enabled = True
+        Me.GetTenthItem().Enabled = True
+        Me.GetSeventhItem().Enabled = True
+        Me._pathEditItem.Enabled = True
+        Me._progressBarItem.Enabled = True
+
+        ' The bar is shown full and the taskbar progress is cleared once loading is done.
+        Me._progressBar.Position = 100
+        Me._taskbar.ProgressMode = TaskbarButtonProgressMode.NoProgress
+    End Sub
+
+End Class
