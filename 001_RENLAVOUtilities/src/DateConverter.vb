@@ -666,8 +666,8 @@ Public Class DateConverter
 		' GetBytes follows machine byte order. On a little-endian machine the reorder swaps
 		' the two bytes within each 16-bit half before the FromWinDos layout is applied, so
 		' &HAABBCCDD becomes &HBBAADDCC.
-		Dim buffer = BitConverter.GetBytes(value)
-		Return FromWinDos(BitConverter.ToUInt32(New Byte() {buffer(1), buffer(0), buffer(3), buffer(2)}, 0))
+		Dim buffer = System.BitConverter.GetBytes(value)
+		Return FromWinDos(System.BitConverter.ToUInt32(New Byte() {buffer(1), buffer(0), buffer(3), buffer(2)}, 0))
 	End Function
 #End Region
 

@@ -89,4 +89,11 @@ Public Class DebugHelper
         Dim result = Path.Combine(exportFolder, logName)
         Return result
     End Function
+
+    ''' <summary>
+    ''' Notes a property key that has no known name in the debug output.
+    ''' </summary>
+    Public Shared Sub ReserveGuid(ByVal formatId As Guid, ByVal propertyId As UInteger)
+        Debug.WriteLine(String.Format("Unknown property key {0:B} {1}", formatId, propertyId))
+    End Sub
 End Class

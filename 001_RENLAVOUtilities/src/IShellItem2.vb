@@ -17,7 +17,7 @@ Friend Interface IShellItem2
     Sub GetParentItem(<MarshalAs(UnmanagedType.Interface), Out()> ByRef ppsi As IShellItem2)
 
     <PreserveSig>
-    Function GetDisplayName(<[In]()> sigdnName As ShellNative.DisplayNameKind, <MarshalAs(UnmanagedType.LPWStr)> ByRef ppszName As String) As HResult
+    Function GetDisplayName(<[In]()> sigdnName As Shell.SIGDN, <MarshalAs(UnmanagedType.LPWStr)> ByRef ppszName As String) As HResult
 
     Sub GetAttributes(<[In]()> sfgaoMask As ShellNative.ItemAttributes, ByRef psfgaoAttribs As ShellNative.ItemAttributes)
 

@@ -15,6 +15,13 @@ Partial Friend NotInheritable Class SecureBuffer
         MyBase.SetHandle(pointer)
     End Sub
 
+    ''' <summary>
+    ''' An empty buffer: no memory, a zero handle and a length of 0.
+    ''' </summary>
+    Private Sub New()
+        MyBase.New(IntPtr.Zero, True)
+    End Sub
+
     Public Overrides ReadOnly Property IsInvalid() As Boolean
         Get
             ' A zero handle never reaches ReleaseHandle, so FreeHGlobal is never called on it.

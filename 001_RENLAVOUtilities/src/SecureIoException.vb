@@ -1,6 +1,14 @@
 Partial Friend NotInheritable Class SecureIoException
     Inherits System.IO.IOException
 
+    Friend Sub New(ByVal message As String)
+        MyBase.New(message)
+    End Sub
+
+    Friend Sub New(ByVal message As String, ByVal inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+
     ''' <summary>
     ''' Returns a fresh exception instead of throwing it, so the stack trace is captured where the
     ''' caller throws. Each message comes from an encoded resource id.

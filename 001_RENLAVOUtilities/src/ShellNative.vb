@@ -23,5 +23,57 @@ Friend NotInheritable Class ShellNative
     End Function
 #End Region
 
+#Region " Enums "
+    ''' <summary>
+    ''' The options of the file dialog (FOS_ values).
+    ''' </summary>
+    <Flags>
+    Friend Enum ItemFlags As UInteger
+        PICKFOLDERS = &H20UI
+        FORCEFILESYSTEM = &H40UI
+        ALLOWMULTISELECT = &H200UI
+    End Enum
+
+    ''' <summary>
+    ''' The attributes of a shell item (SFGAO_ values).
+    ''' </summary>
+    <Flags>
+    Friend Enum ItemAttributes As UInteger
+        FOLDER = &H20000000UI
+        FILESYSTEM = &H40000000UI
+    End Enum
+
+    ''' <summary>
+    ''' Where a place is added in the file dialog (FDAP_ values).
+    ''' </summary>
+    Friend Enum CompareFlags As UInteger
+        BOTTOM = 0UI
+        TOP = 1UI
+    End Enum
+
+    ''' <summary>
+    ''' How the attributes of several shell items are combined (SIATTRIBFLAGS_ values).
+    ''' </summary>
+    Friend Enum ItemIdentifier As UInteger
+        [AND] = 1UI
+        [OR] = 2UI
+    End Enum
+#End Region
+
 End Class
+
+''' <summary>
+''' A COM result code; zero is success.
+''' </summary>
+Friend Enum HResult As Integer
+    Ok = 0
+End Enum
+
+''' <summary>
+''' How two shell items are compared (SICHINTF_ values).
+''' </summary>
+Friend Enum ShellContext As UInteger
+    DISPLAY = 0UI
+    CANONICAL = &H10000000UI
+End Enum
 #End Region

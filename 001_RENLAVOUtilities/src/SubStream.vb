@@ -137,6 +137,21 @@ Partial Public Class SubStream
     End Sub
 
     ''' <summary>
+    ''' Reads up to <paramref name="count"/> bytes of the window from the current position and
+    ''' moves the position on by the number of bytes read.
+    ''' </summary>
+    ''' <returns> The number of bytes read; 0 at or past the end of the window. </returns>
+    Public Overrides Function Read(buffer As Byte(), offset As Integer, count As Integer) As Integer
+        Dim available As Long = Me._length - Me._position
+        If available <= 0L Then Return 0
+
+        Me._parent.Position = Me._start + Me._position
+        Dim numRead As Integer = Me._parent.Read(buffer, offset, CInt(Math.Min(count, available)))
+        Me._position += numRead
+        Return numRead
+    End Function
+
+    ''' <summary>
     ''' Sets the position within the current stream.
     ''' </summary>
     ''' <param name="offset">

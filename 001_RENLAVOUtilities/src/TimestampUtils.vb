@@ -82,3 +82,28 @@ Public Class TimestampUtils
         End Select
     End Function
 End Class
+
+''' <summary>
+''' The unit of a raw timestamp, as told by <see cref="TimestampUtils"/> from its magnitude.
+''' </summary>
+Public Enum TimestampResolution
+    Seconds
+    Milliseconds
+    Microseconds
+    GoogleTime
+    Filetime
+End Enum
+
+''' <summary>
+''' The epoch and unit of a raw timestamp, as told by <see cref="TimestampUtils.IdentifyAlgorithm"/>.
+''' </summary>
+Public Enum TimestampAlgorithm
+    Unknown
+    UnixSeconds
+    UnixMilliseconds
+    UnixMicroseconds
+    ChromiumTimeSeconds
+    ChromiumTimeMilliseconds
+    ChromiumTimeMicroseconds
+    WindowsFiletime
+End Enum

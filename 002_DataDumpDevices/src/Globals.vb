@@ -191,8 +191,8 @@ Friend NotInheritable Class SourceLoader
                 _dataSourceSize = _stream.Length
             Case SourceType.Expert
                 Using image As New Ex01Image(_filename)
-                    If Not image.CanOpen() Then Throw New InvalidImageException(image.ErrorMessage())
-                    If Not image.IsValidHeader() Then Throw New InvalidImageException(image.ErrorMessage())
+                    If Not image.ValidateSource() Then Throw New InvalidImageException(image.GetErrorMessage())
+                    If Not image.ReadImage() Then Throw New InvalidImageException(image.GetErrorMessage())
                 End Using
 
                 _stream = New Ex01Stream(_filename)

@@ -306,6 +306,15 @@ Partial Friend NotInheritable Class MainForm
     End Sub
 
     ''' <summary>
+    ''' Show the 512-byte sector at the passed LBA in the Hex Editor
+    ''' </summary>
+    Private Sub ShowDataAt(reader As BinaryReader, lba As Long)
+
+        reader.BaseStream.Position = SourceUtils.Calculation.AddressFromLba(lba)
+        ShowBytes(reader.ReadBytes(512))
+    End Sub
+
+    ''' <summary>
     ''' Set the output file and update label
     ''' </summary>
     Private Sub SetFilePath(filePath As String)
@@ -484,14 +493,14 @@ Partial Friend NotInheritable Class MainForm
                 If OpenDeviceDialog.ShowDialog() = DialogResult.OK Then
                     ' All ok. Else just ignore!
 
-                    ApplyImageSize(OpenDeviceDialog.GetSelectedSource().Bytes)
+                    ApplyImageSize(OpenDeviceDialog.GetSelectedDevice().Bytes)
 
                     ' Clear errors
                     GetErrorProvider().SetIconAlignment(GetTopEditor(), ErrorIconAlignment.MiddleLeft)
                     GetErrorProvider().SetError(GetTopEditor(), String.Empty)
 
                     ' Open the device
-                    SetMode(SourceMode.DeviceOpened, OpenDeviceDialog.GetSelectedSource().DeviceID)
+                    SetMode(SourceMode.DeviceOpened, OpenDeviceDialog.GetSelectedDevice().DeviceID)
                 End If
             End Using
         Catch ex As Exception

@@ -39,6 +39,466 @@ Partial Friend NotInheritable Class MainForm
         MyBase.Dispose(disposing)
     End Sub
 
+    <DebuggerStepThrough>
+    Private Sub InitializeComponent()
+        _components = New System.ComponentModel.Container()
+        _barManager = New BarManager(_components)
+        _mainBar = New Bar()
+        _statusBar = New Bar()
+        _barDockTop = New BarDockControl()
+        _barDockBottom = New BarDockControl()
+        _barDockLeft = New BarDockControl()
+        _barDockRight = New BarDockControl()
+        _fileMenu = New BarSubItem()
+        _openItem = New BarButtonItem()
+        _closeItem = New BarButtonItem()
+        _saveItem = New BarButtonItem()
+        _exitItem = New BarButtonItem()
+        _editMenu = New BarSubItem()
+        _cancelItem = New BarButtonItem()
+        _documentationItem = New BarButtonItem()
+        _checkUpdatesItem = New BarButtonItem()
+        _openFolderItem = New BarButtonItem()
+        _fileMenu2 = New BarSubItem()
+        _aboutItem = New BarButtonItem()
+        _exportItem = New BarButtonItem()
+        _donateItem = New BarButtonItem()
+        _aboutItem2 = New BarButtonItem()
+        _skinPalette = New SkinPaletteDropDownButtonItem()
+        _statusItem = New BarStaticItem()
+        _contextMenu = New PopupMenu(_components)
+        _contextOpenItem = New BarButtonItem()
+        _contextCopyItem = New BarButtonItem()
+        _contextDeleteItem = New BarButtonItem()
+        _icons = New DevExpress.Utils.SvgImageCollection(_components)
+        _taskbar = New TaskbarAssistant(_components)
+        _errorProvider = New DXErrorProvider(_components)
+        _layoutControl = New LayoutControl()
+        _layoutRoot = New LayoutControlGroup()
+        _viewSettings = New LabelSeparatorControl()
+        _pathEdit = New DevExpress.XtraEditors.TextEdit()
+        _nameEdit = New DevExpress.XtraEditors.TextEdit()
+        _optionsSettings = New LabelSeparatorControl()
+        _widthSpin = New DevExpress.XtraEditors.SpinEdit()
+        _qualityTrack = New DevExpress.XtraEditors.TrackBarControl()
+        _heightSpin = New DevExpress.XtraEditors.SpinEdit()
+        _sizeTrack = New DevExpress.XtraEditors.TrackBarControl()
+        _countSpin = New DevExpress.XtraEditors.SpinEdit()
+        _labelEdit = New DevExpress.XtraEditors.TextEdit()
+        _formatCombo = New DevExpress.XtraEditors.ImageComboBoxEdit()
+        _profileSettings = New BorderedHexBox()
+        _progressBar = New DevExpress.XtraEditors.ProgressBarControl()
+        _pathEdit2 = New DevExpress.XtraEditors.TextEdit()
+        _progressPanel = New DevExpress.XtraWaitForm.ProgressPanel()
+        _topSpacer = New EmptySpaceItem()
+        _viewSettingsItem = New LayoutControlItem()
+        _pathItem = New LayoutControlItem()
+        _nameItem = New LayoutControlItem()
+        _optionsItem = New LayoutControlItem()
+        _optionsSpacer = New EmptySpaceItem()
+        _widthItem = New LayoutControlItem()
+        _qualityItem = New LayoutControlItem()
+        _heightItem = New LayoutControlItem()
+        _sizeItem = New LayoutControlItem()
+        _sizeSpacer = New EmptySpaceItem()
+        _countItem = New LayoutControlItem()
+        _countSpacer = New EmptySpaceItem()
+        _labelItem = New LayoutControlItem()
+        _formatItem = New LayoutControlItem()
+        _labelSpacer = New EmptySpaceItem()
+        _profileItem = New LayoutControlItem()
+        _progressBarItem = New LayoutControlItem()
+        _pathEditItem = New LayoutControlItem()
+        _progressPanelItem = New LayoutControlItem()
+        CType(_barManager, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(_layoutControl, System.ComponentModel.ISupportInitialize).BeginInit()
+        _layoutControl.SuspendLayout()
+        SuspendLayout()
+        '
+        ' _barManager
+        '
+        _barManager.Bars.AddRange(New Bar() {_mainBar, _statusBar})
+        _barManager.DockControls.Add(_barDockTop)
+        _barManager.DockControls.Add(_barDockBottom)
+        _barManager.DockControls.Add(_barDockLeft)
+        _barManager.DockControls.Add(_barDockRight)
+        _barManager.Form = Me
+        _barManager.Items.AddRange(New BarItem() {_fileMenu, _openItem, _closeItem, _saveItem, _exitItem, _editMenu, _cancelItem, _documentationItem, _checkUpdatesItem, _openFolderItem, _fileMenu2, _aboutItem, _exportItem, _donateItem, _aboutItem2, _skinPalette, _statusItem, _contextOpenItem, _contextCopyItem, _contextDeleteItem})
+        _barManager.MainMenu = _mainBar
+        _barManager.StatusBar = _statusBar
+        _barManager.SetPopupContextMenu(_profileSettings, _contextMenu)
+        '
+        ' _mainBar
+        '
+        _mainBar.BarName = "Main menu"
+        _mainBar.DockStyle = BarDockStyle.Top
+        _mainBar.AddItems(New BarItem() {_fileMenu, _editMenu, _fileMenu2, _skinPalette})
+        _mainBar.Text = "Main menu"
+        '
+        ' _statusBar
+        '
+        _statusBar.BarName = "Status bar"
+        _statusBar.DockStyle = BarDockStyle.Bottom
+        _statusBar.AddItem(_statusItem)
+        _statusBar.Text = "Status bar"
+        '
+        ' _barDockTop
+        '
+        _barDockTop.Dock = DockStyle.Top
+        _barDockTop.Manager = _barManager
+        '
+        ' _barDockBottom
+        '
+        _barDockBottom.Dock = DockStyle.Bottom
+        _barDockBottom.Manager = _barManager
+        '
+        ' _barDockLeft
+        '
+        _barDockLeft.Dock = DockStyle.Left
+        _barDockLeft.Manager = _barManager
+        '
+        ' _barDockRight
+        '
+        _barDockRight.Dock = DockStyle.Right
+        _barDockRight.Manager = _barManager
+        '
+        ' _fileMenu
+        '
+        _fileMenu.Caption = "File"
+        _fileMenu.AddItems(New BarItem() {_openItem, _closeItem, _saveItem, _exitItem})
+        _fileMenu.Name = "_fileMenu"
+        '
+        ' _openItem
+        '
+        _openItem.Caption = "Open image file..."
+        _openItem.Name = "_openItem"
+        '
+        ' _closeItem
+        '
+        _closeItem.Caption = "Open device..."
+        _closeItem.Name = "_closeItem"
+        '
+        ' _saveItem
+        '
+        _saveItem.Caption = "Choose output file..."
+        _saveItem.Name = "_saveItem"
+        '
+        ' _exitItem
+        '
+        _exitItem.Caption = "Exit"
+        _exitItem.Name = "_exitItem"
+        '
+        ' _editMenu
+        '
+        _editMenu.Caption = "Job"
+        _editMenu.AddItems(New BarItem() {_cancelItem, _documentationItem, _checkUpdatesItem, _openFolderItem})
+        _editMenu.Name = "_editMenu"
+        '
+        ' _cancelItem
+        '
+        _cancelItem.Caption = "Start / resume"
+        _cancelItem.Name = "_cancelItem"
+        '
+        ' _documentationItem
+        '
+        _documentationItem.Caption = "Pause"
+        _documentationItem.Name = "_documentationItem"
+        '
+        ' _checkUpdatesItem
+        '
+        _checkUpdatesItem.Caption = "Cancel"
+        _checkUpdatesItem.Name = "_checkUpdatesItem"
+        '
+        ' _openFolderItem
+        '
+        _openFolderItem.Caption = "Open output folder"
+        _openFolderItem.Name = "_openFolderItem"
+        '
+        ' _fileMenu2
+        '
+        _fileMenu2.Caption = "Help"
+        _fileMenu2.AddItems(New BarItem() {_aboutItem, _exportItem, _donateItem, _aboutItem2})
+        _fileMenu2.Name = "_fileMenu2"
+        '
+        ' _aboutItem
+        '
+        _aboutItem.Caption = "Online help"
+        _aboutItem.Name = "_aboutItem"
+        '
+        ' _exportItem
+        '
+        _exportItem.Caption = "Web site"
+        _exportItem.Name = "_exportItem"
+        '
+        ' _donateItem
+        '
+        _donateItem.Caption = "Check for updates..."
+        _donateItem.Name = "_donateItem"
+        '
+        ' _aboutItem2
+        '
+        _aboutItem2.Caption = "About..."
+        _aboutItem2.Name = "_aboutItem2"
+        '
+        ' _skinPalette
+        '
+        _skinPalette.Caption = "Palette"
+        _skinPalette.Name = "_skinPalette"
+        '
+        ' _statusItem
+        '
+        _statusItem.Name = "_statusItem"
+        '
+        ' _contextMenu
+        '
+        _contextMenu.AddItems(New BarItem() {_contextOpenItem, _contextCopyItem, _contextDeleteItem})
+        _contextMenu.Manager = _barManager
+        _contextMenu.Name = "_contextMenu"
+        '
+        ' _contextOpenItem
+        '
+        _contextOpenItem.Caption = "Copy"
+        _contextOpenItem.Name = "_contextOpenItem"
+        '
+        ' _contextCopyItem
+        '
+        _contextCopyItem.Caption = "Copy hex"
+        _contextCopyItem.Name = "_contextCopyItem"
+        '
+        ' _contextDeleteItem
+        '
+        _contextDeleteItem.Caption = "Select all"
+        _contextDeleteItem.Name = "_contextDeleteItem"
+        '
+        ' _taskbar
+        '
+        _taskbar.ParentControl = Me
+        '
+        ' _errorProvider
+        '
+        _errorProvider.ContainerControl = Me
+        '
+        ' _layoutControl
+        '
+        _layoutControl.Controls.Add(_viewSettings)
+        _layoutControl.Controls.Add(_pathEdit)
+        _layoutControl.Controls.Add(_nameEdit)
+        _layoutControl.Controls.Add(_optionsSettings)
+        _layoutControl.Controls.Add(_widthSpin)
+        _layoutControl.Controls.Add(_qualityTrack)
+        _layoutControl.Controls.Add(_heightSpin)
+        _layoutControl.Controls.Add(_sizeTrack)
+        _layoutControl.Controls.Add(_countSpin)
+        _layoutControl.Controls.Add(_labelEdit)
+        _layoutControl.Controls.Add(_formatCombo)
+        _layoutControl.Controls.Add(_profileSettings)
+        _layoutControl.Controls.Add(_progressBar)
+        _layoutControl.Controls.Add(_pathEdit2)
+        _layoutControl.Controls.Add(_progressPanel)
+        _layoutControl.Dock = DockStyle.Fill
+        _layoutControl.Name = "_layoutControl"
+        _layoutControl.Root = _layoutRoot
+        _layoutControl.Text = "_layoutControl"
+        '
+        ' _layoutRoot
+        '
+        _layoutRoot.GroupBordersVisible = False
+        _layoutRoot.Items.AddRange(New BaseLayoutItem() {_topSpacer, _viewSettingsItem, _pathItem, _nameItem, _optionsItem, _optionsSpacer, _widthItem, _qualityItem, _heightItem, _sizeItem, _sizeSpacer, _countItem, _countSpacer, _labelItem, _formatItem, _labelSpacer, _profileItem, _progressBarItem, _pathEditItem, _progressPanelItem})
+        _layoutRoot.Name = "_layoutRoot"
+        _layoutRoot.TextVisible = False
+        '
+        ' _viewSettings
+        '
+        _viewSettings.Location = New Point(12, 12)
+        _viewSettings.Name = "_viewSettings"
+        _viewSettings.Size = New Size(960, 20)
+        _viewSettings.Text = "Source"
+        '
+        ' _pathEdit
+        '
+        _pathEdit.Location = New Point(116, 36)
+        _pathEdit.Name = "_pathEdit"
+        _pathEdit.Properties.ReadOnly = True
+        _pathEdit.Size = New Size(856, 20)
+        '
+        ' _nameEdit
+        '
+        _nameEdit.Location = New Point(116, 60)
+        _nameEdit.Name = "_nameEdit"
+        _nameEdit.Properties.ReadOnly = True
+        _nameEdit.Size = New Size(856, 20)
+        '
+        ' _optionsSettings
+        '
+        _optionsSettings.Location = New Point(12, 92)
+        _optionsSettings.Name = "_optionsSettings"
+        _optionsSettings.Size = New Size(960, 20)
+        _optionsSettings.Text = "Range of sectors"
+        '
+        ' _widthSpin
+        '
+        _widthSpin.Location = New Point(116, 124)
+        _widthSpin.Name = "_widthSpin"
+        _widthSpin.Size = New Size(150, 20)
+        '
+        ' _qualityTrack
+        '
+        _qualityTrack.Location = New Point(272, 116)
+        _qualityTrack.Name = "_qualityTrack"
+        _qualityTrack.Size = New Size(700, 45)
+        '
+        ' _heightSpin
+        '
+        _heightSpin.Location = New Point(116, 173)
+        _heightSpin.Name = "_heightSpin"
+        _heightSpin.Size = New Size(150, 20)
+        '
+        ' _sizeTrack
+        '
+        _sizeTrack.Location = New Point(272, 165)
+        _sizeTrack.Name = "_sizeTrack"
+        _sizeTrack.Size = New Size(700, 45)
+        '
+        ' _countSpin
+        '
+        _countSpin.Location = New Point(116, 222)
+        _countSpin.Name = "_countSpin"
+        _countSpin.Size = New Size(150, 20)
+        '
+        ' _labelEdit
+        '
+        _labelEdit.Location = New Point(376, 222)
+        _labelEdit.Name = "_labelEdit"
+        _labelEdit.Properties.ReadOnly = True
+        _labelEdit.Size = New Size(200, 20)
+        '
+        ' _formatCombo
+        '
+        _formatCombo.Location = New Point(116, 246)
+        _formatCombo.Name = "_formatCombo"
+        _formatCombo.Properties.Items.AddRange(New ImageComboBoxItem() {New ImageComboBoxItem("None", HashAlgorithmKind.None), New ImageComboBoxItem("MD5", HashAlgorithmKind.MD5), New ImageComboBoxItem("SHA1", HashAlgorithmKind.SHA1), New ImageComboBoxItem("SHA256", HashAlgorithmKind.SHA256), New ImageComboBoxItem("SHA512", HashAlgorithmKind.SHA512)})
+        _formatCombo.Size = New Size(150, 20)
+        '
+        ' _profileSettings
+        '
+        _profileSettings.Location = New Point(12, 274)
+        _profileSettings.Name = "_profileSettings"
+        _profileSettings.Size = New Size(960, 300)
+        '
+        ' _progressBar
+        '
+        _progressBar.Location = New Point(116, 582)
+        _progressBar.Name = "_progressBar"
+        _progressBar.Size = New Size(600, 20)
+        '
+        ' _pathEdit2
+        '
+        _pathEdit2.Location = New Point(822, 582)
+        _pathEdit2.Name = "_pathEdit2"
+        _pathEdit2.Properties.ReadOnly = True
+        _pathEdit2.Size = New Size(150, 20)
+        '
+        ' _progressPanel
+        '
+        _progressPanel.Caption = "Loading the source"
+        _progressPanel.Location = New Point(12, 606)
+        _progressPanel.Name = "_progressPanel"
+        _progressPanel.Size = New Size(960, 40)
+        '
+        ' Layout items: each holds the control named after it, with the label it shows
+        '
+        _topSpacer.Location = New Point(0, 0)
+        _topSpacer.Name = "_topSpacer"
+        _topSpacer.Size = New Size(964, 0)
+        _viewSettingsItem.Control = _viewSettings
+        _viewSettingsItem.Name = "_viewSettingsItem"
+        _viewSettingsItem.TextVisible = False
+        _pathItem.Control = _pathEdit
+        _pathItem.Name = "_pathItem"
+        _pathItem.Text = "Source:"
+        _nameItem.Control = _nameEdit
+        _nameItem.Name = "_nameItem"
+        _nameItem.Text = "Output file:"
+        _optionsItem.Control = _optionsSettings
+        _optionsItem.Name = "_optionsItem"
+        _optionsItem.TextVisible = False
+        _optionsSpacer.Location = New Point(0, 104)
+        _optionsSpacer.Name = "_optionsSpacer"
+        _optionsSpacer.Size = New Size(964, 8)
+        _widthItem.Control = _widthSpin
+        _widthItem.Name = "_widthItem"
+        _widthItem.Text = "Start (LBA):"
+        _qualityItem.Control = _qualityTrack
+        _qualityItem.Name = "_qualityItem"
+        _qualityItem.TextVisible = False
+        _heightItem.Control = _heightSpin
+        _heightItem.Name = "_heightItem"
+        _heightItem.Text = "End (LBA):"
+        _sizeItem.Control = _sizeTrack
+        _sizeItem.Name = "_sizeItem"
+        _sizeItem.TextVisible = False
+        _sizeSpacer.Location = New Point(0, 202)
+        _sizeSpacer.Name = "_sizeSpacer"
+        _sizeSpacer.Size = New Size(964, 8)
+        _countItem.Control = _countSpin
+        _countItem.Name = "_countItem"
+        _countItem.Text = "Length (LBA):"
+        _countSpacer.Location = New Point(258, 210)
+        _countSpacer.Name = "_countSpacer"
+        _countSpacer.Size = New Size(14, 24)
+        _labelItem.Control = _labelEdit
+        _labelItem.Name = "_labelItem"
+        _labelItem.Text = "Length (bytes):"
+        _formatItem.Control = _formatCombo
+        _formatItem.Name = "_formatItem"
+        _formatItem.Text = "Hash algorithm:"
+        _labelSpacer.Location = New Point(258, 234)
+        _labelSpacer.Name = "_labelSpacer"
+        _labelSpacer.Size = New Size(706, 24)
+        _profileItem.Control = _profileSettings
+        _profileItem.Name = "_profileItem"
+        _profileItem.TextVisible = False
+        _progressBarItem.Control = _progressBar
+        _progressBarItem.Name = "_progressBarItem"
+        _progressBarItem.Text = "Progress:"
+        _pathEditItem.Control = _pathEdit2
+        _pathEditItem.Name = "_pathEditItem"
+        _pathEditItem.Text = "Blocks done:"
+        _progressPanelItem.Control = _progressPanel
+        _progressPanelItem.Name = "_progressPanelItem"
+        _progressPanelItem.TextVisible = False
+        _progressPanelItem.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Never
+        '
+        ' MainForm
+        '
+        Me.ClientSize = New Size(984, 661)
+        Me.Controls.Add(_layoutControl)
+        Me.Controls.Add(_barDockLeft)
+        Me.Controls.Add(_barDockRight)
+        Me.Controls.Add(_barDockBottom)
+        Me.Controls.Add(_barDockTop)
+        Me.Name = "MainForm"
+        Me.StartPosition = FormStartPosition.CenterScreen
+        Me.Text = "Data dump"
+        ' The handlers that have no Handles clause
+        AddHandler Me.Shown, AddressOf HandleShown
+        AddHandler _openItem.ItemClick, AddressOf HandleSeekForwardClick
+        AddHandler _closeItem.ItemClick, AddressOf HandleVolumeClick
+        AddHandler _saveItem.ItemClick, AddressOf HandleSeekBackClick
+        AddHandler _exitItem.ItemClick, AddressOf HandleExitClick
+        AddHandler _aboutItem.ItemClick, AddressOf HandleInfoClick
+        AddHandler _widthSpin.ValueChanged, AddressOf HandleSpinValueChanged
+        AddHandler _heightSpin.ValueChanged, AddressOf HandleSpinValueChanged
+        AddHandler _countSpin.ValueChanged, AddressOf HandleSpinValueChanged
+        AddHandler _qualityTrack.ValueChanged, AddressOf HandleSyncFromSpin
+        AddHandler _sizeTrack.ValueChanged, AddressOf HandleSyncFromPosition
+        CType(_barManager, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(_layoutControl, System.ComponentModel.ISupportInitialize).EndInit()
+        _layoutControl.ResumeLayout(False)
+        ResumeLayout(False)
+        PerformLayout()
+    End Sub
+
     Private _barManager As BarManager
     Private _mainBar As Bar
     Private _statusBar As Bar
@@ -97,4 +557,161 @@ Partial Friend NotInheritable Class MainForm
     Private _sourceType As SourceType = SourceType.None
     Private _byteOffset As Long
     Private _sourceStream As Stream
+
+    ' The controls under the names the form's code uses for them
+    Friend Function GetFirstSpin() As DevExpress.XtraEditors.SpinEdit
+        Return _widthSpin
+    End Function
+
+    Friend Function GetSecondSpin() As DevExpress.XtraEditors.SpinEdit
+        Return _heightSpin
+    End Function
+
+    Friend Function GetThirdSpin() As DevExpress.XtraEditors.SpinEdit
+        Return _countSpin
+    End Function
+
+    Friend Function GetFirstTrackBar() As DevExpress.XtraEditors.TrackBarControl
+        Return _qualityTrack
+    End Function
+
+    Friend Function GetSecondTrackBar() As DevExpress.XtraEditors.TrackBarControl
+        Return _sizeTrack
+    End Function
+
+    Friend Function GetTopEditor() As DevExpress.XtraEditors.TextEdit
+        Return _pathEdit
+    End Function
+
+    Friend Function GetNameEditor() As DevExpress.XtraEditors.TextEdit
+        Return _nameEdit
+    End Function
+
+    Friend Function GetSecondEditor() As DevExpress.XtraEditors.TextEdit
+        Return _labelEdit
+    End Function
+
+    Friend Function GetFilterSettings() As BorderedHexBox
+        Return _profileSettings
+    End Function
+
+    Friend Function GetImageChooser() As DevExpress.XtraEditors.ImageComboBoxEdit
+        Return _formatCombo
+    End Function
+
+    Friend Function GetStatusItem() As BarStaticItem
+        Return _statusItem
+    End Function
+
+    Friend Function GetValidateItem() As BarButtonItem
+        Return _cancelItem
+    End Function
+
+    Friend Function GetPlayItem() As BarButtonItem
+        Return _documentationItem
+    End Function
+
+    Friend Function GetStopItem() As BarButtonItem
+        Return _checkUpdatesItem
+    End Function
+
+    Friend Function GetOpenFolderItem() As BarButtonItem
+        Return _openFolderItem
+    End Function
+
+    Friend Function GetProgressBar() As DevExpress.XtraEditors.ProgressBarControl
+        Return _progressBar
+    End Function
+
+    Friend Function GetPathEdit() As DevExpress.XtraEditors.TextEdit
+        Return _pathEdit2
+    End Function
+
+    Friend Function GetProgressPanelItem() As LayoutControlItem
+        Return _progressPanelItem
+    End Function
+
+    Friend Function GetProgressBarItem() As LayoutControlItem
+        Return _progressBarItem
+    End Function
+
+    Friend Function GetPathEditItem() As LayoutControlItem
+        Return _pathEditItem
+    End Function
+
+    Friend Function GetTaskbarAssistant() As TaskbarAssistant
+        Return _taskbar
+    End Function
+
+    Friend Function GetErrorProvider() As DXErrorProvider
+        Return _errorProvider
+    End Function
+
+    Friend Function GetBarManager() As BarManager
+        Return _barManager
+    End Function
+
+    Friend Function GetMainLayout() As LayoutControl
+        Return _layoutControl
+    End Function
+
+    Friend Function GetFirstButton() As BarButtonItem
+        Return _saveItem
+    End Function
+
+    Friend Function GetSecondButton() As BarButtonItem
+        Return _exitItem
+    End Function
+
+    Friend Function GetThirdButton() As BarButtonItem
+        Return _aboutItem
+    End Function
+
+    Friend Function GetFourthButton() As BarButtonItem
+        Return _openItem
+    End Function
+
+    Friend Function GetFifthButton() As BarButtonItem
+        Return _closeItem
+    End Function
+
+    Friend Function GetFirstItem() As LayoutControlItem
+        Return _nameItem
+    End Function
+
+    Friend Function GetSecondItem() As LayoutControlItem
+        Return _pathItem
+    End Function
+
+    Friend Function GetThirdItem() As LayoutControlItem
+        Return _qualityItem
+    End Function
+
+    Friend Function GetFourthItem() As LayoutControlItem
+        Return _sizeItem
+    End Function
+
+    Friend Function GetFifthItem() As LayoutControlItem
+        Return _widthItem
+    End Function
+
+    Friend Function GetSixthItem() As LayoutControlItem
+        Return _heightItem
+    End Function
+
+    Friend Function GetSeventhItem() As LayoutControlItem
+        Return _profileItem
+    End Function
+
+    Friend Function GetEighthItem() As LayoutControlItem
+        Return _countItem
+    End Function
+
+    Friend Function GetNinthItem() As LayoutControlItem
+        Return _labelItem
+    End Function
+
+    Friend Function GetTenthItem() As LayoutControlItem
+        Return _formatItem
+    End Function
 End Class

@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class MainForm
                 Me._byteOffset = (Me.GetFirstTrackBar().Value * Me._byteRate) \ 10000000
                 Me.GetFirstSpin().Value = New Decimal(Me._byteOffset)
 
-                Me.LoadBytesAt(Me._reader, Me._byteOffset)
+                Me.ShowDataAt(Me._reader, Me._byteOffset)
             End If
 
             Me._currentOffset = (Me.GetSecondTrackBar().Value * Me._byteRate) \ 10000000
@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class MainForm
 
             Me.RefreshRanges()
             ' Bytes load after the ranges refresh, always from the newly computed start offset.
-            Me.LoadBytesAt(Me._reader, Me._byteOffset)
+            Me.ShowDataAt(Me._reader, Me._byteOffset)
         Catch ex As Exception
         Finally
             Me.ResumeEvents()

@@ -80,7 +80,7 @@ Public Class FolderBrowserNative
         Dim Attr As UInteger = 0
         If ShellNative.SHILCreateFromPath(SelectedPath, lngPathPidl, Attr) = 0 Then
           If ShellNative.SHCreateShellItem(IntPtr.Zero, IntPtr.Zero, lngPathPidl, shell) = 0 Then
-            dialog.SetFolder(shell)
+            dialog.SetCurrentItem(shell)
           End If
         End If
       End If
@@ -91,9 +91,9 @@ Public Class FolderBrowserNative
 
       options = options Or ShellNative.ItemFlags.PICKFOLDERS Or ShellNative.ItemFlags.FORCEFILESYSTEM
       If allowMultiSelect = False Then
-        dialog.SetOptions(options)
+        dialog.SetFlags(options)
       Else
-        dialog.SetOptions(options Or ShellNative.ItemFlags.ALLOWMULTISELECT)
+        dialog.SetFlags(options Or ShellNative.ItemFlags.ALLOWMULTISELECT)
       End If
 
 
@@ -109,7 +109,7 @@ Public Class FolderBrowserNative
       If allowMultiSelect = False Then
         dialog.GetOwner(shell)
         Dim result As String = String.Empty
-        Call shell.GetDisplayName(ShellNative.DisplayNameKind.FILESYSPATH, result)
+        Call shell.GetDisplayName(RENLAVO.Utilities.Shell.SIGDN.FILESYSPATH, result)
 
         SelectedPath = result
       Else
@@ -123,7 +123,7 @@ Public Class FolderBrowserNative
 
           If items.GetItemAt(i, item) = 0 Then
             Dim result As String = String.Empty
-            Call item.GetDisplayName(ShellNative.DisplayNameKind.FILESYSPATH, result)
+            Call item.GetDisplayName(RENLAVO.Utilities.Shell.SIGDN.FILESYSPATH, result)
 
             readMultiSelectPath.Add(result)
           End If ' End If
@@ -169,5 +169,12 @@ Public Class FolderBrowserNative
 #End Region
 
 End Class ' FolderBrowserNative
+
+''' <summary>
+''' The shell's file open dialog, created through COM by its class ID.
+''' </summary>
+<ComImport(), Guid("DC1C5A9C-E88A-4DDE-A5A1-60F82A20AEF7")>
+Friend Class FileOpenDialogRcw
+End Class
 
 End Namespace

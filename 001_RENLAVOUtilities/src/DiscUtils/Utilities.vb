@@ -206,7 +206,7 @@ Namespace DiscUtils
             ' The unsigned bits are reinterpreted through a byte round trip, so values of
             ' &H80000000 and above turn negative instead of overflowing in CInt. Example:
             ' &HFFFFFFFFUI becomes -1.
-            Return BitConverter.ToInt32(BitConverter.GetBytes(Utilities.ToUInt32LittleEndian(buffer, offset)), 0)
+            Return System.BitConverter.ToInt32(System.BitConverter.GetBytes(Utilities.ToUInt32LittleEndian(buffer, offset)), 0)
         End Function
 
         ''' <summary>
@@ -216,7 +216,7 @@ Namespace DiscUtils
         ''' <param name="offset">The file_offset within <c>buffer</c> to convert.</param>
         ''' <returns>The converted value.</returns>
         Public Shared Function ToInt64LittleEndian(ByVal buffer As Byte(), ByVal offset As Integer) As Long
-            Return BitConverter.ToInt64(BitConverter.GetBytes(Utilities.ToUInt64LittleEndian(buffer, offset)), 0)
+            Return System.BitConverter.ToInt64(System.BitConverter.GetBytes(Utilities.ToUInt64LittleEndian(buffer, offset)), 0)
         End Function
 
         ''' <summary>

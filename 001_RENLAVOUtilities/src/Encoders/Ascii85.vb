@@ -230,6 +230,31 @@ Namespace Encoders
             Next
         End Sub
 
+        ''' <summary>
+        ''' Appends one character and starts a new line once the line holds _maxLineLength
+        ''' characters; _tupleIdx counts the characters of the current line.
+        ''' </summary>
+        Private Sub AppendChar(ByVal sb As StringBuilder, ByVal c As Char)
+            sb.Append(c)
+            Me._tupleIdx += 1
+            If Me._tupleIdx >= Me._maxLineLength Then
+                sb.Append(vbLf)
+                Me._tupleIdx = 0
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Appends a mark whole, first starting a new line if it would not fit on the current one.
+        ''' </summary>
+        Private Sub AppendLiteral(ByVal sb As StringBuilder, ByVal s As String)
+            If Me._tupleIdx + s.Length > Me._maxLineLength Then
+                sb.Append(vbLf)
+                Me._tupleIdx = 0
+            End If
+            sb.Append(s)
+            Me._tupleIdx += s.Length
+        End Sub
+
         Private Sub DecodeTuple()
             Me.DecodeTuple(Me._tuple.Length)
         End Sub

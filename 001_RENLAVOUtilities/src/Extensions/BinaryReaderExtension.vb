@@ -495,7 +495,7 @@ Namespace Extensions
             b(1) = reader.ReadByte
             b(0) = reader.ReadByte
 
-            Return BitConverter.ToDouble(b, 0)
+            Return System.BitConverter.ToDouble(b, 0)
         End Function
 
         ''' <summary>
@@ -576,7 +576,7 @@ Namespace Extensions
             b(1) = br.ReadByte()
             b(0) = br.ReadByte()
 
-            Return BitConverter.ToSingle(b, 0)
+            Return System.BitConverter.ToSingle(b, 0)
         End Function
 
         ''' <summary>

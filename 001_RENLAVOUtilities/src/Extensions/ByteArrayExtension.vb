@@ -169,7 +169,7 @@ Namespace Extensions
             Dim compare(0 To pattern.Length - 1) As Byte
             Buffer.BlockCopy(bytes, search, compare, 0, pattern.Length)
 
-            If ByteArrayComparer.ArraysEqual(compare, pattern) Then
+            If compare.IsEqual(pattern) Then
                AllIndexes.Add(search)
             End If
 

@@ -126,34 +126,34 @@ Public Class PropertySet
         ' Each property is reached by seeking from the stream start, so padding left unread after
         ' an earlier value cannot shift it.
         Dim pv As New PropertyValue
-        pv.Type = CType(reader.ReadInt32(), VariantType)
+        pv.Type = CType(reader.ReadInt32(), PropVariantType)
         Select Case pv.Type
-            Case VariantType.VT_EMPTY
+            Case PropVariantType.VT_EMPTY
                 pv.Data = Nothing
 
-            Case VariantType.VT_NULL
+            Case PropVariantType.VT_NULL
                 pv.Data = Nothing
 
-            Case VariantType.VT_I2
+            Case PropVariantType.VT_I2
                 pv.Data = reader.ReadInt16()
 
-            Case VariantType.VT_I4
+            Case PropVariantType.VT_I4
                 pv.Data = reader.ReadInt32()
 
-            Case VariantType.VT_R4
+            Case PropVariantType.VT_R4
                 pv.Data = reader.ReadSingle()
 
-            Case VariantType.VT_R8
+            Case PropVariantType.VT_R8
                 pv.Data = reader.ReadDouble()
 
-            Case VariantType.VT_CY ' 8 byte signed int
+            Case PropVariantType.VT_CY ' 8 byte signed int
                 pv.Data = New Decimal(reader.ReadInt64())
 
-            Case VariantType.VT_DATE
+            Case PropVariantType.VT_DATE
                 Dim value = reader.ReadDouble()
                 pv.Data = DateTime.FromOADate(value)
 
-            Case VariantType.VT_BSTR
+            Case PropVariantType.VT_BSTR
 
                 ' The BSTR length is in bytes; the bytes after it up to the aligned size are
                 ' skipped.
@@ -168,56 +168,56 @@ Public Class PropertySet
                 reader.Skip(nBytes - length)
                 pv.Data = System.Text.Encoding.Unicode.GetString(vector).TrimEnd(Convert.ToChar(0))
 
-            Case VariantType.VT_ERROR
+            Case PropVariantType.VT_ERROR
                 pv.Data = reader.ReadUInt32()
 
-            Case VariantType.VT_BOOL
+            Case PropVariantType.VT_BOOL
                 ' VT_BOOL takes 2 bytes plus 2 padding bytes; only -1 (0xFFFF) is True, and any
                 ' other value, including 1, reads as False.
                 Dim value = reader.ReadInt16()
                 reader.ReadInt16()
                 pv.Data = (value = -1)
 
-            Case VariantType.VT_VARIANT
-                Dim innerType As VariantType = CType(reader.ReadInt32(), VariantType)
+            Case PropVariantType.VT_VARIANT
+                Dim innerType As PropVariantType = CType(reader.ReadInt32(), PropVariantType)
                 ' Inner types that ReadVariant does not handle leave Data as Nothing inside the
                 ' wrapper.
                 pv.Data = New PropertyValue With {.Type = innerType, .Data = ReadVariant(reader, innerType)}
 
-            Case VariantType.VT_UNKNOWN
+            Case PropVariantType.VT_UNKNOWN
                 reader.ReadUInt32()
                 pv.Data = Nothing
 
-            Case VariantType.VT_DECIMAL
+            Case PropVariantType.VT_DECIMAL
                 pv.Data = reader.ReadDecimal()
 
-            Case VariantType.VT_I1
+            Case PropVariantType.VT_I1
                 pv.Data = reader.ReadSByte()
 
-            Case VariantType.VT_UI1
+            Case PropVariantType.VT_UI1
                 pv.Data = reader.ReadByte()
 
-            Case VariantType.VT_UI2
+            Case PropVariantType.VT_UI2
                 pv.Data = reader.ReadUInt16()
 
-            Case VariantType.VT_UI4
+            Case PropVariantType.VT_UI4
                 pv.Data = reader.ReadUInt32()
 
-            Case VariantType.VT_I8
+            Case PropVariantType.VT_I8
 
                 pv.Data = reader.ReadInt64()
 
-            Case VariantType.VT_UI8
+            Case PropVariantType.VT_UI8
                 pv.Data = reader.ReadUInt64()
 
-            Case VariantType.VT_INT
+            Case PropVariantType.VT_INT
                 pv.Data = reader.ReadInt32()
 
-            Case VariantType.VT_UINT
+            Case PropVariantType.VT_UINT
                 pv.Data = reader.ReadUInt32()
 
 
-            Case VariantType.VT_LPSTR
+            Case PropVariantType.VT_LPSTR
 
                 Dim length = ReadCount(reader, 1)
                 Dim bytes = reader.ReadBytes(length)
@@ -228,18 +228,18 @@ Public Class PropertySet
                 Dim pos = TypedPropertyValue.Get4ByteAlignedValue(length)
                 reader.Skip(pos - length)
 
-            Case VariantType.VT_LPWSTR
+            Case PropVariantType.VT_LPWSTR
 
                 ' The count is in characters, so 5 characters are read as 10 bytes.
                 Dim length = ReadCount(reader, 2)
                 pv.Data = reader.ReadUnicodeString(length * 2).TrimEnd(Convert.ToChar(0))
 
-            Case VariantType.VT_FILETIME
+            Case PropVariantType.VT_FILETIME
                 Dim ft = reader.ReadInt64()
                 pv.Data = DateConverter.FromFiletime(ft)
 
 
-            Case VariantType.VT_BLOB, VariantType.VT_BLOB_OBJECT
+            Case PropVariantType.VT_BLOB, PropVariantType.VT_BLOB_OBJECT
 
                 Dim length = ReadCount(reader, 1)
                 Dim data = reader.ReadBytes(length)
@@ -247,37 +247,37 @@ Public Class PropertySet
                 reader.Skip(pos - length)
                 pv.Data = data
 
-            Case VariantType.VT_STREAM
+            Case PropVariantType.VT_STREAM
                 pv.Data = ReadStream(reader)
 
-            Case VariantType.VT_STORAGE
+            Case PropVariantType.VT_STORAGE
                 pv.Data = ReadStream(reader)
 
-            Case VariantType.VT_STREAMED_OBJECT
+            Case PropVariantType.VT_STREAMED_OBJECT
                 pv.Data = ReadStream(reader)
 
-            Case VariantType.VT_STORED_OBJECT
+            Case PropVariantType.VT_STORED_OBJECT
                 pv.Data = ReadStream(reader)
 
-            Case VariantType.VT_CF
+            Case PropVariantType.VT_CF
                 pv.Data = ReadClipboardData(reader)
 
-            Case VariantType.VT_CLSID
+            Case PropVariantType.VT_CLSID
                 pv.Data = New Guid(reader.ReadBytes(16))
 
             ' Each item needs at least its 4-byte type, which ReadCount checks; a count of 0 gives
             ' an empty array because Dim x(-1) has no elements.
-            Case VariantType.VtVecHeadingPair
+            Case PropVariantType.VtVecHeadingPair
                 Dim vecLength = ReadCount(reader, 4)
                 Dim vecHeadingPairs(vecLength - 1) As Object
                 For i = 0 To vecLength - 1
-                    Dim itemType As VariantType = CType(reader.ReadInt32(), VariantType)
+                    Dim itemType As PropVariantType = CType(reader.ReadInt32(), PropVariantType)
                     ' Item types other than VT_I4 and VT_LPSTR leave their slot as Nothing.
                     Select Case itemType
-                        Case VariantType.VT_I4
+                        Case PropVariantType.VT_I4
                             Dim vecValue As Integer = reader.ReadInt32()
                             vecHeadingPairs(i) = vecValue
-                        Case VariantType.VT_LPSTR
+                        Case PropVariantType.VT_LPSTR
                             Dim cElements As Integer = ReadCount(reader, 1)
                             Dim rgb As String = reader.ReadAnsiString(cElements, CodePage)
                             vecHeadingPairs(i) = rgb
@@ -285,7 +285,7 @@ Public Class PropertySet
                 Next
                 pv.Data = vecHeadingPairs
 
-            Case VariantType.VtVecUnalignedLpstr
+            Case PropVariantType.VtVecUnalignedLpstr
                 ' No alignment skip is made between items; each string is trimmed of trailing
                 ' nulls.
                 Dim vecLength = ReadCount(reader, 4)
@@ -388,34 +388,34 @@ Public Class PropertySet
     ''' Reads a variant from a stream. The current position in the stream is assumed to be after the variant type flag
     ''' which has been read already.
     ''' </summary>
-    Private Function ReadVariant(ByVal reader As BinaryReader, ty As VariantType) As Object
+    Private Function ReadVariant(ByVal reader As BinaryReader, ty As PropVariantType) As Object
         ' Only the types below are decoded; any other returns Nothing without consuming its bytes.
         Select Case ty
-            Case VariantType.VT_EMPTY
+            Case PropVariantType.VT_EMPTY
                 Return Nothing
-            Case VariantType.VT_NULL
+            Case PropVariantType.VT_NULL
                 Return Nothing
-            Case VariantType.VT_I2
+            Case PropVariantType.VT_I2
                 Return reader.ReadInt16()
-            Case VariantType.VT_I4
+            Case PropVariantType.VT_I4
                 Return reader.ReadInt32()
-            Case VariantType.VT_R4
+            Case PropVariantType.VT_R4
                 Return reader.ReadSingle()
-            Case VariantType.VT_R8
+            Case PropVariantType.VT_R8
                 Return reader.ReadDouble()
-            Case VariantType.VT_BOOL
+            Case PropVariantType.VT_BOOL
                 Dim value = reader.ReadInt16()
                 reader.ReadInt16()
                 Return value = -1
-            Case VariantType.VT_UI4
+            Case PropVariantType.VT_UI4
                 Return reader.ReadUInt32()
-            Case VariantType.VT_I8
+            Case PropVariantType.VT_I8
                 Return reader.ReadInt64()
-            Case VariantType.VT_UI8
+            Case PropVariantType.VT_UI8
                 Return reader.ReadUInt64()
-            Case VariantType.VT_INT
+            Case PropVariantType.VT_INT
                 Return reader.ReadInt32()
-            Case VariantType.VT_LPWSTR
+            Case PropVariantType.VT_LPWSTR
                 ' ReadCount checks 2 bytes per character before the conversion, so 5 characters
                 ' become 10 bytes.
                 Dim length = ReadCount(reader, 2) * 2 'Character count to byte count.

@@ -5,7 +5,7 @@ Namespace OLE
 ''' Structure of a Variant
 ''' </summary>
 Public Structure PropertyValue
-    Public Type As VariantType
+    Public Type As Serialization.PropertyStore.PropVariantType
     Public Data As Object
 
     ''' <summary>

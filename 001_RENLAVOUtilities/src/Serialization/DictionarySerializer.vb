@@ -164,7 +164,7 @@ Public Class DictionarySerializer
         ' BitConverter uses machine byte order, which matches BinaryWriter's little-endian order
         ' on little-endian machines. For example, bytes 02 00 00 00 read as 2, the string-key
         ' code. Values outside the enumeration are returned as they are.
-        Return CType(BitConverter.ToInt32(buffer, 0), DictionaryType)
+        Return CType(System.BitConverter.ToInt32(buffer, 0), DictionaryType)
     End Function
 
 

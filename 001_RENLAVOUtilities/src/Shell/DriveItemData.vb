@@ -26,7 +26,7 @@ Public Class DriveItemData : Implements IBinaryTryReadable, IIDDrive
 	''' <summary>
 	''' [Drive_item_data].Flags
 	''' </summary>
-	Public ReadOnly Property Flags As Byte
+	Public ReadOnly Property Flags As Byte Implements IIDDrive.Flags
 		Get
 			Return Me._flags
 		End Get
@@ -45,7 +45,7 @@ Public Class DriveItemData : Implements IBinaryTryReadable, IIDDrive
 	''' e.g. C:\
 	''' </para>
 	''' </summary>
-	Public ReadOnly Property DriveName As String
+	Public ReadOnly Property DriveName As String Implements IIDDrive.DriveName
 		Get
 			Return Me._driveName
 		End Get
@@ -58,7 +58,7 @@ Public Class DriveItemData : Implements IBinaryTryReadable, IIDDrive
 	''' <summary>
 	''' [Drive_item_data].Unknown2
 	''' </summary>
-	Public ReadOnly Property Size As UInt64
+	Public ReadOnly Property Size As UInt64 Implements IIDDrive.Size
 		Get
 			Return Me._size
 		End Get
@@ -71,7 +71,7 @@ Public Class DriveItemData : Implements IBinaryTryReadable, IIDDrive
 	''' <summary>
 	''' [Drive_item_data].Unknown3
 	''' </summary>
-	Public ReadOnly Property FreeSpace As UInt64
+	Public ReadOnly Property FreeSpace As UInt64 Implements IIDDrive.FreeSpace
 		Get
 			Return Me._freeSpace
 		End Get
@@ -84,7 +84,7 @@ Public Class DriveItemData : Implements IBinaryTryReadable, IIDDrive
 	''' <para>Contains a 32-bit signature: 0x2f = root folder, 0xc3 network locations, 0xc5 = Floppy drive, 0xc7 = CDROM drive, 0xc8 = remote drive</para>
 	''' <para>See also: <seealso cref="DriveItemData.DriveItemSignature"/></para>
 	''' </summary>
-	Public ReadOnly Property Signature As UInt16
+	Public ReadOnly Property Signature As UInt16 Implements IIDDrive.Signature
 		Get
 			Return Me._signature
 		End Get

@@ -4,6 +4,10 @@ Namespace Shell
     Partial Public Class HiddenItem0E
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         Private _data As Byte()
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
         Public ReadOnly Property Data() As Byte()

@@ -2,6 +2,10 @@ Namespace Shell
     Partial Public Class HiddenItem13
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         Private _data As Byte()
         ''' <summary>
         ''' No NullValueHandling.Ignore here, so a Nothing Data is written as null by default.

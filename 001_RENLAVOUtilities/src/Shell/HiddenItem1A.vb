@@ -6,6 +6,10 @@ Namespace Shell
     Partial Public Class HiddenItem1A
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         Private _documentType As String
 
         Private _data As Byte()

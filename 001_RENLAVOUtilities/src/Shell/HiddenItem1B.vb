@@ -6,6 +6,10 @@ Namespace Shell
     Partial Public Class HiddenItem1B
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         Private _applicationName As String
 
         Private _data As Byte()

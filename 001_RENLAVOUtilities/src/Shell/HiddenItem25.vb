@@ -6,6 +6,10 @@ Namespace Shell
     Partial Public Class HiddenItem25
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         Private _fileAttributes As FileAttributes
 
         Private _createdTime As DateTime

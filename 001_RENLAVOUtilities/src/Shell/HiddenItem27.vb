@@ -7,6 +7,10 @@ Namespace Shell
     Public Class HiddenItem27
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         Public Property PropertyStore As SerializedPropertyStorage
 
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>

@@ -6,6 +6,10 @@ Namespace Shell
     Public Class HiddenItem2B
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         Public ReadOnly Property Data As Byte()
 
         ''' <summary>

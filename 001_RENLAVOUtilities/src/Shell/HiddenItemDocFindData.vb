@@ -8,6 +8,10 @@ Namespace Shell
     Public Class HiddenItemDocFindData
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         Public ReadOnly Property Folder As UInt16
         Public ReadOnly Property Flags As UInt16
         Public ReadOnly Property Row As UInt32

@@ -7,6 +7,10 @@ Namespace Shell
     Public Class HiddenItemEmpty
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
         Public Property DateCreated As Date?
 

@@ -7,6 +7,10 @@ Namespace Shell
     Public Class HiddenItemFileAttributes
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         ''' <summary>
         ''' Gets the attributes.
         ''' </summary>

@@ -6,6 +6,10 @@ Namespace Shell
     Public Class HiddenItemFolderEx
         Inherits HiddenItem
 
+        Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+            MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+        End Sub
+
         Public Property DateCreated As Date
 
         Public Property DateAccessed As Date

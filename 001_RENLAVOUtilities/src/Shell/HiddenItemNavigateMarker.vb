@@ -3,6 +3,10 @@ Imports Newtonsoft.Json
 Namespace Shell
 Public Class HiddenItemNavigateMarker : Inherits HiddenItem
 
+  Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+    MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+  End Sub
+
   Private _data As Byte()
   <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
   Public ReadOnly Property Data As Byte()

@@ -5,6 +5,10 @@ Imports Newtonsoft.Json
 Namespace Shell
 Public Class HiddenItemParentFolder : Inherits HiddenItem
 
+  Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+    MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+  End Sub
+
   Private _sourceId As UInt32
   Public ReadOnly Property SourceId As UInteger
     Get

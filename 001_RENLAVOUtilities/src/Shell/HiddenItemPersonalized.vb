@@ -5,6 +5,10 @@ Imports Newtonsoft.Json
 Namespace Shell
 Public Class HiddenItemPersonalized : Inherits HiddenItem
 
+  Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+    MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+  End Sub
+
   Private _userName As String
 
   Public ReadOnly Property UserName As String

@@ -5,6 +5,10 @@ Imports Newtonsoft.Json
 Namespace Shell
 Public Class HiddenItemRecycleBinData : Inherits HiddenItem
 
+  Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+    MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+  End Sub
+
   Private _recycleDataEntry As RecycleDataEntry
 
   Public ReadOnly Property RecycleDataEntry As RecycleDataEntry

@@ -5,6 +5,10 @@ Imports Newtonsoft.Json
 Namespace Shell
 Public Class HiddenItemRecycleBinOriginal : Inherits HiddenItem
 
+  Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+    MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+  End Sub
+
   Private _data As Byte()
   Private _dateCreated As DateTime
   Private _dateAccessed As DateTime

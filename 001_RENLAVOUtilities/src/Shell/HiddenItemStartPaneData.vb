@@ -5,6 +5,10 @@ Imports Newtonsoft.Json
 Namespace Shell
 Public Class HiddenItemStartPaneData : Inherits HiddenItem
 
+  Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+    MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+  End Sub
+
   Private _targetPath As String
   Public ReadOnly Property TargetPath As String
     Get

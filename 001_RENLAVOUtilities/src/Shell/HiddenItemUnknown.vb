@@ -4,6 +4,10 @@ Imports Newtonsoft.Json
 Namespace Shell
 Public Class HiddenItemUnknown : Inherits HiddenItem
 
+  Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+    MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+  End Sub
+
   Private _data As Byte()
 
   Public ReadOnly Property Data As Byte()

@@ -7,6 +7,10 @@ Public Class HiddenItemUrlFragment
 
     Inherits HiddenItem
 
+    Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+        MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+    End Sub
+
     ''' <summary>
     ''' Gets the Unicode string of the URL fragment.
     ''' </summary>

@@ -3,6 +3,10 @@ Public Class HiddenItemUrlQuery
 
     Inherits HiddenItem
 
+    Public Sub New(hiddenItemId As HiddenItemId, encoding As Text.Encoding)
+        MyBase.New(hiddenItemId, hiddenItemId?.Id.ToString(), encoding)
+    End Sub
+
     ''' <summary>
     ''' Gets the binary data of the URL query item.
     ''' </summary>

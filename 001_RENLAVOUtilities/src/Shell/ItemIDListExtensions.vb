@@ -29,7 +29,7 @@ Public Module ItemIDListExtensions
 
             Dim length = itemId.Length
 
-            pidlStream.Write(BitConverter.GetBytes(length), 0, 2)
+            pidlStream.Write(System.BitConverter.GetBytes(length), 0, 2)
             pidlStream.Write(itemId.Data, 0, itemId.Data.Length)
 
         Next

@@ -21,6 +21,9 @@ Partial Friend Class MyApplication
 
     Private Sub Application_Startup(sender As Object, e As ApplicationServices.StartupEventArgs) Handles Me.Startup
 
+        ' The log file lies in the program's folder beside its configuration.
+        Log.Logger = New LoggerConfiguration().WriteTo.File(IO.Path.Combine(IO.Path.GetDirectoryName(New RENLAVO.Utilities.Configuration.XmlConfig().FilePath), "DataDumpDevices.log")).CreateLogger()
+
         ' This runs before the main form is created, so every form opens with the skin.
         SetSkin()
         WriteHeader()

@@ -17,7 +17,7 @@ Namespace My
 
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
         Private Shared Sub AutoSaveSettings(sender As Global.System.Object, e As Global.System.EventArgs)
-            If MyAccessors.Application.SaveMySettingsOnExit Then
+            If My.Application.SaveMySettingsOnExit Then
                 SettingsModule.AppSettings.Save()
             End If
         End Sub
@@ -27,7 +27,7 @@ Namespace My
             If Not addedHandler Then
                 SyncLock addedHandlerLockObject
                     If Not addedHandler Then
-                        AddHandler MyAccessors.Application.Shutdown, AddressOf AutoSaveSettings
+                        AddHandler My.Application.Shutdown, AddressOf AutoSaveSettings
                         addedHandler = True
                     End If
                 End SyncLock

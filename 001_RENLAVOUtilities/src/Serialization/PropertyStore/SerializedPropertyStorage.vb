@@ -17,8 +17,8 @@ Namespace Serialization.PropertyStore
         Private _version As UInteger
         Private _terminatorFound As Boolean
 
-        Public Sub New(ByVal br As BinaryReader, ByVal codePage As Integer)
-            Me._maxStringLength = codePage
+        Public Sub New(ByVal br As BinaryReader, ByVal encoding As Text.Encoding)
+            Me._maxStringLength = encoding.CodePage
             Me._properties = New List(Of SerializedPropertyValue)
 
             With Me

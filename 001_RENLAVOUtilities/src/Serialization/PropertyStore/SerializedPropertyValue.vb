@@ -134,7 +134,7 @@ Namespace Serialization.PropertyStore
                         bytes = br.ReadBytes(bytesToRead)
                         ' The name is UTF-16 with its NUL padding trimmed. "Ab" plus a terminating
                         ' NUL takes 6 bytes.
-                        Me._name = Encoding.Unicode.GetString(bytes).Trim(Convert.ToChar(0))
+                        Me._name = Encoding.Unicode.GetString(bytes).Trim(System.Convert.ToChar(0))
 
                         Me._typedProperty = New TypedPropertyValue(Me._maxStringLength)
                         value = Me._typedProperty.TryRead(br)

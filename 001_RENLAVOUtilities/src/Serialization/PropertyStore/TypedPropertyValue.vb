@@ -236,7 +236,7 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 
 		' The length is a byte count; only those bytes are decoded, and NULs are trimmed from both
 		' ends.
-		Return System.Text.Encoding.Unicode.GetString(data, 0, length).Trim(Convert.ToChar(0))
+		Return System.Text.Encoding.Unicode.GetString(data, 0, length).Trim(System.Convert.ToChar(0))
 	End Function
 	''' <summary>
 	''' Reads a clipboard format header.
@@ -282,7 +282,7 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 
 		Dim data As Byte() = reader.ReadBytes(alignedLength)
 
-		Return Me._encoding.GetString(data, 0, length).Trim(Convert.ToChar(0))
+		Return Me._encoding.GetString(data, 0, length).Trim(System.Convert.ToChar(0))
 	End Function
 	''' <summary>
 	''' Reads a Lpwstr.
@@ -302,7 +302,7 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 
 		Dim data As Byte() = reader.ReadBytes(alignedByteCount)
 
-		Return System.Text.Encoding.Unicode.GetString(data, 0, byteCount).Trim(Convert.ToChar(0))
+		Return System.Text.Encoding.Unicode.GetString(data, 0, byteCount).Trim(System.Convert.ToChar(0))
 	End Function
 	''' <summary>
 	''' Reads a <see cref="VtStream"/>.

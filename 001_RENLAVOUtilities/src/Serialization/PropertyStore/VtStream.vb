@@ -59,7 +59,7 @@ Public Class VtStream : Implements IBinaryTryReadable
 
 			Dim dataBytes As Byte() = reader.ReadBytes(dataSizeBytes)
 			' The name is decoded as UTF-16, with NULs trimmed from both ends.
-			Me._name = System.Text.Encoding.Unicode.GetString(dataBytes).Trim(Convert.ToChar(0))
+			Me._name = System.Text.Encoding.Unicode.GetString(dataBytes).Trim(System.Convert.ToChar(0))
 
 			Dim streamSizeBytes As Integer = TypedPropertyValue.Get4ByteAlignedValue(reader.ReadInt32)
 			' If the stream bytes are not available, Data and DataStream stay Nothing and TryRead

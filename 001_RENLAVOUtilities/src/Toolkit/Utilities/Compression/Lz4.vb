@@ -5,11 +5,11 @@ Namespace Global.Toolkit.Utilities.Compression
       ''' <summary>
       ''' Offset correction table for short matches
       ''' </summary>
-      Private Shared ReadOnly MEMHASH_VALUE32_shift() As Integer
+      Private Shared ReadOnly MEMHASH_VALUE32_shift() As Integer = {0, 3, 2, 3, 0, 0, 0, 0}
       ''' <summary>
       ''' Offset correction table for short matches in 64-bit decoding
       ''' </summary>
-      Private Shared ReadOnly mem_hash64_shift() As Integer
+      Private Shared ReadOnly mem_hash64_shift() As Integer = {0, 0, 0, -1, 0, 1, 2, 3}
 #End Region
 
 #Region "Methods"

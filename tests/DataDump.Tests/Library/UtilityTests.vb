@@ -1,0 +1,59 @@
+''' <summary>
+''' Encoders, environment and helpers of the library that the program relies on.
+''' </summary>
+Public Class UtilityTests
+    <Fact>
+    Public Sub Ascii85_EncodesGroupsAndWrapsLines()
+        Dim codec As New Utils.Encoders.Ascii85() With {.EnforceMarks = False}
+        Assert.Equal("9jqo^", codec.Encode(Encoding.ASCII.GetBytes("Man ")))
+        Assert.Equal("z", codec.Encode(New Byte(3) {}))
+
+        ' 200 bytes give 250 characters, written in lines of 75.
+        Dim lines = codec.Encode(Encoding.ASCII.GetBytes(String.Concat(Enumerable.Repeat("The quick brown fox. ", 10)).Substring(0, 200))).Split(ControlChars.Lf)
+        Assert.Equal({75, 75, 75, 25}, lines.Select(Function(l) l.Length))
+    End Sub
+
+    <Fact>
+    Public Sub Ciphers_MatchKnownVectorAndRoundTrip()
+        Using rc4 As New Utils.Cryptography.RC4Managed(Encoding.ASCII.GetBytes("Key"))
+            Assert.Equal("BBF316E8D940AF0AD3", Utils.BitConverter.ToString(rc4.Encrypt(Encoding.ASCII.GetBytes("Plaintext"))))
+        End Using
+        Dim plain = Encoding.ASCII.GetBytes("sector 0 of the image")
+        Using aes As New Utils.Cryptography.AesManaged(New Byte(31) {}, New Byte(15) {})
+            Dim cipher = aes.Encrypt(plain)
+            Assert.Equal(32, cipher.Length)
+            Assert.Equal(plain, aes.Decrypt(cipher))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EnvironmentHelper_JoinsOperatingSystemInfo()
+        Dim fields = Utils.EnvironmentHelper.GetOperatingSystemInfo().Split(";"c)
+        Assert.Equal(5, fields.Length)
+        Assert.Equal(Encoding.Default.CodePage.ToString(), fields(4))
+    End Sub
+
+    <Fact>
+    Public Sub BitConverter_WritesHashBytesAsHex()
+        Assert.Equal("1FA00B", Utils.BitConverter.ToString(New Byte() {&H1F, &HA0, &HB}))
+        Assert.Equal(String.Empty, Utils.BitConverter.ToString(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub Calculation_ConvertsBetweenAddressAndLba()
+        Assert.Equal(1L, Utils.SourceUtils.Calculation.LbaFromAddress(1000))
+        Assert.Equal(1536L, Utils.SourceUtils.Calculation.AddressFromLba(3))
+    End Sub
+
+    Private NotInheritable Class Settings
+        Inherits Utils.Patterns.SingletonBase(Of Settings)
+        Private Sub New()
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub SingletonBase_CreatesOneInstanceThroughPrivateConstructor()
+        Assert.NotNull(Settings.Instance)
+        Assert.Same(Settings.Instance, Settings.Instance)
+    End Sub
+End Class
