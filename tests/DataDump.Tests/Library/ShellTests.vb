@@ -53,7 +53,7 @@ Public Class ShellTests
 
         Dim list As New ItemIDList(CUShort(data.Length))
         list.ReadFrom(Reader(data))
-        Assert.Equal({ItemIDType.RootRegItem, ItemIDType.ComputerMisc, ItemIDType.FsDirectory, ItemIDType.FsFile}, list.Items.Select(Function(i) i.Type))
+        Assert.Equal({ItemIDType.RootRegItem, ItemIDType.ComputerMisc, ItemIDType.FsDirectory, ItemIDType.FsFile}, list.Items.Select(Function(i) i.Type).ToArray())
         Assert.Equal(data, ToPIDLBytes(list))
 
         Dim details As New ItemIDListReader()
@@ -141,13 +141,13 @@ Public Class ShellTests
                                  Value(14, Bytes(CUShort(PropVariantType.VT_FILETIME), CUShort(0), fileTime.Ticks - New DateTime(1601, 1, 1).Ticks))),
                          Storage(FormatId.UserDefinedProperties, named))
 
-        Dim store As New SerializedPropertyStore(Encoding.UTF8)
+        Dim props As New SerializedPropertyStore(Encoding.UTF8)
         Dim br = Reader(data)
-        Assert.True(store.TryRead(br))
+        Assert.True(props.TryRead(br))
         Assert.Equal(data.Length, br.BaseStream.Position)
 
-        Assert.Equal(2, store.PropertyStorage.Count)
-        Dim files = store.PropertyStorage(0)
+        Assert.Equal(2, props.PropertyStorage.Count)
+        Dim files = props.PropertyStorage(0)
         Assert.Equal("Storage", files.DisplayName)
         Assert.Equal({10UI, 12UI, 14UI}, files.Properties.Select(Function(p) p.Id))
         Assert.Equal("System.ItemNameDisplay", files.Properties(0).DisplayName)
@@ -156,7 +156,7 @@ Public Class ShellTests
         Assert.Equal(1234UL, files.Properties(1).TypedProperty.Value)
         Assert.Equal(fileTime, files.Properties(2).TypedProperty.Value)
 
-        Dim user = store.PropertyStorage(1).Properties.Single()
+        Dim user = props.PropertyStorage(1).Properties.Single()
         Assert.Equal(PropertyKeyType.StringName, user.KeyType)
         Assert.Equal("Owner", user.Name)
         Assert.Equal("me", user.TypedProperty.Value)
@@ -170,10 +170,10 @@ Public Class ShellTests
                                  Value(14, Bytes(CUShort(PropVariantType.VT_UI4), CUShort(0), 6UI))),
                          Storage(FormatId.SummaryInformation, Value(2, Bytes(CUShort(PropVariantType.VT_LPWSTR), CUShort(0), 2, "T"))))
 
-        Dim store As New SerializedPropertyStore(Encoding.UTF8)
-        Assert.True(store.TryRead(Reader(data)))
-        Assert.Equal({13UI}, store.PropertyStorage(0).Properties.Select(Function(p) p.Id))
-        Assert.Equal("T", store.PropertyStorage(1).Properties.Single().TypedProperty.Value)
+        Dim props As New SerializedPropertyStore(Encoding.UTF8)
+        Assert.True(props.TryRead(Reader(data)))
+        Assert.Equal({13UI}, props.PropertyStorage(0).Properties.Select(Function(p) p.Id))
+        Assert.Equal("T", props.PropertyStorage(1).Properties.Single().TypedProperty.Value)
     End Sub
 
     <Fact>

@@ -16,7 +16,7 @@ Namespace Global.DD.Sources.Streams
     Friend NotInheritable Class Ex01Stream
         Inherits ChunkedStream
 
-        Private Const RecordSize As Integer = 64
+        Private Const DescriptorSize As Integer = 64
 
         ''' <summary>Section types, held in the Tag of their descriptor.</summary>
         Friend Enum LinkTag As Integer
@@ -82,7 +82,7 @@ Namespace Global.DD.Sources.Streams
                     ' The chain runs from the last descriptor of the file back to the first, so it
                     ' is stacked to be read forward.
                     Dim records As New Stack(Of Long)
-                    Dim position As Long = reader.BaseStream.Length - RecordSize
+                    Dim position As Long = reader.BaseStream.Length - DescriptorSize
                     Do
                         records.Push(position)
                         reader.BaseStream.Position = position + 8
