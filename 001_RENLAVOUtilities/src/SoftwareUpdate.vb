@@ -7,6 +7,11 @@ Imports System.Reflection
 ''' assembly.
 ''' </summary>
 Public Class SoftwareUpdate
+    ''' <summary>
+    ''' The release server's address of a release file, {0} standing for the product.
+    ''' </summary>
+    Public Const DefaultReleaseServer As String = "https://releases.example/releases/{0}.txt"
+    Private ReadOnly _releaseServer As String
     Private ReadOnly _currentVersion As Version
     Private _availableVersion As Version
     Private ReadOnly _productToUpdate As String = String.Empty
@@ -15,7 +20,8 @@ Public Class SoftwareUpdate
     Private _sha As String = String.Empty
     Private _releaseDate As DateTime
 
-    Public Sub New(callingAssembly As Assembly)
+    Public Sub New(callingAssembly As Assembly, Optional releaseServer As String = DefaultReleaseServer)
+        _releaseServer = releaseServer
         _currentVersion = callingAssembly.GetName().Version
         ' The assembly file name without its extension selects which release file is fetched.
         _productToUpdate = Path.GetFileNameWithoutExtension(callingAssembly.Location)
@@ -87,7 +93,7 @@ Public Class SoftwareUpdate
     ''' </summary>
     Private Function VerifyAvailabilityStep() As Boolean
         Try
-            Dim urlReleases As String = String.Format("https://releases.example/releases/{0}.txt", _productToUpdate)
+            Dim urlReleases As String = String.Format(_releaseServer, _productToUpdate)
 
             Dim client As New WebClient()
             _httpResponseText = client.DownloadString(urlReleases)

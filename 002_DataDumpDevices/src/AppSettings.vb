@@ -65,6 +65,13 @@ Friend NotInheritable Class AppSettings
     End Sub
 
     ''' <summary>
+    ''' The release server's address of a release file ({0} is the product), read at each check.
+    ''' </summary>
+    Public Function GetReleaseServer() As String
+        Return _config.GetString("ReleaseServer", RENLAVO.Utilities.SoftwareUpdate.DefaultReleaseServer)
+    End Function
+
+    ''' <summary>
     ''' The constructor is private, so instances are created only inside this class.
     ''' </summary>
     Private Sub New()

@@ -373,7 +373,7 @@ Friend NotInheritable Class FileHashJob
 
         Dim directory As String = Path.GetDirectoryName(_Destination)
 
-        Return Path.Combine(directory, Path.GetFileName(_Destination) & "")
+        Return Path.Combine(directory, Path.GetFileName(_Destination) & ".txt")
 
     End Function
 

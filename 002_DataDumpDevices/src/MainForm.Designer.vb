@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class MainForm
         '
         _statusBar.BarName = "Status bar"
         _statusBar.DockStyle = BarDockStyle.Bottom
-        _statusBar.AddItem(_statusItem)
+        _statusBar.AddItems(New BarItem() {_statusItem})
         _statusBar.Text = "Status bar"
         '
         ' _barDockTop
@@ -309,24 +309,24 @@ Partial Friend NotInheritable Class MainForm
         '
         ' _viewSettings
         '
-        _viewSettings.Location = New Point(12, 12)
+        _viewSettings.Location = New Point(12, 20)
         _viewSettings.Name = "_viewSettings"
         _viewSettings.Size = New Size(960, 20)
         _viewSettings.Text = "Source"
         '
         ' _pathEdit
         '
-        _pathEdit.Location = New Point(116, 36)
+        _pathEdit.Location = New Point(112, 44)
         _pathEdit.Name = "_pathEdit"
         _pathEdit.Properties.ReadOnly = True
-        _pathEdit.Size = New Size(856, 20)
+        _pathEdit.Size = New Size(860, 20)
         '
         ' _nameEdit
         '
-        _nameEdit.Location = New Point(116, 60)
+        _nameEdit.Location = New Point(112, 68)
         _nameEdit.Name = "_nameEdit"
         _nameEdit.Properties.ReadOnly = True
-        _nameEdit.Size = New Size(856, 20)
+        _nameEdit.Size = New Size(860, 20)
         '
         ' _optionsSettings
         '
@@ -337,135 +337,222 @@ Partial Friend NotInheritable Class MainForm
         '
         ' _widthSpin
         '
-        _widthSpin.Location = New Point(116, 124)
+        _widthSpin.Location = New Point(112, 136)
         _widthSpin.Name = "_widthSpin"
-        _widthSpin.Size = New Size(150, 20)
+        _widthSpin.Size = New Size(156, 20)
         '
         ' _qualityTrack
         '
-        _qualityTrack.Location = New Point(272, 116)
+        _qualityTrack.Location = New Point(272, 124)
         _qualityTrack.Name = "_qualityTrack"
         _qualityTrack.Size = New Size(700, 45)
         '
         ' _heightSpin
         '
-        _heightSpin.Location = New Point(116, 173)
+        _heightSpin.Location = New Point(112, 185)
         _heightSpin.Name = "_heightSpin"
-        _heightSpin.Size = New Size(150, 20)
+        _heightSpin.Size = New Size(156, 20)
         '
         ' _sizeTrack
         '
-        _sizeTrack.Location = New Point(272, 165)
+        _sizeTrack.Location = New Point(272, 173)
         _sizeTrack.Name = "_sizeTrack"
         _sizeTrack.Size = New Size(700, 45)
         '
         ' _countSpin
         '
-        _countSpin.Location = New Point(116, 222)
+        _countSpin.Location = New Point(112, 230)
         _countSpin.Name = "_countSpin"
-        _countSpin.Size = New Size(150, 20)
+        _countSpin.Size = New Size(156, 20)
         '
         ' _labelEdit
         '
-        _labelEdit.Location = New Point(376, 222)
+        _labelEdit.Location = New Point(392, 230)
         _labelEdit.Name = "_labelEdit"
         _labelEdit.Properties.ReadOnly = True
-        _labelEdit.Size = New Size(200, 20)
+        _labelEdit.Size = New Size(580, 20)
         '
         ' _formatCombo
         '
-        _formatCombo.Location = New Point(116, 246)
+        _formatCombo.Location = New Point(112, 253)
         _formatCombo.Name = "_formatCombo"
         _formatCombo.Properties.Items.AddRange(New ImageComboBoxItem() {New ImageComboBoxItem("None", HashAlgorithmKind.None), New ImageComboBoxItem("MD5", HashAlgorithmKind.MD5), New ImageComboBoxItem("SHA1", HashAlgorithmKind.SHA1), New ImageComboBoxItem("SHA256", HashAlgorithmKind.SHA256), New ImageComboBoxItem("SHA512", HashAlgorithmKind.SHA512)})
-        _formatCombo.Size = New Size(150, 20)
+        _formatCombo.Size = New Size(156, 21)
         '
         ' _profileSettings
         '
-        _profileSettings.Location = New Point(12, 274)
+        _profileSettings.Location = New Point(12, 278)
         _profileSettings.Name = "_profileSettings"
-        _profileSettings.Size = New Size(960, 300)
+        _profileSettings.Size = New Size(960, 296)
         '
         ' _progressBar
         '
-        _progressBar.Location = New Point(116, 582)
+        _progressBar.Location = New Point(112, 579)
         _progressBar.Name = "_progressBar"
-        _progressBar.Size = New Size(600, 20)
+        _progressBar.Size = New Size(600, 18)
         '
         ' _pathEdit2
         '
-        _pathEdit2.Location = New Point(822, 582)
+        _pathEdit2.Location = New Point(816, 578)
         _pathEdit2.Name = "_pathEdit2"
         _pathEdit2.Properties.ReadOnly = True
-        _pathEdit2.Size = New Size(150, 20)
+        _pathEdit2.Size = New Size(156, 20)
         '
         ' _progressPanel
         '
         _progressPanel.Caption = "Loading the source"
-        _progressPanel.Location = New Point(12, 606)
+        _progressPanel.Location = New Point(12, 602)
         _progressPanel.Name = "_progressPanel"
         _progressPanel.Size = New Size(960, 40)
         '
-        ' Layout items: each holds the control named after it, with the label it shows
+        ' _topSpacer
         '
         _topSpacer.Location = New Point(0, 0)
         _topSpacer.Name = "_topSpacer"
-        _topSpacer.Size = New Size(964, 0)
+        _topSpacer.Size = New Size(964, 8)
+        '
+        ' _viewSettingsItem
+        '
         _viewSettingsItem.Control = _viewSettings
+        _viewSettingsItem.Location = New Point(0, 8)
         _viewSettingsItem.Name = "_viewSettingsItem"
+        _viewSettingsItem.Size = New Size(964, 24)
         _viewSettingsItem.TextVisible = False
+        '
+        ' _pathItem
+        '
         _pathItem.Control = _pathEdit
+        _pathItem.Location = New Point(0, 32)
         _pathItem.Name = "_pathItem"
+        _pathItem.Size = New Size(964, 24)
         _pathItem.Text = "Source:"
+        '
+        ' _nameItem
+        '
         _nameItem.Control = _nameEdit
+        _nameItem.Location = New Point(0, 56)
         _nameItem.Name = "_nameItem"
+        _nameItem.Size = New Size(964, 24)
         _nameItem.Text = "Output file:"
+        '
+        ' _optionsItem
+        '
         _optionsItem.Control = _optionsSettings
+        _optionsItem.Location = New Point(0, 80)
         _optionsItem.Name = "_optionsItem"
+        _optionsItem.Size = New Size(964, 24)
         _optionsItem.TextVisible = False
+        '
+        ' _optionsSpacer
+        '
         _optionsSpacer.Location = New Point(0, 104)
         _optionsSpacer.Name = "_optionsSpacer"
         _optionsSpacer.Size = New Size(964, 8)
+        '
+        ' _widthItem
+        '
         _widthItem.Control = _widthSpin
+        _widthItem.Location = New Point(0, 112)
         _widthItem.Name = "_widthItem"
+        _widthItem.Size = New Size(260, 49)
         _widthItem.Text = "Start (LBA):"
+        '
+        ' _qualityItem
+        '
         _qualityItem.Control = _qualityTrack
+        _qualityItem.Location = New Point(260, 112)
         _qualityItem.Name = "_qualityItem"
+        _qualityItem.Size = New Size(704, 49)
         _qualityItem.TextVisible = False
+        '
+        ' _heightItem
+        '
         _heightItem.Control = _heightSpin
+        _heightItem.Location = New Point(0, 161)
         _heightItem.Name = "_heightItem"
+        _heightItem.Size = New Size(260, 49)
         _heightItem.Text = "End (LBA):"
+        '
+        ' _sizeItem
+        '
         _sizeItem.Control = _sizeTrack
+        _sizeItem.Location = New Point(260, 161)
         _sizeItem.Name = "_sizeItem"
+        _sizeItem.Size = New Size(704, 49)
         _sizeItem.TextVisible = False
-        _sizeSpacer.Location = New Point(0, 202)
+        '
+        ' _sizeSpacer
+        '
+        _sizeSpacer.Location = New Point(0, 210)
         _sizeSpacer.Name = "_sizeSpacer"
         _sizeSpacer.Size = New Size(964, 8)
+        '
+        ' _countItem
+        '
         _countItem.Control = _countSpin
+        _countItem.Location = New Point(0, 218)
         _countItem.Name = "_countItem"
+        _countItem.Size = New Size(260, 24)
         _countItem.Text = "Length (LBA):"
-        _countSpacer.Location = New Point(258, 210)
+        '
+        ' _countSpacer
+        '
+        _countSpacer.Location = New Point(260, 218)
         _countSpacer.Name = "_countSpacer"
-        _countSpacer.Size = New Size(14, 24)
+        _countSpacer.Size = New Size(20, 24)
+        '
+        ' _labelItem
+        '
         _labelItem.Control = _labelEdit
+        _labelItem.Location = New Point(280, 218)
         _labelItem.Name = "_labelItem"
+        _labelItem.Size = New Size(684, 24)
         _labelItem.Text = "Length (bytes):"
+        '
+        ' _formatItem
+        '
         _formatItem.Control = _formatCombo
+        _formatItem.Location = New Point(0, 242)
         _formatItem.Name = "_formatItem"
+        _formatItem.Size = New Size(260, 24)
         _formatItem.Text = "Hash algorithm:"
-        _labelSpacer.Location = New Point(258, 234)
+        '
+        ' _labelSpacer
+        '
+        _labelSpacer.Location = New Point(260, 242)
         _labelSpacer.Name = "_labelSpacer"
-        _labelSpacer.Size = New Size(706, 24)
+        _labelSpacer.Size = New Size(704, 24)
+        '
+        ' _profileItem
+        '
         _profileItem.Control = _profileSettings
+        _profileItem.Location = New Point(0, 266)
         _profileItem.Name = "_profileItem"
+        _profileItem.Size = New Size(964, 300)
         _profileItem.TextVisible = False
+        '
+        ' _progressBarItem
+        '
         _progressBarItem.Control = _progressBar
+        _progressBarItem.Location = New Point(0, 566)
         _progressBarItem.Name = "_progressBarItem"
+        _progressBarItem.Size = New Size(704, 24)
         _progressBarItem.Text = "Progress:"
+        '
+        ' _pathEditItem
+        '
         _pathEditItem.Control = _pathEdit2
+        _pathEditItem.Location = New Point(704, 566)
         _pathEditItem.Name = "_pathEditItem"
+        _pathEditItem.Size = New Size(260, 24)
         _pathEditItem.Text = "Blocks done:"
+        '
+        ' _progressPanelItem
+        '
         _progressPanelItem.Control = _progressPanel
+        _progressPanelItem.Location = New Point(0, 590)
         _progressPanelItem.Name = "_progressPanelItem"
+        _progressPanelItem.Size = New Size(964, 44)
         _progressPanelItem.TextVisible = False
         _progressPanelItem.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Never
         '

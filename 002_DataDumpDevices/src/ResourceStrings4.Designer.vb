@@ -40,4 +40,12 @@ Friend Module ResourceStrings4
     Friend Sub SetCulture(ByVal culture As Global.System.Globalization.CultureInfo)
         resourceCulture = culture
     End Sub
+
+    Friend Function GetMessageAai() As String
+        Return GetResourceManager().GetString("", resourceCulture)
+    End Function
+
+    Friend Function GetMessageZb() As String
+        Return GetResourceManager().GetString("", resourceCulture)
+    End Function
 End Module

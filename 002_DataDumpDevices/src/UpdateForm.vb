@@ -190,7 +190,7 @@ Friend Class UpdateForm
             ' Both fields must exist before ReportProgress, since ProgressChanged appends to
             ' mAbout and the completion handlers read mUpdate.
             mAbout = New System.Text.StringBuilder
-            mUpdate = New SoftwareUpdate(System.Reflection.Assembly.GetExecutingAssembly())
+            mUpdate = New SoftwareUpdate(System.Reflection.Assembly.GetExecutingAssembly(), Patterns.SingletonBase(Of AppSettings).Instance.GetReleaseServer())
 
             bw.ReportProgress(0)
             result = mUpdate.IsUpdateAvailable()

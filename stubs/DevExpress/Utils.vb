@@ -73,9 +73,6 @@ Namespace DevExpress.Utils
         Private ReadOnly _names As New List(Of String)
         Private ReadOnly _images As New List(Of Object)
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(container As IContainer)
             container.Add(Me)
         End Sub
@@ -117,9 +114,6 @@ Namespace DevExpress.Utils.Taskbar
     ''' </summary>
     Public Class TaskbarAssistant
         Inherits Component
-
-        Public Sub New()
-        End Sub
 
         Public Sub New(container As IContainer)
             container.Add(Me)

@@ -135,10 +135,6 @@ Namespace DevExpress.XtraBars
 
         Private ReadOnly _entries As New BarLinks
 
-        Public Sub AddItem(item As BarItem)
-            AddItems(New BarItem() {item})
-        End Sub
-
         Public Sub AddItems(items As BarItem())
             _entries.AddRange(items)
             RefillLinks()
@@ -174,19 +170,12 @@ Namespace DevExpress.XtraBars
         Private ReadOnly _entries As New BarLinks
         Friend ReadOnly Strip As New ContextMenuStrip()
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(container As IContainer)
             container.Add(Me)
         End Sub
 
         Public Property Name As String
         Public Property Manager As BarManager
-
-        Public Sub AddItem(item As BarItem)
-            AddItems(New BarItem() {item})
-        End Sub
 
         Public Sub AddItems(items As BarItem())
             _entries.AddRange(items)
@@ -204,7 +193,8 @@ Namespace DevExpress.XtraBars
     End Class
 
     ''' <summary>A bar of entries. BarManager shows it as a menu strip (its MainMenu), a status
-    ''' strip (its StatusBar) or a tool strip, docked on the side its DockStyle names.</summary>
+    ''' strip (its StatusBar) or a tool strip, docked at the bottom when its DockStyle says so, else
+    ''' at the top.</summary>
     Public Class Bar
         Private ReadOnly _entries As New BarLinks
         Private _strip As ToolStrip
@@ -239,18 +229,21 @@ Namespace DevExpress.XtraBars
         Inherits Control
 
         Public Property Manager As BarManager
+
+        ''' <summary>Fits its height to the bars in it.</summary>
+        Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+            MyBase.OnLayout(e)
+            Height = Controls.Cast(Of Control)().Sum(Function(c) c.Height)
+        End Sub
     End Class
 
     ''' <summary>
     ''' Owns a form's bars and items. When its initialization ends it puts each bar in the dock
-    ''' control of the bar's side (or on the form), first bar outermost.
+    ''' control of the bar's edge (or on the form), first bar outermost.
     ''' </summary>
     Public Class BarManager
         Inherits Component
         Implements ISupportInitialize
-
-        Public Sub New()
-        End Sub
 
         Public Sub New(container As IContainer)
             container.Add(Me)
@@ -292,16 +285,9 @@ Namespace DevExpress.XtraBars
             Else
                 strip = New ToolStrip()
             End If
-            Select Case bar.DockStyle
-                Case BarDockStyle.Bottom
-                    strip.Dock = DockStyle.Bottom
-                Case BarDockStyle.Left
-                    strip.Dock = DockStyle.Left
-                Case BarDockStyle.Right
-                    strip.Dock = DockStyle.Right
-                Case Else
-                    strip.Dock = DockStyle.Top
-            End Select
+            strip.Dock = If(bar.DockStyle = BarDockStyle.Bottom, DockStyle.Bottom, DockStyle.Top)
+            ' A bar keeps its height when it holds no text, as the status bar may.
+            strip.MinimumSize = New Size(0, 22)
             bar.Attach(strip)
 
             Dim host As Control = DockControls.FirstOrDefault(Function(d) d.Dock = strip.Dock)
@@ -310,14 +296,6 @@ Namespace DevExpress.XtraBars
             host.Controls.Add(strip)
             ' Docking lays out the last child first, so the newest strip goes innermost.
             host.Controls.SetChildIndex(strip, 0)
-            If TypeOf host Is BarDockControl Then
-                Dim children As IEnumerable(Of Control) = host.Controls.Cast(Of Control)()
-                If strip.Dock = DockStyle.Top OrElse strip.Dock = DockStyle.Bottom Then
-                    host.Height = children.Sum(Function(c) c.Height)
-                Else
-                    host.Width = children.Sum(Function(c) c.Width)
-                End If
-            End If
         End Sub
     End Class
 

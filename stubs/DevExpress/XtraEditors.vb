@@ -192,8 +192,6 @@ Namespace DevExpress.XtraEditors
         End Sub
 
         Public ReadOnly Property Properties As RepositoryItemSpinEdit
-        Public Property StyleController As IStyleController
-        Public Property MenuManager As Object
 
         Public Shadows Property Value As Decimal
             Get
@@ -213,8 +211,6 @@ Namespace DevExpress.XtraEditors
         End Sub
 
         Public ReadOnly Property Properties As RepositoryItemTrackBar
-        Public Property StyleController As IStyleController
-        Public Property MenuManager As Object
     End Class
 
     ''' <summary>Drop-down list of ImageComboBoxItem; EditValue is the chosen item's Value.</summary>
@@ -227,8 +223,6 @@ Namespace DevExpress.XtraEditors
         End Sub
 
         Public ReadOnly Property Properties As RepositoryItemImageComboBox
-        Public Property StyleController As IStyleController
-        Public Property MenuManager As Object
 
         Public ReadOnly Property EditValue As Object
             Get
@@ -240,9 +234,6 @@ Namespace DevExpress.XtraEditors
 
     Public Class ProgressBarControl
         Inherits ProgressBar
-
-        Public Property StyleController As IStyleController
-        Public Property MenuManager As Object
 
         ''' <summary>The bar's value, clamped to its range.</summary>
         Public Property Position As Integer
@@ -319,6 +310,7 @@ Namespace DevExpress.XtraEditors.Repository
 
         Private ReadOnly _owner As TextBox
         Private _borderStyle As BorderStyles
+        Private _useReadOnlyAppearance As Boolean = True
 
         Friend Sub New(owner As TextBox)
             _owner = owner
@@ -327,8 +319,16 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public ReadOnly Property Appearance As AppearanceObject
 
-        ''' <summary>Kept only.</summary>
-        Public Property UseReadOnlyAppearance As Boolean = True
+        ''' <summary>False keeps a read-only editor on the window colour.</summary>
+        Public Property UseReadOnlyAppearance As Boolean
+            Get
+                Return _useReadOnlyAppearance
+            End Get
+            Set(value As Boolean)
+                _useReadOnlyAppearance = value
+                If Not value Then _owner.BackColor = SystemColors.Window
+            End Set
+        End Property
 
         Public Property [ReadOnly] As Boolean
             Get
@@ -425,9 +425,6 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
     Public Class DXErrorProvider
         Inherits ErrorProvider
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(container As IContainer)
             MyBase.New(container)
         End Sub
@@ -441,12 +438,11 @@ End Namespace
 
 Namespace DevExpress.XtraWaitForm
 
-    ''' <summary>Shows the caption and description of a running job; the wait animation is not rebuilt.</summary>
+    ''' <summary>Shows the caption of a running job; the wait animation is not rebuilt.</summary>
     Public Class ProgressPanel
         Inherits Control
 
         Private _caption As String = String.Empty
-        Private _description As String = String.Empty
 
         Public Sub New()
             SetStyle(ControlStyles.ResizeRedraw Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.SupportsTransparentBackColor, True)
@@ -462,21 +458,10 @@ Namespace DevExpress.XtraWaitForm
             End Set
         End Property
 
-        Public Property Description As String
-            Get
-                Return _description
-            End Get
-            Set(value As String)
-                _description = value
-                Invalidate()
-            End Set
-        End Property
-
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
             Using bold As New Font(Font, FontStyle.Bold)
                 TextRenderer.DrawText(e.Graphics, _caption, bold, New Point(4, 4), ForeColor)
-                TextRenderer.DrawText(e.Graphics, _description, Font, New Point(4, 8 + bold.Height), ForeColor)
             End Using
         End Sub
     End Class

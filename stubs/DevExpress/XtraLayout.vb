@@ -1,6 +1,7 @@
-' Stand-in for DevExpress WinForms (not available here): the layout control. It puts each item's
-' control in the item's designed place, with the item's text to its left, and shares any width or
-' height the control gains among the items that may grow. Customization and skins are not rebuilt.
+' Stand-in for DevExpress WinForms (not available here): the layout control. It puts the control of
+' each item of its root group in the item's designed place, with the item's text to its left, and
+' shares any width or height it gains among the items that may grow. Nested groups, customization
+' and skins are not rebuilt.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.XtraLayout.Utils
@@ -136,8 +137,6 @@ Namespace DevExpress.XtraLayout
         Implements ISupportInitialize, XtraEditors.IStyleController
 
         Private ReadOnly _texts As New List(Of KeyValuePair(Of String, Rectangle))
-        Private ReadOnly _frames As New List(Of Rectangle)
-        Private _root As LayoutControlGroup
         Private _arranging As Boolean
 
         Public Sub New()
@@ -148,14 +147,6 @@ Namespace DevExpress.XtraLayout
         Public Property AllowCustomization As Boolean = True
 
         Public Property Root As LayoutControlGroup
-            Get
-                Return _root
-            End Get
-            Set(value As LayoutControlGroup)
-                _root = value
-                PerformLayout()
-            End Set
-        End Property
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
@@ -170,14 +161,15 @@ Namespace DevExpress.XtraLayout
         End Sub
 
         Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+            ' Moving the controls lays this control out again; that pass is skipped.
+            If _arranging Then Return
             MyBase.OnLayout(e)
-            If _root Is Nothing OrElse _arranging Then Return
+            If Root Is Nothing Then Return
             _arranging = True
             SuspendLayout()
             Try
                 _texts.Clear()
-                _frames.Clear()
-                Arrange(_root, ClientRectangle)
+                Arrange()
             Finally
                 ResumeLayout(False)
                 _arranging = False
@@ -187,58 +179,37 @@ Namespace DevExpress.XtraLayout
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
-            For Each frame As Rectangle In _frames
-                ControlPaint.DrawBorder(e.Graphics, frame, SystemColors.ControlDark, ButtonBorderStyle.Solid)
-            Next
             For Each text As KeyValuePair(Of String, Rectangle) In _texts
                 TextRenderer.DrawText(e.Graphics, text.Key, Font, text.Value, ForeColor,
                                       TextFormatFlags.Left Or TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
             Next
         End Sub
 
-        Private Sub Arrange(group As LayoutControlGroup, bounds As Rectangle)
-            Dim pad As Utils.Padding = group.Padding
-            Dim header As Integer = 0
-            If group.GroupBordersVisible AndAlso group IsNot _root Then
-                _frames.Add(bounds)
-                header = If(group.TextVisible, Font.Height + 4, 0)
-                If header > 0 Then _texts.Add(New KeyValuePair(Of String, Rectangle)(group.Text, New Rectangle(bounds.X + 6, bounds.Y + 2, bounds.Width - 12, header)))
-            End If
-            Dim content As New Rectangle(bounds.X + pad.Left, bounds.Y + pad.Top + header,
-                                         bounds.Width - pad.Left - pad.Right, bounds.Height - pad.Top - pad.Bottom - header)
-            ' Texts of a group share one width, the widest of those with no TextSize of their own.
-            Dim groupTextWidth As Integer = group.Items.OfType(Of LayoutControlItem)().Where(Function(i) HasText(i) AndAlso i.TextSize.Width = 0).
-                Select(Function(i) TextRenderer.MeasureText(i.Text, Font).Width).DefaultIfEmpty().Max()
-            For Each item As LayoutControlItem In group.Items.OfType(Of LayoutControlItem)()
-                If item.Size.IsEmpty AndAlso item.Control IsNot Nothing Then
-                    Dim textPart As Integer = If(HasText(item), TextWidth(item, groupTextWidth) + 5, 0)
-                    Dim placed As Rectangle = item.Control.Bounds
-                    item.Location = New Point(placed.X - content.X - 2 - textPart, placed.Y - content.Y - 2)
-                    item.Size = New Size(placed.Width + 4 + textPart, placed.Height + 4)
-                End If
-            Next
-            Dim design As Size = group.Size
+        ''' <summary>Places the root group's items in the client area less the group's padding.</summary>
+        Private Sub Arrange()
+            Dim pad As Utils.Padding = Root.Padding
+            Dim items As List(Of BaseLayoutItem) = Root.Items
+            ' The designed size: the root's Size, else that of its items.
+            Dim design As Size = Root.Size
             If design.IsEmpty Then
-                design = New Size(group.Items.Select(Function(i) i.Location.X + i.Size.Width).DefaultIfEmpty().Max() + pad.Left + pad.Right,
-                                  group.Items.Select(Function(i) i.Location.Y + i.Size.Height).DefaultIfEmpty().Max() + pad.Top + pad.Bottom + header)
+                design = New Size(items.Select(Function(i) i.Location.X + i.Size.Width).DefaultIfEmpty().Max() + pad.Left + pad.Right,
+                                  items.Select(Function(i) i.Location.Y + i.Size.Height).DefaultIfEmpty().Max() + pad.Top + pad.Bottom)
             End If
-            Dim dx As Integer = content.Width - (design.Width - pad.Left - pad.Right)
-            Dim dy As Integer = content.Height - (design.Height - pad.Top - pad.Bottom - header)
+            Dim dx As Integer = ClientSize.Width - design.Width
+            Dim dy As Integer = ClientSize.Height - design.Height
+            ' Texts share one width, the widest of those with no TextSize of their own.
+            Dim textWidth As Integer = items.OfType(Of LayoutControlItem)().Where(Function(i) HasText(i) AndAlso i.TextSize.Width = 0).
+                Select(Function(i) TextRenderer.MeasureText(i.Text, Font).Width).DefaultIfEmpty().Max()
 
-            For Each item As BaseLayoutItem In group.Items
-                Dim x As Point = Stretch(item, group.Items, dx, True)
-                Dim y As Point = Stretch(item, group.Items, dy, False)
-                Dim cell As New Rectangle(content.X + x.X, content.Y + y.X, x.Y, y.Y)
-                If TypeOf item Is LayoutControlGroup Then
-                    Arrange(DirectCast(item, LayoutControlGroup), cell)
-                ElseIf TypeOf item Is LayoutControlItem Then
-                    Place(DirectCast(item, LayoutControlItem), cell, groupTextWidth)
-                End If
+            For Each item As LayoutControlItem In items.OfType(Of LayoutControlItem)()
+                Dim x As Point = Stretch(item, items, dx, True)
+                Dim y As Point = Stretch(item, items, dy, False)
+                Place(item, New Rectangle(pad.Left + x.X, pad.Top + y.X, x.Y, y.Y), textWidth)
             Next
         End Sub
 
         ''' <summary>
-        ''' The item's new start and length (as X and Y) along one axis when its group gains extra
+        ''' The item's new start and length (as X and Y) along one axis when the layout gains extra
         ''' pixels: a line across the item's middle meets a row of items, and the extra is shared
         ''' among those of them that grow, in proportion to their designed length.
         ''' </summary>
@@ -266,12 +237,12 @@ Namespace DevExpress.XtraLayout
 
         ''' <summary>The control fills the cell less 2 pixels a side and the text; a control of
         ''' fixed height is centred in it.</summary>
-        Private Sub Place(item As LayoutControlItem, cell As Rectangle, groupTextWidth As Integer)
+        Private Sub Place(item As LayoutControlItem, cell As Rectangle, textWidth As Integer)
             Dim control As Control = item.Control
             If control Is Nothing Then Return
             Dim inner As Rectangle = Rectangle.Inflate(cell, -2, -2)
             If HasText(item) Then
-                Dim width As Integer = TextWidth(item, groupTextWidth)
+                Dim width As Integer = If(item.TextSize.Width > 0, item.TextSize.Width, textWidth)
                 If item.IsShown Then
                     _texts.Add(New KeyValuePair(Of String, Rectangle)(item.Text, New Rectangle(inner.X, inner.Y, width, inner.Height)))
                 End If
@@ -288,9 +259,6 @@ Namespace DevExpress.XtraLayout
             Return item.TextVisible AndAlso Not String.IsNullOrEmpty(item.Text)
         End Function
 
-        Private Shared Function TextWidth(item As LayoutControlItem, groupTextWidth As Integer) As Integer
-            Return If(item.TextSize.Width > 0, item.TextSize.Width, groupTextWidth)
-        End Function
     End Class
 
 End Namespace

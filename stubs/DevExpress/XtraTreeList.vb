@@ -286,7 +286,7 @@ Namespace DevExpress.XtraTreeList.Nodes
             Nodes = New TreeListNodes(tree)
         End Sub
 
-        Public ReadOnly Property Nodes As TreeListNodes
+        Friend ReadOnly Property Nodes As TreeListNodes
         Public Property StateImageIndex As Integer = -1
         Friend ReadOnly Property Record As Object
         Friend ReadOnly Property Level As Integer

@@ -428,14 +428,6 @@ Namespace Be.Windows.Forms
             Invalidate()
         End Sub
 
-        Protected Overrides Function IsInputKey(keyData As Keys) As Boolean
-            Select Case keyData And Keys.KeyCode
-                Case Keys.Up, Keys.Down, Keys.PageUp, Keys.PageDown
-                    Return True
-            End Select
-            Return MyBase.IsInputKey(keyData)
-        End Function
-
         Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
             MyBase.OnKeyDown(e)
             Select Case e.KeyData
@@ -443,14 +435,6 @@ Namespace Be.Windows.Forms
                     Copy()
                 Case Keys.Control Or Keys.A
                     SelectAll()
-                Case Keys.Up
-                    ScrollTo(_scroll.Value - 1)
-                Case Keys.Down
-                    ScrollTo(_scroll.Value + 1)
-                Case Keys.PageUp
-                    ScrollTo(_scroll.Value - VisibleLines())
-                Case Keys.PageDown
-                    ScrollTo(_scroll.Value + VisibleLines())
             End Select
         End Sub
 

@@ -15,14 +15,14 @@ Partial Friend Class MyApplication
     Private Sub Application_Shutdown(sender As Object, e As EventArgs) Handles Me.Shutdown
 
         ' Serilog should close and flush the logger.
-        Log.CloseAndFlush()
+        Serilog.Log.CloseAndFlush()
 
     End Sub
 
     Private Sub Application_Startup(sender As Object, e As ApplicationServices.StartupEventArgs) Handles Me.Startup
 
         ' The log file lies in the program's folder beside its configuration.
-        Log.Logger = New LoggerConfiguration().WriteTo.File(IO.Path.Combine(IO.Path.GetDirectoryName(New RENLAVO.Utilities.Configuration.XmlConfig().FilePath), "DataDumpDevices.log")).CreateLogger()
+        Serilog.Log.Logger = New LoggerConfiguration().WriteTo.File(IO.Path.Combine(IO.Path.GetDirectoryName(New RENLAVO.Utilities.Configuration.XmlConfig().FilePath), "DataDumpDevices.log")).CreateLogger()
 
         ' This runs before the main form is created, so every form opens with the skin.
         SetSkin()
@@ -39,7 +39,7 @@ Partial Friend Class MyApplication
         Dim continueRunning As Boolean = False
 
         Using f As New ErrorDialog
-            f.InitializeForm(contextMessage)
+            f.SetReportText(contextMessage)
             ' Only an Abort result ends the application; any other result keeps it running.
             If f.ShowDialog() = DialogResult.Abort Then
                 continueRunning = True
@@ -71,7 +71,7 @@ Partial Friend Class MyApplication
     Private Sub WriteHeader()
         ' Here we write a header for the startup of the new software version.
 
-        Log.Information(My.Resources.StartupMessage, VersionText.GetProductVersionText(), Environment.MachineName, Environment.UserName)
+        Serilog.Log.Information(My.Resources.StartupMessage, VersionText.GetProductVersionText(), Environment.MachineName, Environment.UserName)
 
     End Sub
 

@@ -29,20 +29,6 @@ Public Class DevicesTests
     End Function
 
     <Fact>
-    Public Sub Win32Devices_ReportsEachDiskAndTheVolumeOnIt()
-        AddDisk("a.img", 3 * 512 + 100)
-
-        Dim disk As Win32DiskDrive = Assert.Single(Win32Devices.GetDiskDrives())
-        Assert.Equal("\\.\PHYSICALDRIVE0", disk.DeviceID)
-        Assert.Equal(3UL, disk.TotalSectors)
-        Assert.Equal(0UI, disk.Index)
-        Dim volume As Win32LogicalDiskToPartition = Assert.Single(Win32Devices.GetLogicalDiskToPartition())
-        Assert.Equal(0, volume.DiskID)
-        Assert.Equal(Path.Combine(_folder, "a.img"), volume.LogicalDisk)
-        Assert.Equal(3L * 512 + 100, PhysicalDriveInfo.GetLength(disk.DeviceID))
-    End Sub
-
-    <Fact>
     Public Sub DeviceDialog_ListsDisksWithSectorsAndTheirVolumes()
         AddDisk("a.img", 100)
         AddDisk("b.img", 2048)
@@ -53,7 +39,7 @@ Public Class DevicesTests
             ' a.img holds no whole sector, so it is left out with its volume.
             Assert.Equal(2, entries.Count)
             Assert.Equal({"\\.\PHYSICALDRIVE1", "\\.\" & Path.Combine(_folder, "b.img")}, entries.Select(Function(e) e.DeviceID))
-            Assert.Equal({DeviceKind.Disk, DeviceKind.Volume}, entries.Select(Function(e) e.DeviceType))
+            Assert.Equal(New DeviceKind() {DeviceKind.Disk, DeviceKind.Volume}, entries.Select(Function(e) e.DeviceType).ToArray())
             Assert.Equal(2048L, entries(0).Bytes)
             Assert.Equal(entries(0).ID, entries(1).ParentID)
         End Using

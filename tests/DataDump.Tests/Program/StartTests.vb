@@ -1,0 +1,199 @@
+Imports System.Reflection
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+Imports System.Windows.Forms
+Imports DataDump.Devices
+Imports DevExpress.LookAndFeel
+Imports DevExpress.XtraBars
+Imports DevExpress.XtraEditors.Controls
+Imports RENLAVO.Utilities.Configuration
+Imports RENLAVO.Utilities.Patterns
+
+''' <summary>
+''' The start: the program run as the README starts it, its main window in the no-source state,
+''' the menu items reaching their handlers, the hex view's context menu, and the settings kept
+''' from one run to the next.
+''' </summary>
+Public Class StartTests
+
+#Region "Helpers"
+    ''' <summary>Runs body on a thread of its own with the main window shown (Shown has run).</summary>
+    Private Shared Sub WithForm(body As Action(Of MainForm))
+        Dim failure As Exception = Nothing
+        Dim ui As New Thread(Sub()
+                                 Try
+                                     Using form As New MainForm()
+                                         form.Show()
+                                         PumpUntil(Function() form.Text = VersionText.GetTitle())
+                                         body(form)
+                                     End Using
+                                 Catch ex As Exception
+                                     failure = ex
+                                 End Try
+                             End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        ui.Join()
+        If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    Private Shared Sub PumpUntil(done As Func(Of Boolean), Optional milliseconds As Integer = 20000)
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Do Until done()
+            Assert.True(watch.ElapsedMilliseconds < milliseconds, "timed out")
+            Application.DoEvents()
+            Thread.Sleep(5)
+        Loop
+    End Sub
+
+    ''' <summary>Clicks the menu entry that shows item; a disabled entry does nothing.</summary>
+    Private Shared Sub Click(item As BarItem)
+        Dim links = GetType(BarItem).GetProperty("Links", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(item)
+        DirectCast(links, List(Of ToolStripItem)).First().PerformClick()
+    End Sub
+
+    ''' <summary>Clicks item and returns the title of the window its handler opens, closing it again.</summary>
+    Private Shared Function Opens(form As MainForm, item As BarItem) As String
+        Dim opened As String = Nothing
+        Dim timer As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim other As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f IsNot form AndAlso f.Visible)
+                                   If other IsNot Nothing Then
+                                       timer.Stop()
+                                       opened = other.GetType().Name & ": " & other.Text
+                                       other.Close()
+                                   End If
+                               End Sub
+        timer.Start()
+        Click(item)
+        PumpUntil(Function() opened IsNot Nothing)
+        Return opened
+    End Function
+#End Region
+
+    <Fact>
+    Public Sub StartCommandOpensTheProgramAndLogsItsStart()
+        Dim exe As String = GetType(MainForm).Assembly.Location
+        Dim folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), New XmlConfig().CompanyFolder,
+                                            Path.GetFileNameWithoutExtension(exe) & "-" & GetType(MainForm).Assembly.GetName().Version.Major)
+        Dim log As String = Path.Combine(folder, "DataDumpDevices.log")
+        Dim before As Long = If(IO.File.Exists(log), New FileInfo(log).Length, 0L)
+
+        Dim start As New ProcessStartInfo("mono", """" & exe & """") With {.UseShellExecute = False, .WorkingDirectory = Path.GetDirectoryName(exe)}
+        Using program As Process = Process.Start(start)
+            Try
+                Dim watch As Stopwatch = Stopwatch.StartNew()
+                Do Until IO.File.Exists(log) AndAlso New FileInfo(log).Length > before OrElse program.HasExited OrElse watch.Elapsed.TotalSeconds > 60
+                    Thread.Sleep(100)
+                Loop
+                ' The startup message is logged, and the program keeps running with its window open.
+                Thread.Sleep(1500)
+                Assert.False(program.HasExited)
+            Finally
+                If Not program.HasExited Then program.Kill()
+            End Try
+        End Using
+
+        Using reader As New StreamReader(New FileStream(log, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            reader.BaseStream.Position = before
+            Dim entry As String = reader.ReadToEnd()
+            Assert.Contains("[INF]", entry)
+            Assert.Contains(Environment.MachineName, entry)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MainWindowOpensWithNoSource()
+        WithForm(Sub(form)
+                     Assert.StartsWith(Application.ProductName & " v", form.Text)
+                     ' Only the two open items lead anywhere while no source is loaded.
+                     Assert.True(form.GetFourthButton().Enabled)
+                     Assert.True(form.GetFifthButton().Enabled)
+                     Assert.False(form.GetFirstButton().Enabled)
+                     Assert.False(form.GetValidateItem().Enabled)
+                     Assert.False(form.GetFirstItem().Enabled)
+                     Assert.Equal(String.Empty, form.GetTopEditor().Text)
+                     ' The hash chooser offers every algorithm and starts at the saved one.
+                     Dim kinds = form.GetImageChooser().Properties.Items.Cast(Of ImageComboBoxItem)().Select(Function(i) i.Value)
+                     Assert.Equal(New Object() {HashAlgorithmKind.None, HashAlgorithmKind.MD5, HashAlgorithmKind.SHA1, HashAlgorithmKind.SHA256, HashAlgorithmKind.SHA512}, kinds)
+                     Assert.Equal(SingletonBase(Of AppSettings).Instance.GetMode(), form.GetImageChooser().SelectedIndex)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MenuItemsReachTheirHandlers()
+        WithForm(Sub(form)
+                     Assert.StartsWith("DeviceDialog", Opens(form, form.GetFifthButton()))
+                     Assert.StartsWith("AboutDialog", Opens(form, form._aboutItem2))
+                     Assert.StartsWith("UpdateForm", Opens(form, form._donateItem))
+                     Assert.EndsWith(": Open", Opens(form, form.GetFourthButton()))
+                     ' The output file is chosen once a source is loaded.
+                     form.GetFirstButton().Enabled = True
+                     Assert.EndsWith(": Save As", Opens(form, form.GetFirstButton()))
+
+                     Click(form.GetSecondButton())
+                     PumpUntil(Function() Not form.Visible)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuCopiesTheShownBytes()
+        WithForm(Sub(form)
+                     form.GetFilterSettings().ByteProvider = New Be.Windows.Forms.DynamicByteProvider(New Byte() {&H4D, &H5A, 0})
+                     Click(form._contextDeleteItem)
+                     Click(form._contextCopyItem)
+                     Assert.Equal("4D 5A 00", Clipboard.GetText())
+                     Click(form._contextOpenItem)
+                     Assert.Equal("MZ.", Clipboard.GetText())
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StartTrackBarShowsTheSectorAtTheStart()
+        Dim image As String = Path.Combine(Path.GetTempPath(), "dd-start-" & Guid.NewGuid().ToString("N") & ".raw")
+        ' Each of the 16 sectors is filled with its own number.
+        IO.File.WriteAllBytes(image, Enumerable.Range(0, 16 * 512).Select(Function(i) CByte(i \ 512)).ToArray())
+        Try
+            WithForm(Sub(form)
+                         form.GetType().GetMethod("OpenImageFile", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {image})
+                         PumpUntil(Function() form.GetFirstButton().Enabled)
+                         form.GetFirstTrackBar().Value = 5000000
+                         Dim shown = form.GetFilterSettings().ByteProvider
+                         Assert.Equal(8D, form.GetFirstSpin().Value)
+                         Assert.Equal(512L, shown.Length)
+                         Assert.Equal(8, shown.ReadByte(0))
+                         Assert.Equal(8, shown.ReadByte(511))
+                     End Sub)
+        Finally
+            IO.File.Delete(image)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SettingsComeBackInTheNextRun()
+        Dim settings As AppSettings = SingletonBase(Of AppSettings).Instance
+        Dim saved = {settings.GetFolderPath(), settings.GetLimit(), settings.GetMode(), settings.GetDefaultName()}
+        Try
+            settings.SetFolderPath(Path.GetTempPath())
+            settings.SetLimit(3)
+            settings.SetMode(CInt(HashAlgorithmKind.SHA512))
+            ' The palette is saved as the main window closes.
+            UserLookAndFeel.Default.SetSkinStyle("DevExpress Style", "Dark Side")
+            WithForm(Sub(form) form.Close())
+
+            Dim nextRun As AppSettings = DirectCast(Activator.CreateInstance(GetType(AppSettings), True), AppSettings)
+            Assert.Equal(Path.GetTempPath(), nextRun.GetFolderPath())
+            Assert.Equal(3, nextRun.GetLimit())
+            Assert.Equal(CInt(HashAlgorithmKind.SHA512), nextRun.GetMode())
+            Assert.Equal("Dark Side", nextRun.GetDefaultName())
+            WithForm(Sub(form) Assert.Equal(HashAlgorithmKind.SHA512, form.GetImageChooser().EditValue))
+        Finally
+            settings.SetFolderPath(CStr(saved(0)))
+            settings.SetLimit(CInt(saved(1)))
+            settings.SetMode(CInt(saved(2)))
+            settings.SetDefaultName(CStr(saved(3)))
+            UserLookAndFeel.Default.SetSkinStyle("DevExpress Style", CStr(saved(3)))
+        End Try
+    End Sub
+
+End Class
