@@ -53,7 +53,7 @@ Namespace Global.DD.Sources.Devices
             If count = 0 Then Return 0
             ' E.g. position 5000 and count 100 read the block at 4096 and hand on its bytes from 904.
             Dim start As Long = _position - _position Mod BlockSize
-            Dim skip As Integer = 0
+            Dim skip As Integer = CInt(_position - start)
             Dim size As Integer = CInt(Math.Min(((skip + count + BlockSize - 1) \ BlockSize) * BlockSize, _length - start))
             Dim block(size - 1) As Byte
             _stream.Position = start
