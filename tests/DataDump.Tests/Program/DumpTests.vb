@@ -108,8 +108,6 @@ Public Class DumpTests
         Dim failure As Exception = Nothing
         Dim ui As New Thread(Sub()
                                  Try
-                                     _reports = New PumpContext()
-                                     SynchronizationContext.SetSynchronizationContext(_reports)
                                      Using form As New MainForm()
                                          Console.WriteLine("show " & Now.ToString("ss.fff"))
                                          form.Show()
@@ -117,6 +115,9 @@ Public Class DumpTests
                                          ' Shown puts the window in its no-source state first.
                                          PumpUntil(Function() Not form.GetValidateItem().Enabled)
                                          Console.WriteLine("configured " & Now.ToString("ss.fff"))
+                                         ' Set after the window, which puts its own in place.
+                                         _reports = New PumpContext()
+                                         SynchronizationContext.SetSynchronizationContext(_reports)
                                          [Call](form, "OpenImageFile", imagePath)
                                          PumpUntil(Function() form.GetFirstButton().Enabled)
                                          Console.WriteLine("loaded " & Now.ToString("ss.fff"))

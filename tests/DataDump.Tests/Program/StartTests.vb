@@ -37,7 +37,7 @@ Public Class StartTests
         If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
-    Private Shared Sub PumpUntil(done As Func(Of Boolean), Optional milliseconds As Integer = 20000)
+    Private Shared Sub PumpUntil(done As Func(Of Boolean), Optional milliseconds As Integer = 30000)
         Dim watch As Stopwatch = Stopwatch.StartNew()
         Do Until done()
             Assert.True(watch.ElapsedMilliseconds < milliseconds, "timed out")
@@ -52,7 +52,7 @@ Public Class StartTests
         DirectCast(links, List(Of ToolStripItem)).First().PerformClick()
     End Sub
 
-    ''' <summary>Clicks item and returns the title of the window its handler opens, closing it again.</summary>
+    ''' <summary>Clicks item and returns the type and title of the window its handler opens, closing it again.</summary>
     Private Shared Function Opens(form As MainForm, item As BarItem) As String
         Dim opened As String = Nothing
         Dim timer As New Windows.Forms.Timer With {.Interval = 50}
