@@ -55,8 +55,12 @@ Public Class DumpTests
         DirectCast(Member(name), MethodInfo).Invoke(form, args)
     End Sub
 
-    ''' <summary>Clicks the menu entry that shows item; a disabled entry does nothing.</summary>
+    ''' <summary>
+    ''' Clicks the menu entry that shows item; a disabled entry does nothing. What the click starts
+    ''' reports back to this thread (a question box puts the window's own context in place).
+    ''' </summary>
     Private Shared Sub Click(item As BarItem)
+        SynchronizationContext.SetSynchronizationContext(_reports)
         Dim links = GetType(BarItem).GetProperty("Links", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(item)
         DirectCast(links, List(Of ToolStripItem)).First().PerformClick()
     End Sub
@@ -109,20 +113,14 @@ Public Class DumpTests
         Dim ui As New Thread(Sub()
                                  Try
                                      Using form As New MainForm()
-                                         Console.WriteLine("show " & Now.ToString("ss.fff"))
                                          form.Show()
-                                         Console.WriteLine("shown " & Now.ToString("ss.fff"))
                                          ' Shown puts the window in its no-source state first.
                                          PumpUntil(Function() Not form.GetValidateItem().Enabled)
-                                         Console.WriteLine("configured " & Now.ToString("ss.fff"))
-                                         ' Set after the window, which puts its own in place.
                                          _reports = New PumpContext()
                                          SynchronizationContext.SetSynchronizationContext(_reports)
                                          [Call](form, "OpenImageFile", imagePath)
                                          PumpUntil(Function() form.GetFirstButton().Enabled)
-                                         Console.WriteLine("loaded " & Now.ToString("ss.fff"))
                                          body(form)
-                                         Console.WriteLine("body " & Now.ToString("ss.fff"))
                                      End Using
                                  Catch ex As Exception
                                      failure = ex
@@ -217,6 +215,7 @@ Public Class DumpTests
 
         WithForm(source, Sub(form)
                              ' Paused at once: the job holds until the start item resumes it.
+                             form.GetImageChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA512)
                              Dim output As String = Path.Combine(_folder, "paused.bin")
                              [Call](form, "SetFilePath", output)
                              Click(form.GetValidateItem())

@@ -17,37 +17,49 @@ Public Class UpdateFormTests
         Using server As New ReleaseServerRun()
             Call New XmlConfig().SetValue("ReleaseServer", server.Address)
             server.Announce(product, newer)
-            Using form = ShowChecked()
-                Assert.True(form.DownloadButton.Visible)
-                Assert.Contains(String.Format(LocalizedResources.GetMessageText01(), newer), form.ReportMemo.Text)
-            End Using
+            Dim shown = Check()
+            Assert.Contains(String.Format(LocalizedResources.GetMessageText01(), newer), shown.Text)
+            Assert.True(shown.Download)
 
             server.Announce(product, current)
-            Using form = ShowChecked()
-                Assert.False(form.DownloadButton.Visible)
-                Assert.Contains(String.Format(LocalizedResources.GetMessageText08(), product), form.ReportMemo.Text)
-            End Using
+            shown = Check()
+            Assert.Contains(String.Format(LocalizedResources.GetMessageText08(), product), shown.Text)
+            Assert.False(shown.Download)
         End Using
 
-        Using form = ShowChecked()
-            Assert.False(form.DownloadButton.Visible)
-            Assert.Contains(LocalizedResources.GetMessageText11(), form.ReportMemo.Text)
-        End Using
+        Dim failed = Check()
+        Assert.Contains(LocalizedResources.GetMessageText11(), failed.Text)
+        Assert.False(failed.Download)
     End Sub
 
     ''' <summary>
-    ''' Shows the form and runs its messages until the check's answer follows the progress line.
+    ''' Shows the form on a window thread of its own, runs its messages until the check's answer
+    ''' follows the progress line, and gives whether the download button shows and the text.
     ''' </summary>
-    Private Shared Function ShowChecked() As UpdateForm
-        Dim form As New UpdateForm()
-        form.Show()
-        Dim deadline = Date.Now.AddSeconds(30)
-        Do
-            Windows.Forms.Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop Until Date.Now > deadline OrElse
-            (form.ReportMemo.Text <> "" AndAlso Not form.ReportMemo.Text.TrimEnd().EndsWith(LocalizedResources.GetMessageText05()))
-        Return form
+    Private Shared Function Check() As (Download As Boolean, Text As String)
+        Dim result As (Download As Boolean, Text As String)
+        Dim failure As Exception = Nothing
+        Dim ui As New Threading.Thread(Sub()
+                                           Try
+                                               Using form As New UpdateForm()
+                                                   form.Show()
+                                                   Dim deadline = Date.Now.AddSeconds(30)
+                                                   Do
+                                                       Windows.Forms.Application.DoEvents()
+                                                       Threading.Thread.Sleep(20)
+                                                   Loop Until Date.Now > deadline OrElse (form.ReportMemo.Text <> "" AndAlso
+                                                       Not form.ReportMemo.Text.TrimEnd().EndsWith(LocalizedResources.GetMessageText05()))
+                                                   result = (form.DownloadButton.Visible, form.ReportMemo.Text)
+                                               End Using
+                                           Catch ex As Exception
+                                               failure = ex
+                                           End Try
+                                       End Sub)
+        ui.SetApartmentState(Threading.ApartmentState.STA)
+        ui.Start()
+        ui.Join()
+        If failure IsNot Nothing Then Throw failure
+        Return result
     End Function
 
 End Class
