@@ -67,7 +67,8 @@ Public Class DumpTests
 
     ''' <summary>
     ''' Takes the reports that the loader and the job post, for the thread that pumps them, as the
-    ''' window's message loop does.
+    ''' window's message loop does (Mono's own context hands them to the first thread that made a
+    ''' window, which is gone after the first test).
     ''' </summary>
     Private NotInheritable Class PumpContext
         Inherits SynchronizationContext
@@ -112,11 +113,11 @@ Public Class DumpTests
         Dim failure As Exception = Nothing
         Dim ui As New Thread(Sub()
                                  Try
+                                     _reports = New PumpContext()
                                      Using form As New MainForm()
                                          form.Show()
                                          ' Shown puts the window in its no-source state first.
                                          PumpUntil(Function() Not form.GetValidateItem().Enabled)
-                                         _reports = New PumpContext()
                                          SynchronizationContext.SetSynchronizationContext(_reports)
                                          [Call](form, "OpenImageFile", imagePath)
                                          PumpUntil(Function() form.GetFirstButton().Enabled)
@@ -185,7 +186,7 @@ Public Class DumpTests
         Dim source As String = Image("disk.raw", New Byte((1 << 20) - 1) {})
 
         WithForm(source, Sub(form)
-                             ' The output may not be the source: the error goes on the output field.
+                             ' The output may not be the source, in any letter case: the error goes on the output field.
                              [Call](form, "SetFilePath", source.ToUpperInvariant())
                              Assert.True(form.GetValidateItem().Enabled)
                              Click(form.GetValidateItem())
@@ -222,9 +223,11 @@ Public Class DumpTests
                              PumpUntil(Function() form.GetPlayItem().Enabled)
                              Click(form.GetPlayItem())
                              Dim watch As Stopwatch = Stopwatch.StartNew()
-                             PumpUntil(Function() watch.ElapsedMilliseconds > 300)
-                             Assert.True(Job(form).IsWorking())
-                             Assert.False(IO.File.Exists(output & ".txt"))
+                             PumpUntil(Function() watch.ElapsedMilliseconds > 200)
+                             Dim written As Long = New FileInfo(output).Length
+                             PumpUntil(Function() watch.ElapsedMilliseconds > 500)
+                             Assert.Equal(written, New FileInfo(output).Length)
+                             Assert.True(written < 16L << 20 AndAlso Job(form).IsWorking())
                              Assert.True(form.GetValidateItem().Enabled)
                              Click(form.GetValidateItem())
                              PumpUntil(Function() IO.File.Exists(output & ".txt"))

@@ -33,6 +33,23 @@ Public Class UpdateFormTests
     End Sub
 
     ''' <summary>
+    ''' Hands the worker's reports to the form's own thread (Mono's window context serves the first
+    ''' window thread of the process only).
+    ''' </summary>
+    Private NotInheritable Class FormContext
+        Inherits Threading.SynchronizationContext
+        Private ReadOnly _form As Windows.Forms.Form
+
+        Public Sub New(form As Windows.Forms.Form)
+            _form = form
+        End Sub
+
+        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
+            _form.BeginInvoke(d, state)
+        End Sub
+    End Class
+
+    ''' <summary>
     ''' Shows the form on a window thread of its own, runs its messages until the check's answer
     ''' follows the progress line, and gives whether the download button shows and the text.
     ''' </summary>
@@ -42,6 +59,7 @@ Public Class UpdateFormTests
         Dim ui As New Threading.Thread(Sub()
                                            Try
                                                Using form As New UpdateForm()
+                                                   Threading.SynchronizationContext.SetSynchronizationContext(New FormContext(form))
                                                    form.Show()
                                                    Dim deadline = Date.Now.AddSeconds(30)
                                                    Do
