@@ -6,9 +6,9 @@ cd "$(dirname "$0")/.."
 dotnet build DataDump.slnx -nologo -v q -clp:ErrorsOnly || exit 1
 out=tests/DataDump.Tests/bin/Debug/net48
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
-export MONO_IOMAP=all
+export MONO_IOMAP=all PATH="$PWD/stubs/bin:$PATH"
 log=$(mktemp)
-xvfb-run -a mono "$runner" "$out/DataDump.Tests.dll" -noshadow -parallel none 2>&1 | tee "$log"
+timeout 1800 xvfb-run -a mono "$runner" "$out/DataDump.Tests.dll" -noshadow -parallel none 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
 summary=$(grep -E 'Total: [0-9]+' "$log" | tail -n 1)
 total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$summary")

@@ -387,6 +387,8 @@ Namespace DevExpress.XtraEditors.Repository
                 Return _owner.Maximum
             End Get
             Set(value As Integer)
+                ' Mono paints every tick, so a wide range keeps at most a hundred of them.
+                _owner.TickFrequency = Math.Max(_owner.TickFrequency, value \ 100)
                 _owner.Maximum = value
             End Set
         End Property
