@@ -33,16 +33,18 @@ Public Class DevicesTests
         AddDisk("a.img", 100)
         AddDisk("b.img", 2048)
 
-        Using dialog As New DeviceDialog
-            dialog.Show()
-            Dim entries = CType(dialog.DeviceTree.DataSource, IEnumerable(Of IDeviceInfo)).ToList()
-            ' a.img holds no whole sector, so it is left out with its volume.
-            Assert.Equal(2, entries.Count)
-            Assert.Equal({"\\.\PHYSICALDRIVE1", "\\.\" & Path.Combine(_folder, "b.img")}, entries.Select(Function(e) e.DeviceID))
-            Assert.Equal(New DeviceKind() {DeviceKind.Disk, DeviceKind.Volume}, entries.Select(Function(e) e.DeviceType).ToArray())
-            Assert.Equal(2048L, entries(0).Bytes)
-            Assert.Equal(entries(0).ID, entries(1).ParentID)
-        End Using
+        OnFormThread(Sub()
+                         Using dialog As New DeviceDialog
+                             dialog.Show()
+                             Dim entries = CType(dialog.DeviceTree.DataSource, IEnumerable(Of IDeviceInfo)).ToList()
+                             ' a.img holds no whole sector, so it is left out with its volume.
+                             Assert.Equal(2, entries.Count)
+                             Assert.Equal({"\\.\PHYSICALDRIVE1", "\\.\" & Path.Combine(_folder, "b.img")}, entries.Select(Function(e) e.DeviceID))
+                             Assert.Equal(New DeviceKind() {DeviceKind.Disk, DeviceKind.Volume}, entries.Select(Function(e) e.DeviceType).ToArray())
+                             Assert.Equal(2048L, entries(0).Bytes)
+                             Assert.Equal(entries(0).ID, entries(1).ParentID)
+                         End Using
+                     End Sub)
     End Sub
 
     <Fact>

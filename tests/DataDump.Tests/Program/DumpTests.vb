@@ -1,11 +1,8 @@
 Imports System.Reflection
 Imports System.Runtime.CompilerServices
-Imports System.Runtime.ExceptionServices
 Imports System.Security.Cryptography
-Imports System.Threading
 Imports System.Windows.Forms
 Imports DataDump.Devices
-Imports DevExpress.XtraBars
 
 ''' <summary>
 ''' The main job, driven through the main window: a raw image loaded as the open-file item loads
@@ -55,41 +52,6 @@ Public Class DumpTests
         DirectCast(Member(name), MethodInfo).Invoke(form, args)
     End Sub
 
-    ''' <summary>
-    ''' Clicks the menu entry that shows item; a disabled entry does nothing. What the click starts
-    ''' reports back to this thread (a question box puts the window's own context in place).
-    ''' </summary>
-    Private Shared Sub Click(item As BarItem)
-        SynchronizationContext.SetSynchronizationContext(_reports)
-        Dim links = GetType(BarItem).GetProperty("Links", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(item)
-        DirectCast(links, List(Of ToolStripItem)).First().PerformClick()
-    End Sub
-
-    ''' <summary>
-    ''' Takes the reports that the loader and the job post, for the thread that pumps them, as the
-    ''' window's message loop does (Mono's own context hands them to the first thread that made a
-    ''' window, which is gone after the first test).
-    ''' </summary>
-    Private NotInheritable Class PumpContext
-        Inherits SynchronizationContext
-        Friend ReadOnly Posted As New Concurrent.ConcurrentQueue(Of Action)
-        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
-            Posted.Enqueue(Sub() d(state))
-        End Sub
-    End Class
-
-    <ThreadStatic> Private Shared _reports As PumpContext
-
-    Private Shared Sub PumpUntil(done As Func(Of Boolean), Optional milliseconds As Integer = 30000)
-        Dim watch As Stopwatch = Stopwatch.StartNew()
-        Dim report As Action = Nothing
-        Do Until done()
-            Assert.True(watch.ElapsedMilliseconds < milliseconds, "timed out")
-            Application.DoEvents()
-            If _reports.Posted.TryDequeue(report) Then report() Else Thread.Sleep(2)
-        Loop
-    End Sub
-
     ''' <summary>Answers the next question box with answer once it is open.</summary>
     Private Shared Sub Answer(owner As Form, answer As DialogResult)
         Dim timer As New Windows.Forms.Timer With {.Interval = 20}
@@ -103,34 +65,6 @@ Public Class DumpTests
                                    Next
                                End Sub
         timer.Start()
-    End Sub
-
-    ''' <summary>
-    ''' Runs body on a thread of its own with the main window shown and the image loaded as the
-    ''' open-file item loads it.
-    ''' </summary>
-    Private Shared Sub WithForm(imagePath As String, body As Action(Of MainForm))
-        Dim failure As Exception = Nothing
-        Dim ui As New Thread(Sub()
-                                 Try
-                                     _reports = New PumpContext()
-                                     Using form As New MainForm()
-                                         form.Show()
-                                         ' Shown puts the window in its no-source state first.
-                                         PumpUntil(Function() Not form.GetValidateItem().Enabled)
-                                         SynchronizationContext.SetSynchronizationContext(_reports)
-                                         [Call](form, "OpenImageFile", imagePath)
-                                         PumpUntil(Function() form.GetFirstButton().Enabled)
-                                         body(form)
-                                     End Using
-                                 Catch ex As Exception
-                                     failure = ex
-                                 End Try
-                             End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.Start()
-        ui.Join()
-        If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
     ''' <summary>Chooses the output file, starts from the start item and waits for the report.</summary>
@@ -151,60 +85,60 @@ Public Class DumpTests
             {HashAlgorithmKind.None, Nothing}, {HashAlgorithmKind.MD5, MD5.Create()}, {HashAlgorithmKind.SHA1, SHA1.Create()},
             {HashAlgorithmKind.SHA256, SHA256.Create()}, {HashAlgorithmKind.SHA512, SHA512.Create()}}
 
-        WithForm(source, Sub(form)
-                             ' The whole image is selected once it is loaded.
-                             Assert.Equal(2048D, form.GetThirdSpin().Value)
-                             For Each pair In algorithms
-                                 form.GetImageChooser().SelectedIndex = CInt(pair.Key)
-                                 Dim output As String = Dump(form, "whole-" & pair.Key.ToString() & ".bin")
+        WithForm(Sub(form)
+                     ' The whole image is selected once it is loaded.
+                     Assert.Equal(2048D, form.GetThirdSpin().Value)
+                     For Each pair In algorithms
+                         form.GetImageChooser().SelectedIndex = CInt(pair.Key)
+                         Dim output As String = Dump(form, "whole-" & pair.Key.ToString() & ".bin")
 
-                                 Assert.Equal(data, IO.File.ReadAllBytes(output))
-                                 Assert.Equal(pair.Key, Job(form).GetHashType())
-                                 Dim expected As String = If(pair.Value Is Nothing, String.Empty,
-                                     BitConverter.ToString(pair.Value.ComputeHash(data)).Replace("-", "").ToLowerInvariant())
-                                 Assert.Equal(expected, Job(form).GetHashValue())
-                                 Assert.True(New FileInfo(output & ".txt").Length > 0)
-                                 ' The window is back in its loaded state, ready for the next job.
-                                 Assert.True(form.GetFourthButton().Enabled)
-                                 Assert.Equal(100, form.GetProgressBar().Position)
-                             Next
+                         Assert.Equal(data, IO.File.ReadAllBytes(output))
+                         Assert.Equal(pair.Key, Job(form).GetHashType())
+                         Dim expected As String = If(pair.Value Is Nothing, String.Empty,
+                             BitConverter.ToString(pair.Value.ComputeHash(data)).Replace("-", "").ToLowerInvariant())
+                         Assert.Equal(expected, Job(form).GetHashValue())
+                         Assert.True(New FileInfo(output & ".txt").Length > 0)
+                         ' The window is back in its loaded state, ready for the next job.
+                         Assert.True(form.GetFourthButton().Enabled)
+                         Assert.Equal(100, form.GetProgressBar().Position)
+                     Next
 
-                             ' Sectors 512 to 1536 (exclusive), set with the two track bars.
-                             form.GetFirstTrackBar().Value = 2500000
-                             form.GetSecondTrackBar().Value = 7500000
-                             Assert.Equal(1024D, form.GetThirdSpin().Value)
-                             form.GetImageChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA256)
-                             Dim part As String = Dump(form, "part.bin")
-                             Dim slice As Byte() = data.Skip(512 * 512).Take(1024 * 512).ToArray()
-                             Assert.Equal(slice, IO.File.ReadAllBytes(part))
-                             Assert.Equal(BitConverter.ToString(SHA256.Create().ComputeHash(slice)).Replace("-", "").ToLowerInvariant(), Job(form).GetHashValue())
-                         End Sub)
+                     ' Sectors 512 to 1536 (exclusive), set with the two track bars.
+                     form.GetFirstTrackBar().Value = 2500000
+                     form.GetSecondTrackBar().Value = 7500000
+                     Assert.Equal(1024D, form.GetThirdSpin().Value)
+                     form.GetImageChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA256)
+                     Dim part As String = Dump(form, "part.bin")
+                     Dim slice As Byte() = data.Skip(512 * 512).Take(1024 * 512).ToArray()
+                     Assert.Equal(slice, IO.File.ReadAllBytes(part))
+                     Assert.Equal(BitConverter.ToString(SHA256.Create().ComputeHash(slice)).Replace("-", "").ToLowerInvariant(), Job(form).GetHashValue())
+                 End Sub, source)
     End Sub
 
     <Fact>
     Public Sub RefusesOutputEqualToSourceAndEmptyRange()
         Dim source As String = Image("disk.raw", New Byte((1 << 20) - 1) {})
 
-        WithForm(source, Sub(form)
-                             ' The output may not be the source, in any letter case: the error goes on the output field.
-                             [Call](form, "SetFilePath", source.ToUpperInvariant())
-                             Assert.True(form.GetValidateItem().Enabled)
-                             Click(form.GetValidateItem())
-                             Assert.Null(Job(form))
-                             Assert.Equal(ErrorIconAlignment.MiddleLeft, form.GetErrorProvider().GetIconAlignment(form.GetNameEditor()))
-                             Assert.Equal(1 << 20, New FileInfo(source).Length)
+        WithForm(Sub(form)
+                     ' The output may not be the source, in any letter case: the error goes on the output field.
+                     [Call](form, "SetFilePath", source.ToUpperInvariant())
+                     Assert.True(form.GetValidateItem().Enabled)
+                     Click(form.GetValidateItem())
+                     Assert.Null(Job(form))
+                     Assert.Equal(ErrorIconAlignment.MiddleLeft, form.GetErrorProvider().GetIconAlignment(form.GetNameEditor()))
+                     Assert.Equal(1 << 20, New FileInfo(source).Length)
 
-                             ' The end track bar pulled down to the start leaves nothing to copy.
-                             Dim output As String = Path.Combine(_folder, "empty.bin")
-                             [Call](form, "SetFilePath", output)
-                             form.GetSecondTrackBar().Value = 0
-                             Assert.Equal(0D, form.GetThirdSpin().Value)
-                             Assert.False(form.GetValidateItem().Enabled)
-                             [Call](form, "StartJob")
-                             Assert.Null(Job(form))
-                             Assert.Equal(ErrorIconAlignment.MiddleLeft, form.GetErrorProvider().GetIconAlignment(form.GetThirdSpin()))
-                             Assert.False(IO.File.Exists(output))
-                         End Sub)
+                     ' The end track bar pulled down to the start leaves nothing to copy.
+                     Dim output As String = Path.Combine(_folder, "empty.bin")
+                     [Call](form, "SetFilePath", output)
+                     form.GetSecondTrackBar().Value = 0
+                     Assert.Equal(0D, form.GetThirdSpin().Value)
+                     Assert.False(form.GetValidateItem().Enabled)
+                     [Call](form, "StartJob")
+                     Assert.Null(Job(form))
+                     Assert.Equal(ErrorIconAlignment.MiddleLeft, form.GetErrorProvider().GetIconAlignment(form.GetThirdSpin()))
+                     Assert.False(IO.File.Exists(output))
+                 End Sub, source)
     End Sub
 
     <Fact>
@@ -214,49 +148,49 @@ Public Class DumpTests
             stream.SetLength(16 << 20)
         End Using
 
-        WithForm(source, Sub(form)
-                             ' Paused at once: the job holds until the start item resumes it.
-                             form.GetImageChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA512)
-                             Dim output As String = Path.Combine(_folder, "paused.bin")
-                             [Call](form, "SetFilePath", output)
-                             Click(form.GetValidateItem())
-                             PumpUntil(Function() form.GetPlayItem().Enabled)
-                             Click(form.GetPlayItem())
-                             Dim watch As Stopwatch = Stopwatch.StartNew()
-                             PumpUntil(Function() watch.ElapsedMilliseconds > 200)
-                             Dim written As Long = New FileInfo(output).Length
-                             PumpUntil(Function() watch.ElapsedMilliseconds > 500)
-                             Assert.Equal(written, New FileInfo(output).Length)
-                             Assert.True(written < 16L << 20 AndAlso Job(form).IsWorking())
-                             Assert.True(form.GetValidateItem().Enabled)
-                             Click(form.GetValidateItem())
-                             PumpUntil(Function() IO.File.Exists(output & ".txt"))
-                             Assert.Equal(16L << 20, New FileInfo(output).Length)
+        WithForm(Sub(form)
+                     ' Paused at once: the job holds until the start item resumes it.
+                     form.GetImageChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA512)
+                     Dim output As String = Path.Combine(_folder, "paused.bin")
+                     [Call](form, "SetFilePath", output)
+                     Click(form.GetValidateItem())
+                     PumpUntil(Function() form.GetPlayItem().Enabled)
+                     Click(form.GetPlayItem())
+                     Dim watch As Stopwatch = Stopwatch.StartNew()
+                     PumpUntil(Function() watch.ElapsedMilliseconds > 200)
+                     Dim written As Long = New FileInfo(output).Length
+                     PumpUntil(Function() watch.ElapsedMilliseconds > 500)
+                     Assert.Equal(written, New FileInfo(output).Length)
+                     Assert.True(written < 16L << 20 AndAlso Job(form).IsWorking())
+                     Assert.True(form.GetValidateItem().Enabled)
+                     Click(form.GetValidateItem())
+                     PumpUntil(Function() IO.File.Exists(output & ".txt"))
+                     Assert.Equal(16L << 20, New FileInfo(output).Length)
 
-                             ' Closing while a job runs asks first; No lets the job finish.
-                             Answer(form, DialogResult.No)
-                             output = Path.Combine(_folder, "closing.bin")
-                             [Call](form, "SetFilePath", output)
-                             Click(form.GetValidateItem())
-                             form.Close()
-                             Assert.True(form.Visible)
-                             PumpUntil(Function() IO.File.Exists(output & ".txt"))
-                             Assert.Equal(16L << 20, New FileInfo(output).Length)
+                     ' Closing while a job runs asks first; No lets the job finish.
+                     Answer(form, DialogResult.No)
+                     output = Path.Combine(_folder, "closing.bin")
+                     [Call](form, "SetFilePath", output)
+                     Click(form.GetValidateItem())
+                     form.Close()
+                     Assert.True(form.Visible)
+                     PumpUntil(Function() IO.File.Exists(output & ".txt"))
+                     Assert.Equal(16L << 20, New FileInfo(output).Length)
 
-                             ' Cancel, confirmed: the copy stops and the report keeps the resume position.
-                             Answer(form, DialogResult.Yes)
-                             output = Path.Combine(_folder, "cancelled.bin")
-                             [Call](form, "SetFilePath", output)
-                             Click(form.GetValidateItem())
-                             PumpUntil(Function() form.GetStopItem().Enabled)
-                             Click(form.GetStopItem())
-                             PumpUntil(Function() IO.File.Exists(output & ".txt"))
-                             Dim position As Long = Job(form).GetResumePosition()
-                             Assert.InRange(position, 0L, (16L << 20) - 65536)
-                             Assert.Equal(position, New FileInfo(output).Length)
-                             Assert.True(New FileInfo(output & ".txt").Length > 0)
-                             Assert.True(form.GetFourthButton().Enabled)
-                         End Sub)
+                     ' Cancel, confirmed: the copy stops and the report keeps the resume position.
+                     Answer(form, DialogResult.Yes)
+                     output = Path.Combine(_folder, "cancelled.bin")
+                     [Call](form, "SetFilePath", output)
+                     Click(form.GetValidateItem())
+                     PumpUntil(Function() form.GetStopItem().Enabled)
+                     Click(form.GetStopItem())
+                     PumpUntil(Function() IO.File.Exists(output & ".txt"))
+                     Dim position As Long = Job(form).GetResumePosition()
+                     Assert.InRange(position, 0L, (16L << 20) - 65536)
+                     Assert.Equal(position, New FileInfo(output).Length)
+                     Assert.True(New FileInfo(output & ".txt").Length > 0)
+                     Assert.True(form.GetFourthButton().Enabled)
+                 End Sub, source)
     End Sub
 
 End Class

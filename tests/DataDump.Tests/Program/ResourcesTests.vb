@@ -19,10 +19,12 @@ Public Class ProgramResourcesTests
 
     <Fact>
     Public Sub FormsReadTheirResources()
-        Using f As New AboutDialog : End Using
-        Using f As New DeviceDialog : End Using
-        Using f As New ErrorDialog : End Using
-        Using f As New UpdateForm : End Using
+        OnFormThread(Sub()
+                         Using f As New AboutDialog : End Using
+                         Using f As New DeviceDialog : End Using
+                         Using f As New ErrorDialog : End Using
+                         Using f As New UpdateForm : End Using
+                     End Sub)
     End Sub
 
 End Class

@@ -1,5 +1,4 @@
 Imports System.IO.Compression
-Imports System.Threading
 Imports DataDump.Devices
 Imports DD.Sources
 Imports DD.Sources.Streams
@@ -22,14 +21,6 @@ Public Class SourcesTests
     End Sub
 
 #Region "Helpers"
-    ''' <summary>Runs posted callbacks at once, so reports arrive in the order they are sent.</summary>
-    Private NotInheritable Class InlineContext
-        Inherits SynchronizationContext
-        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
-            d(state)
-        End Sub
-    End Class
-
     Private Shared Function Pattern(count As Integer) As Byte()
         Return Enumerable.Range(0, count).Select(Function(i) CByte((i * 7 + i \ 251) Mod 256)).ToArray()
     End Function
@@ -40,23 +31,22 @@ Public Class SourcesTests
         Return file
     End Function
 
-    ''' <summary>Loads path as the main form does and returns the loader's last report.</summary>
+    ''' <summary>
+    ''' Loads path as the main form does, on the window thread that takes the loader's reports, and
+    ''' returns its last report.
+    ''' </summary>
     Private Shared Function Load(file As String) As (Loader As SourceLoader, Mode As SourceMode, Message As String)
-        Dim finished As New ManualResetEventSlim()
         Dim mode As SourceMode = SourceMode.Loading
         Dim message As String = Nothing
         Dim loader As New SourceLoader(Sub(state, text)
                                            If state = SourceMode.Loading Then Return
                                            mode = state
                                            message = text
-                                           finished.Set()
                                        End Sub)
-        Dim starter As New Thread(Sub()
-                                      SynchronizationContext.SetSynchronizationContext(New InlineContext())
-                                      loader.LoadSource(file)
-                                  End Sub)
-        starter.Start()
-        Assert.True(finished.Wait(10000))
+        OnFormThread(Sub()
+                         loader.LoadSource(file)
+                         PumpUntil(Function() mode <> SourceMode.Loading, 10000)
+                     End Sub)
         Return (loader, mode, message)
     End Function
 
@@ -296,18 +286,12 @@ Public Class SourcesTests
         Dim data = Pattern(70000)
         Dim target As String = Path.Combine(_folder, "copy.bin")
         Dim states As New List(Of JobState)
-        Dim finished As New ManualResetEventSlim()
-        Dim job As New FileHashJob(Sub(info)
-                                       states.Add(info.Source)
-                                       If info.Source = JobState.Completed Then finished.Set()
-                                   End Sub)
-        Dim starter As New Thread(Sub()
-                                      SynchronizationContext.SetSynchronizationContext(New InlineContext())
-                                      job.Begin(New MemoryStream(data), 0, data.Length, target, HashAlgorithmKind.None)
-                                  End Sub)
-        starter.Start()
+        Dim job As New FileHashJob(Sub(info) states.Add(info.Source))
+        OnFormThread(Sub()
+                         job.Begin(New MemoryStream(data), 0, data.Length, target, HashAlgorithmKind.None)
+                         PumpUntil(Function() states.Contains(JobState.Completed), 10000)
+                     End Sub)
 
-        Assert.True(finished.Wait(10000))
         Assert.Equal(JobState.Started, states.First())
         Assert.Contains(JobState.Progress, states)
         Assert.Equal(JobState.Completed, states.Last())

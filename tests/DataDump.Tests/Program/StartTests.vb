@@ -1,5 +1,3 @@
-Imports System.Reflection
-Imports System.Runtime.ExceptionServices
 Imports System.Threading
 Imports System.Windows.Forms
 Imports DataDump.Devices
@@ -17,41 +15,6 @@ Imports RENLAVO.Utilities.Patterns
 Public Class StartTests
 
 #Region "Helpers"
-    ''' <summary>Runs body on a thread of its own with the main window shown (Shown has run).</summary>
-    Private Shared Sub WithForm(body As Action(Of MainForm))
-        Dim failure As Exception = Nothing
-        Dim ui As New Thread(Sub()
-                                 Try
-                                     Using form As New MainForm()
-                                         form.Show()
-                                         PumpUntil(Function() form.Text = VersionText.GetTitle())
-                                         body(form)
-                                     End Using
-                                 Catch ex As Exception
-                                     failure = ex
-                                 End Try
-                             End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.Start()
-        ui.Join()
-        If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
-    End Sub
-
-    Private Shared Sub PumpUntil(done As Func(Of Boolean), Optional milliseconds As Integer = 30000)
-        Dim watch As Stopwatch = Stopwatch.StartNew()
-        Do Until done()
-            Assert.True(watch.ElapsedMilliseconds < milliseconds, "timed out")
-            Application.DoEvents()
-            Thread.Sleep(5)
-        Loop
-    End Sub
-
-    ''' <summary>Clicks the menu entry that shows item; a disabled entry does nothing.</summary>
-    Private Shared Sub Click(item As BarItem)
-        Dim links = GetType(BarItem).GetProperty("Links", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(item)
-        DirectCast(links, List(Of ToolStripItem)).First().PerformClick()
-    End Sub
-
     ''' <summary>Clicks item and returns the type and title of the window its handler opens, closing it again.</summary>
     Private Shared Function Opens(form As MainForm, item As BarItem) As String
         Dim opened As String = Nothing
@@ -155,15 +118,13 @@ Public Class StartTests
         IO.File.WriteAllBytes(image, Enumerable.Range(0, 16 * 512).Select(Function(i) CByte(i \ 512)).ToArray())
         Try
             WithForm(Sub(form)
-                         form.GetType().GetMethod("OpenImageFile", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {image})
-                         PumpUntil(Function() form.GetFirstButton().Enabled)
                          form.GetFirstTrackBar().Value = 5000000
                          Dim shown = form.GetFilterSettings().ByteProvider
                          Assert.Equal(8D, form.GetFirstSpin().Value)
                          Assert.Equal(512L, shown.Length)
                          Assert.Equal(8, shown.ReadByte(0))
                          Assert.Equal(8, shown.ReadByte(511))
-                     End Sub)
+                     End Sub, image)
         Finally
             IO.File.Delete(image)
         End Try

@@ -33,50 +33,19 @@ Public Class UpdateFormTests
     End Sub
 
     ''' <summary>
-    ''' Hands the worker's reports to the form's own thread (Mono's window context serves the first
-    ''' window thread of the process only).
-    ''' </summary>
-    Private NotInheritable Class FormContext
-        Inherits Threading.SynchronizationContext
-        Private ReadOnly _form As Windows.Forms.Form
-
-        Public Sub New(form As Windows.Forms.Form)
-            _form = form
-        End Sub
-
-        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
-            _form.BeginInvoke(d, state)
-        End Sub
-    End Class
-
-    ''' <summary>
-    ''' Shows the form on a window thread of its own, runs its messages until the check's answer
-    ''' follows the progress line, and gives whether the download button shows and the text.
+    ''' Shows the form, runs its messages until the check's answer follows the progress line, and
+    ''' gives whether the download button shows and the text.
     ''' </summary>
     Private Shared Function Check() As (Download As Boolean, Text As String)
         Dim result As (Download As Boolean, Text As String)
-        Dim failure As Exception = Nothing
-        Dim ui As New Threading.Thread(Sub()
-                                           Try
-                                               Using form As New UpdateForm()
-                                                   Threading.SynchronizationContext.SetSynchronizationContext(New FormContext(form))
-                                                   form.Show()
-                                                   Dim deadline = Date.Now.AddSeconds(30)
-                                                   Do
-                                                       Windows.Forms.Application.DoEvents()
-                                                       Threading.Thread.Sleep(20)
-                                                   Loop Until Date.Now > deadline OrElse (form.ReportMemo.Text <> "" AndAlso
-                                                       Not form.ReportMemo.Text.TrimEnd().EndsWith(LocalizedResources.GetMessageText05()))
-                                                   result = (form.DownloadButton.Visible, form.ReportMemo.Text)
-                                               End Using
-                                           Catch ex As Exception
-                                               failure = ex
-                                           End Try
-                                       End Sub)
-        ui.SetApartmentState(Threading.ApartmentState.STA)
-        ui.Start()
-        ui.Join()
-        If failure IsNot Nothing Then Throw failure
+        OnFormThread(Sub()
+                         Using form As New UpdateForm()
+                             form.Show()
+                             PumpUntil(Function() form.ReportMemo.Text <> "" AndAlso
+                                           Not form.ReportMemo.Text.TrimEnd().EndsWith(LocalizedResources.GetMessageText05()))
+                             result = (form.DownloadButton.Visible, form.ReportMemo.Text)
+                         End Using
+                     End Sub)
         Return result
     End Function
 
