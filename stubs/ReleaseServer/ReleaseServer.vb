@@ -24,6 +24,8 @@ Module ReleaseServer
             Dim context = listener.GetContext()
             Dim file = Path.Combine(folder, Path.GetFileName(context.Request.Url.AbsolutePath))
             Using response = context.Response
+                ' Each request gets its own connection: Mono fails a second request on a kept one.
+                response.KeepAlive = False
                 If context.Request.HttpMethod = "GET" AndAlso IO.File.Exists(file) Then
                     Dim body = IO.File.ReadAllBytes(file)
                     response.ContentLength64 = body.Length

@@ -18,7 +18,6 @@ Friend Module FormThread
     Private Function Start() As BlockingCollection(Of Action)
         Dim bodies As New BlockingCollection(Of Action)
         Dim ui As New Thread(Sub()
-                                 SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
                                  For Each body As Action In bodies.GetConsumingEnumerable()
                                      body()
                                  Next
@@ -34,6 +33,7 @@ Friend Module FormThread
         Using done As New ManualResetEventSlim()
             _bodies.Add(Sub()
                             Try
+                                SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
                                 body()
                             Catch ex As Exception
                                 failure = ExceptionDispatchInfo.Capture(ex)
