@@ -123,14 +123,14 @@ Public Class BitConverter
   End Function
 
   Public Shared Function SwapEndian(ByVal value As ULong) As ULong
-    Return (&HFF& And (value >> 56)) Or
-           (&HFF00& And (value >> 40)) Or
-           (&HFF0000& And (value >> 24)) Or
-           (&HFF000000& And (value >> 8)) Or
-           &HFF00000000& And (value << 8) Or
-           &HFF0000000000& And (value << 24) Or
-           &HFF000000000000& And (value << 40) Or
-           &HFF00000000000000& And (value << 56)
+    Return (&HFFUL And (value >> 56)) Or
+           (&HFF00UL And (value >> 40)) Or
+           (&HFF0000UL And (value >> 24)) Or
+           (&HFF000000UL And (value >> 8)) Or
+           &HFF00000000UL And (value << 8) Or
+           &HFF0000000000UL And (value << 24) Or
+           &HFF000000000000UL And (value << 40) Or
+           &HFF00000000000000UL And (value << 56)
   End Function
 
   ''' <summary>

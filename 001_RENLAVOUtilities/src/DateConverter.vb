@@ -100,7 +100,7 @@ Public Class DateConverter
 	''' </summary>
 	Public Shared Function FromFiletime(lowValue As Integer, highValue As Integer) As DateTime
 		Dim high As Long = CLng(highValue)
-		Return FromFiletime((high << 32) + lowValue)
+		Return FromFiletime((high << 32) + (lowValue And &HFFFFFFFFL))
 	End Function
 
 	Public Shared Function FromFiletime(lowValue As UInteger, highValue As UInteger) As DateTime

@@ -188,7 +188,7 @@ Public Class StreamSearcher
             ' leftover bytes from the previous chunk are never matched.
             Dim bytesRead As Integer = Me._stream.Read(buffer,
                                                    0,
-                                                   buffer.Count)
+                                                   CInt(Math.Min(buffer.Length, searchEnd - i)))
             If bytesRead = 0 Then
                 Exit For
             End If

@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class DeviceDialog
         ' TypeColumn
         '
         TypeColumn.Caption = "№"
-        TypeColumn.FieldName = "№"
+        TypeColumn.FieldName = "Drive"
         TypeColumn.Name = "DeviceNumberColumn"
         TypeColumn.Visible = True
         TypeColumn.VisibleIndex = 0
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class DeviceDialog
         ' PathColumn
         '
         PathColumn.Caption = "Model"
-        PathColumn.FieldName = "Model"
+        PathColumn.FieldName = "Identity"
         PathColumn.Name = "ModelColumn"
         PathColumn.Visible = True
         PathColumn.VisibleIndex = 1

@@ -502,9 +502,8 @@ Namespace Extensions
             If String.IsNullOrEmpty(value) Then
                 Return String.Empty
             ElseIf value.EndsWith(Environment.NewLine) Then
-                ' Environment.NewLine is CR LF on Windows, hence the two characters. Only one
-                ' trailing newline is removed, and a lone LF at the end is kept.
-                Return value.Substring(0, value.Length - 2)
+                ' Only one trailing newline is removed.
+                Return value.Substring(0, value.Length - Environment.NewLine.Length)
             Else
                 Return value
             End If
@@ -672,15 +671,15 @@ Namespace Extensions
             ' KB.
             Select Case value
                 Case < 1048576
-                    Return (value / 1024).ToString("#,0." & numberOfDigits) & " " & KilobytesText
+                    Return (value / 1024).ToString("N" & numberOfDigits) & " " & KilobytesText
                 Case < 1073741824
-                    Return (value / 1048576).ToString("#,0." & numberOfDigits) & " " & MegabytesText
+                    Return (value / 1048576).ToString("N" & numberOfDigits) & " " & MegabytesText
                 Case < 1099511627776
-                    Return (value / 1073741824).ToString("#,0." & numberOfDigits) & " " & GigabytesText
+                    Return (value / 1073741824).ToString("N" & numberOfDigits) & " " & GigabytesText
                 Case < 1125899906842624
-                    Return (value / 1099511627776).ToString("#,0." & numberOfDigits) & " " & TerabytesText
+                    Return (value / 1099511627776).ToString("N" & numberOfDigits) & " " & TerabytesText
                 Case Else
-                    Return (value / 1125899906842624).ToString("#,0." & numberOfDigits) & " " & PetabytesText
+                    Return (value / 1125899906842624).ToString("N" & numberOfDigits) & " " & PetabytesText
             End Select
         End Function
 

@@ -33,6 +33,9 @@ Public Class DiscUtilsTests
         Put(list, 40, 16, 8) : Put(list, 48, &H2000000000009UL, 8) : Put(list, 56, 3, 2)
         Encoding.Unicode.GetBytes("ads", 0, 3, list, 58)
         Dim bytes() As Byte = New Byte(7) {}.Concat(Resident(&H20, list)).ToArray()
+        Dim records As New AttributeList()
+        Assert.Equal(64, records.ReadFrom(New Byte(15) {}.Concat(list).ToArray(), 16))
+        Assert.Equal({"StandardInformation", "Data"}, records.Select(Function(r) r.Type.ToString()))
 
         Dim record As New AttributeRecord()
         Assert.Equal(bytes.Length - 8, record.ReadFrom(bytes, 8))

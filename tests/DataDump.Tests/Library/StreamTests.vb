@@ -36,8 +36,10 @@ Public Class StreamTests
 
     <Fact>
     Public Sub StreamSearcher_FindsPatternAcrossChunkBoundary()
-        Dim data(1999) As Byte
+        Dim data(2999) As Byte
         Encoding.ASCII.GetBytes("NEEDLE", 0, 6, data, 1120)
+        ' Past the end of the range, within a whole buffer of its last step.
+        Encoding.ASCII.GetBytes("HAY", 0, 3, data, 2100)
         ' The needle crosses the first step of 1024 bytes and is found through the overlap.
         Dim searcher As New Utils.StreamSearcher(New MemoryStream(data), 100, 1900) With {.BufferLength = 1024}
 

@@ -19,6 +19,8 @@ Public Class TimestampTests
         Dim d As New Date(2021, 6, 30, 23, 59, 58, 123)
         Assert.Equal(d, Utils.DateConverter.FromFiletime(Utils.DateConverter.ToFiletime(d)))
         Assert.Equal(New Date(2020, 9, 13, 12, 26, 40), Utils.DateConverter.FromUnixSeconds(1600000000L))
+        ' A low part with its top bit set counts as unsigned.
+        Assert.Equal(New Date(2024, 1, 1, 14, 0, 22), Utils.DateConverter.FromFiletime(-597401856, 31079610))
         ' The bytes of each 16-bit half are swapped before the DOS date and time are read.
         Assert.Equal(New Date(2017, 3, 14, 10, 30, 20), Utils.DateConverter.FromWinDosBE(&HCA536E4AUI))
     End Sub

@@ -37,6 +37,17 @@ Public Class UtilityTests
     Public Sub BitConverter_WritesHashBytesAsHex()
         Assert.Equal("1FA00B", Utils.BitConverter.ToString(New Byte() {&H1F, &HA0, &HB}))
         Assert.Equal(String.Empty, Utils.BitConverter.ToString(Nothing))
+        Assert.Equal(&HF8F7F6F5F4F3F2F1UL, Utils.BitConverter.SwapEndian(&HF1F2F3F4F5F6F7F8UL))
+        ' Data center 11 (bits 17 to 21), worker 26 (bits 12 to 16), sequence 5.
+        Dim id As New Utils.Decoders.Twitter.Snowflake((1000L << 22) Or (11L << 17) Or (26L << 12) Or 5L)
+        Assert.Equal({11, 26, 5}, {id.DataCenterId, id.WorkerId, id.SequenceNumber})
+    End Sub
+
+    <Fact>
+    Public Sub StringExtension_FormatsSizesAndCutsOneNewline()
+        Assert.Equal("1.43 ", 1500000L.ToFormattedString(2))
+        Assert.Equal("64.0000 ", 65536L.ToFormattedString(4))
+        Assert.Equal("ab", ("ab" & Environment.NewLine).RemoveTrailingNewline())
     End Sub
 
     <Fact>

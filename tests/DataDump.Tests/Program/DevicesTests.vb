@@ -43,6 +43,9 @@ Public Class DevicesTests
                              Assert.Equal(New DeviceKind() {DeviceKind.Disk, DeviceKind.Volume}, entries.Select(Function(e) e.DeviceType).ToArray())
                              Assert.Equal(2048L, entries(0).Bytes)
                              Assert.Equal(entries(0).ID, entries(1).ParentID)
+                             ' The disk's row shows its number, its name and its size in KB with four decimals.
+                             Dim row = DirectCast(dialog.DeviceTree.Controls(0), Windows.Forms.ListView).Items(0).SubItems
+                             Assert.Equal({"1", "b.img", "2.0000 "}, {row(0).Text.Trim(), row(1).Text, row(2).Text})
                          End Using
                      End Sub)
     End Sub

@@ -88,6 +88,13 @@ Public Class StartTests
         WithForm(Sub(form)
                      Assert.StartsWith("DeviceDialog", Opens(form, form.GetFifthButton()))
                      Assert.StartsWith("AboutDialog", Opens(form, form._aboutItem2))
+                     ' A double click on the About logo copies the debug info, stamped with the build time.
+                     Using about As New AboutDialog
+                         about.Show()
+                         GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(about.LogoPictureBox, {EventArgs.Empty})
+                     End Using
+                     Dim stamp As Date = Date.Parse(Clipboard.GetText().Split({"TimeStamp: "}, StringSplitOptions.None)(1))
+                     Assert.InRange(stamp, IO.File.GetLastWriteTimeUtc(GetType(MainForm).Assembly.Location).AddMinutes(-5), Date.UtcNow)
                      Assert.StartsWith("UpdateForm", Opens(form, form._donateItem))
                      Assert.EndsWith(": Open", Opens(form, form.GetFourthButton()))
                      ' The output file is chosen once a source is loaded.

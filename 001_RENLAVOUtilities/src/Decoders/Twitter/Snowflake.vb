@@ -20,7 +20,7 @@ Public Class Snowflake
             ' negative.
             Me._milliseconds = (value And 9223372036850581504) >> 22
             Me._dataCenterId = CInt((value And 4063232) >> 17)
-            Me._workerId = CInt((value And 4190208) >> 12)
+            Me._workerId = CInt((value And 126976) >> 12)
             ' The low 12 bits.
             Me._sequenceNumber = CInt(value And 4095)
             Me._timestamp = ToUnixEpoch(Me._milliseconds)

@@ -51,7 +51,7 @@ Public Class AttributeList
         Me._records.Clear()
 
         Dim pos As Integer = 0
-        While pos < buffer.Length
+        While offset + pos < buffer.Length
             Dim record As New AttributeListRecord()
             Dim length As Integer = record.ReadFrom(buffer, offset + pos)
             ' A record length of zero or less ends parsing; without this check the loop would
