@@ -62,7 +62,7 @@ Public Class BinaryCodedDecimal
 
         Dim ts As TimeSpan = info.GetUtcOffset(value)
         ' Integer division drops any remainder below 15 minutes; for example, +9:00 is 540
-        ' minutes, which gives 36, becomes 0x36 and is returned swapped as 0x63.
+        ' minutes, which gives 36, becomes 0x36 and is returned as 0x63 when reverseNibble is set.
         Dim offset As Integer = CInt(ts.TotalMinutes) \ 15
         Dim negative As Boolean = (offset < 0)
 
@@ -76,6 +76,6 @@ Public Class BinaryCodedDecimal
             returnValue = CByte(returnValue Or &H80)
         End If
 
-        Return BitConverter.SwapNibbles(returnValue)
+        Return If(reverseNibble, BitConverter.SwapNibbles(returnValue), returnValue)
     End Function
 End Class

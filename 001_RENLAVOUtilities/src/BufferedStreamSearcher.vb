@@ -22,7 +22,13 @@ Public Class BufferedStreamSearcher
       Me.readBufferLength = CType(stream.Length, Integer)
       Me.buffer = New Byte(readBufferLength - 1) {}
       stream.Seek(0, SeekOrigin.Begin)
-      stream.Read(Me.buffer, 0, readBufferLength)
+      ' Read may return fewer bytes than asked, so it is called until the buffer is full or the
+      ' stream ends.
+      Dim total As Integer = 0, count As Integer = -1
+      While total < readBufferLength AndAlso count <> 0
+        count = stream.Read(Me.buffer, total, readBufferLength - total)
+        total += count
+      End While
     End If
   End Sub ' New
 

@@ -33,6 +33,7 @@ Public NotInheritable Class EnvironmentHelper
             "HARDWARE\DESCRIPTION\System\CentralProcessor\0",
             False)
         If rk IsNot Nothing Then osVersion = rk.GetValue("ProcessorNameString").ToString
+        rk?.Close()
 
         ' The answer follows the name of processor 0, not the operating system. Any name
         ' containing "Intel" gives x86, and every other name, or a missing key, gives amd64.
@@ -243,18 +244,22 @@ Public NotInheritable Class EnvironmentHelper
             "SYSTEM\ControlSet001\Enum\IDE\DiskVMware_Virtual_IDE_Hard_Drive___00000001\4&1e2aecf4&0&0.0.0",
             False)
         If rk IsNot Nothing Then ret_val.Append(rk.GetValue("Service"))
+        rk?.Close()
 
         'CD Drive
         rk = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(
             "SYSTEM\ControlSet001\Enum\IDE\CdRomNECVMWare_IDE_CD___\1&17029d86&1&0.0.0",
             False)
         If rk IsNot Nothing Then ret_val.Append(rk.GetValue("Service"))
+        rk?.Close()
 
         'System
         rk = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\Disk\Enum", False)
         If rk IsNot Nothing Then ret_val.Append(rk.GetValue("0"))
+        rk?.Close()
         rk = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\Disk\Enum", False)
         If rk IsNot Nothing Then ret_val.Append(rk.GetValue("1"))
+        rk?.Close()
         ' Missing keys add nothing. The match is case-sensitive and true only if "VMware" appears
         ' in one of the collected values.
         Return ret_val.ToString.Contains("VMware")

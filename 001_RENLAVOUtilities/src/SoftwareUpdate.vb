@@ -95,8 +95,9 @@ Public Class SoftwareUpdate
         Try
             Dim urlReleases As String = String.Format(_releaseServer, _productToUpdate)
 
-            Dim client As New WebClient()
-            _httpResponseText = client.DownloadString(urlReleases)
+            Using client As New WebClient()
+                _httpResponseText = client.DownloadString(urlReleases)
+            End Using
             If Me.TryParseChangelog(_httpResponseText) = False Then Return False
         Catch
             Return False

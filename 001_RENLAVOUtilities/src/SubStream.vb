@@ -126,14 +126,10 @@ Partial Public Class SubStream
 
 #Region "Methods - Stream overrides"
     ''' <summary>
-    ''' This operation is not supported, because the <see cref="T:System.IO.Stream"/> used to back this object is
-    ''' read-only.
+    ''' Does nothing, because the <see cref="T:System.IO.Stream"/> used to back this object is
+    ''' read-only and nothing is buffered.
     ''' </summary>
-    ''' <exception cref="NotSupportedException"> Any use of the <see cref="M:System.IO.Stream.Flush"/> method. </exception>
     Public Overrides Sub Flush()
-        ' Flush throws instead of doing nothing, so any caller that flushes this stream gets
-        ' NotSupportedException even though nothing is buffered.
-        Throw New NotSupportedException("The SubStream does not support writing as it is read-only.")
     End Sub
 
     ''' <summary>

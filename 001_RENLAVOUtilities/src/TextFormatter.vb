@@ -346,7 +346,7 @@ Public Class TextFormatter
 
     Public Sub AppendBoolean(ByVal value As UInt32, Optional ByVal information As String = "")
         Dim left As String = String.Empty
-        Dim center As String = "Int32"
+        Dim center As String = "UInt32"
         Dim right As String = String.Format("0x{0:X8} ({1})", value, CBool((value <> 0)).ToString())
         If String.IsNullOrEmpty(information) Then
             AppendRow(left, center, right)

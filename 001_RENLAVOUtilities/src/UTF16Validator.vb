@@ -44,9 +44,9 @@ Public Class UTF16Validator
 
     Private Sub Decode(ByVal buffer() As Byte)
         Try
-            ' The second argument makes invalid bytes, such as a lone surrogate or an odd
+            ' The third argument makes invalid bytes, such as a lone surrogate or an odd
             ' trailing byte, throw instead of being replaced.
-            Dim strictEncoding As New UnicodeEncoding(False, True)
+            Dim strictEncoding As New UnicodeEncoding(False, False, True)
             ' Both lengths are set before decoding, so OriginalLength keeps the full size on
             ' failure while DecodeUntil overwrites Length.
             _originalLength = buffer.Length

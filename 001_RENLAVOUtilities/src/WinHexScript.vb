@@ -107,11 +107,14 @@ Public Class WinHexScript
 
         Try
 
-            ' GetTempFileName creates an empty file under its returned name. Appending .wsc
-            ' gives a different path, so append:=True starts a new script file.
-            scriptPath = Path.GetTempFileName() & ".wsc"
+            ' GetTempFileName creates an empty file under its returned name, which is deleted
+            ' again. Appending .wsc gives a different path; a later call may get the same name
+            ' back, so append:=False starts the script file afresh.
+            Dim tempPath As String = Path.GetTempFileName()
+            File.Delete(tempPath)
+            scriptPath = tempPath & ".wsc"
 
-            Using sw As StreamWriter = New StreamWriter(scriptPath, append:=True)
+            Using sw As StreamWriter = New StreamWriter(scriptPath, append:=False)
                 ' The path is quoted so that spaces survive; Windows file names cannot contain
                 ' a double quote.
                 sw.WriteLine("load """ & filePath & """ readonly ")
@@ -126,7 +129,7 @@ Public Class WinHexScript
 
             ' Start returns without waiting for the program. Deleting the script right after
             ' this call could remove it before the program reads it.
-            Process.Start(psi)
+            Process.Start(psi)?.Dispose()
 
         Catch Ex As Exception
 

@@ -422,8 +422,8 @@ Namespace Configuration
                If Not (parent Is Nothing) Then
                   parent.AppendChild(settingElement)
                Else
-                  parent = xmlDoc.DocumentElement.SelectSingleNode("sections")
-                  parent.AppendChild(xmlDoc.CreateElement("section"))
+                  parent = xmlDoc.DocumentElement
+                  parent.AppendChild(xmlDoc.CreateElement("settings"))
                   parent = xmlDoc.DocumentElement.SelectSingleNode("settings")
                   parent.AppendChild(settingElement)
                End If
@@ -434,6 +434,8 @@ Namespace Configuration
          Catch xException As XmlException
 
             ResetXmlConfig()
+            ' The reset file is well formed, so the value is written into it.
+            WriteConfig(keyName, value)
 
          Catch
             Throw

@@ -18,37 +18,45 @@ Public Class AesCrypto
 
     '# ENCRYPT
     Public Function EncryptBytes(ByVal buffer As Byte()) As Byte()
-        Dim stream As New MemoryStream()
+        Using stream As New MemoryStream(), encryptor = aesProvider.CreateEncryptor(),
+              Crypt As New CryptoStream(stream, encryptor, CryptoStreamMode.Write)
+            Try
+                Crypt.Write(buffer, 0, buffer.Length)
+                ' FlushFinalBlock writes the last padded block; reading the stream before this would
+                ' leave that block out.
+                Crypt.FlushFinalBlock()
+            Catch ex As CryptographicException
 
-        Dim Crypt As New CryptoStream(stream, aesProvider.CreateEncryptor(), CryptoStreamMode.Write)
-        Try
-            Crypt.Write(buffer, 0, buffer.Length)
-            ' FlushFinalBlock writes the last padded block; reading the stream before this would
-            ' leave that block out.
-            Crypt.FlushFinalBlock()
-        Catch ex As CryptographicException
+                ' A bare Throw rethrows with the original stack trace.
+                Throw
 
-            ' A bare Throw rethrows with the original stack trace.
-            Throw
+            End Try
 
-        End Try
-
-        ' ToArray copies the whole buffer, whatever the stream position.
-        Return stream.ToArray()
+            ' ToArray copies the whole buffer, whatever the stream position.
+            Return stream.ToArray()
+        End Using
     End Function
 
     Public Function DecryptBytes(ByVal buffer As Byte()) As Byte()
         Using stream = New MemoryStream(buffer)
             Using crypt As New CryptoStream(stream, aesProvider.CreateDecryptor(), CryptoStreamMode.Read)
                 Dim result As Byte() = New Byte(stream.Length - 1) {}
+                Dim count As Integer = 0
                 Try
-                    crypt.Read(result, 0, stream.Length)
+                    ' Read may return less than asked, so it is called until the end; the padding
+                    ' is removed, so the plaintext is shorter than the buffer.
+                    Dim read As Integer
+                    Do
+                        read = crypt.Read(result, count, result.Length - count)
+                        count += read
+                    Loop While read > 0
                 Catch ex As CryptographicException
 
                     Throw
 
                 End Try
 
+                Array.Resize(result, count)
                 Return result
             End Using
         End Using

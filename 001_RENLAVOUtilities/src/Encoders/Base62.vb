@@ -45,7 +45,9 @@ Namespace Encoders
         Public Shared Function Decode(ByVal input As String) As Byte()
             Dim num As New Numerics.BigInteger(0)
             For Each c As Char In input
-                num = num * 62 + Base62.Alphabet.IndexOf(c)
+                Dim index As Integer = Base62.Alphabet.IndexOf(c)
+                If index < 0 Then Throw New FormatException("The input holds a character outside the base62 alphabet.")
+                num = num * 62 + index
             Next
 
             Dim data = num.ToByteArray()

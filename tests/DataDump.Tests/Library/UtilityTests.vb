@@ -24,6 +24,13 @@ Public Class UtilityTests
             Assert.Equal(32, cipher.Length)
             Assert.Equal(plain, aes.Decrypt(cipher))
         End Using
+        ' The padding is cut off: the plaintext comes back at its own length.
+        Dim key = Enumerable.Range(1, 24).Select(Function(i) CByte(i)).ToArray()
+        Dim iv = Enumerable.Range(1, 8).Select(Function(i) CByte(i)).ToArray()
+        Using des As New Security.Cryptography.TripleDESCryptoServiceProvider With {.Key = key, .IV = iv},
+              tripleDes As New Utils.Cryptography.TripleDESCrypto(key, iv)
+            Assert.Equal(plain, tripleDes.DecryptBytes(des.CreateEncryptor().TransformFinalBlock(plain, 0, plain.Length)))
+        End Using
     End Sub
 
     <Fact>
@@ -48,6 +55,22 @@ Public Class UtilityTests
         Assert.Equal("1.43 ", 1500000L.ToFormattedString(2))
         Assert.Equal("64.0000 ", 65536L.ToFormattedString(4))
         Assert.Equal("ab", ("ab" & Environment.NewLine).RemoveTrailingNewline())
+    End Sub
+
+    <Fact>
+    Public Sub UTF16Validator_KeepsThePrefixBeforeAnOddTrailingByte()
+        Dim check As New Utils.UTF16Validator(New Byte() {&H41, 0, &H42, 0, &H43})
+        Assert.True(check.DecoderException)
+        Assert.Equal({4, 5}, {check.Length, check.OriginalLength})
+        Assert.Equal("AB", check.Value)
+    End Sub
+
+    <Fact>
+    Public Sub BinaryCodedDecimal_SwapsTimeZoneNibblesOnlyWhenAsked()
+        Dim eightHours = TimeZoneInfo.CreateCustomTimeZone("UTC+8", TimeSpan.FromHours(8), "UTC+8", "UTC+8")
+        Assert.Equal(CByte(&H32), Utils.BinaryCodedDecimal.SetTomeZoneOffset(Date.Now, eightHours, False))
+        Assert.Equal(CByte(&H23), Utils.BinaryCodedDecimal.SetTomeZoneOffset(Date.Now, eightHours, True))
+        Assert.Equal(TimeSpan.FromHours(8), Utils.BinaryCodedDecimal.GetTimeZoneOffset(&H32, False))
     End Sub
 
     <Fact>
