@@ -61,7 +61,8 @@ Partial Public Class CompoundFile
 
             OpenAndRead(fstream)
         Catch ex As Exception
-            ' Rethrow
+            ' A constructor that throws is never disposed, so the file handle is closed before rethrowing.
+            If handleToFile IsNot Nothing Then handleToFile.Dispose()
             Throw
         End Try
     End Sub
@@ -461,8 +462,10 @@ Partial Public Class CompoundFile
         Dim loopIndex As Integer
         For loopIndex = 0 To sectorChain.Count - 1
             bReader.BaseStream.Seek(SectorIdToAbsoluteOffset(sectorChain(loopIndex)), SeekOrigin.Begin)
-            ' Write from array directly to the stream
-            substream.Write(bReader.ReadBytes(m_SectorLength), 0, m_SectorLength)
+            ' Write from array directly to the stream; a last sector cut short by the end of the file is padded with zeros.
+            Dim bytes() As Byte = bReader.ReadBytes(m_SectorLength)
+            ReDim Preserve bytes(m_SectorLength - 1)
+            substream.Write(bytes, 0, m_SectorLength)
         Next
 
         Return substream

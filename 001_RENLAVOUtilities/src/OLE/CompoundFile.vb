@@ -103,7 +103,7 @@ Partial Public Class CompoundFile
 
             s.Append("CLSID.............................".PadRight(34)).Append(BitConverter.ToString(m_Header.CLSID)).AppendLine()
             s.Append("Version...........................".PadRight(34)).Append("v"c).Append(m_Header.MajorVersion.ToString()).Append("."c).Append(m_Header.MinorVersion.ToString()).AppendLine()
-            s.Append("Revision..........................".PadRight(34)).Append(String.Concat("0x", m_Header.RevisionNumber.ToString(), "")).AppendLine()
+            s.Append("Revision..........................".PadRight(34)).Append(String.Concat("0x", m_Header.RevisionNumber.ToString("X"), "")).AppendLine()
             If m_Header.IsUnicode = -2 Then
                 s.Append("Encoding..........................".PadRight(34)).Append(String.Empty).Append(String.Format(" (0x{0:X4})", m_Header.IsUnicode)).Append(" ASCII.").AppendLine()
             Else
@@ -114,25 +114,25 @@ Partial Public Class CompoundFile
             s.Append("Short sector length...............".PadRight(34)).Append(m_Header.ShortSectorLengthPower).Append(String.Concat(" = ", CStr(m_ShortSectorLength), " bytes.")).AppendLine()
             s.Append("Translation count.................".PadRight(34)).Append(m_Header.MiniStreamCutOff).AppendLine()
 
-            s.Append("FAT sector count..................".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.FatSectorID1stLocation(0))).Append(String.Concat(" = ", CStr(m_Header.FatSectorID1stLocation(0)))).Append(String.Concat(" (0x", CStr(SectorIdToAbsoluteOffset(m_Header.FatSectorID1stLocation(0))), "h).")).AppendLine()
+            s.Append("First FAT sector ID...............".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.FatSectorID1stLocation(0))).Append(String.Concat(" = ", CStr(m_Header.FatSectorID1stLocation(0)))).Append(String.Concat(" (0x", SectorIdToAbsoluteOffset(m_Header.FatSectorID1stLocation(0)).ToString("X"), "h).")).AppendLine()
             s.Append("Actual sector count (from file)...".PadRight(34)).Append(m_Header.FatSectorCount).AppendLine()
 
             If m_Header.MasterFatSectorID = -2 Then
-                s.Append("Directory sector count............".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.MasterFatSectorID)).Append(" (no associated sectors).").AppendLine()
+                s.Append("Master FAT sector ID..............".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.MasterFatSectorID)).Append(" (no associated sectors).").AppendLine()
             Else
-                s.Append("Directory sector count............".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.MasterFatSectorID)).Append(String.Concat(" = ", CStr(m_Header.MasterFatSectorID))).Append(String.Concat(" (0x", CStr(SectorIdToAbsoluteOffset(m_Header.MasterFatSectorID)), "h).")).AppendLine()
+                s.Append("Master FAT sector ID..............".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.MasterFatSectorID)).Append(String.Concat(" = ", CStr(m_Header.MasterFatSectorID))).Append(String.Concat(" (0x", SectorIdToAbsoluteOffset(m_Header.MasterFatSectorID).ToString("X"), "h).")).AppendLine()
             End If
 
-            s.Append("Mini FAT sector count.............".PadRight(34)).Append(m_Header.MasterFatSectorCount).AppendLine()
+            s.Append("Master FAT sector count...........".PadRight(34)).Append(m_Header.MasterFatSectorCount).AppendLine()
 
             If m_Header.MiniFatSectorID = -2 Then
-                s.Append("Mini FAT sector count.............".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.MiniFatSectorID)).Append(" (no associated sectors).").AppendLine()
+                s.Append("Mini FAT sector ID................".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.MiniFatSectorID)).Append(" (no associated sectors).").AppendLine()
             Else
-                s.Append("Mini FAT sector count.............".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.MiniFatSectorID)).Append(String.Concat(" = ", CStr(m_Header.MiniFatSectorID))).Append(String.Concat(" (0x", CStr(SectorIdToAbsoluteOffset(m_Header.MiniFatSectorID)), "h).")).AppendLine()
+                s.Append("Mini FAT sector ID................".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.MiniFatSectorID)).Append(String.Concat(" = ", CStr(m_Header.MiniFatSectorID))).Append(String.Concat(" (0x", SectorIdToAbsoluteOffset(m_Header.MiniFatSectorID).ToString("X"), "h).")).AppendLine()
             End If
 
-            s.Append("Master FAT sector count...........".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.DirectorySectorID)).Append(String.Concat(" = ", CStr(m_Header.DirectorySectorID))).Append(String.Concat(" (0x", CStr(SectorIdToAbsoluteOffset(m_Header.DirectorySectorID)), "h).")).AppendLine()
-            s.Append("Master FAT sector count...........".PadRight(34)).Append(m_Header.DirectorySectorCount).AppendLine()
+            s.Append("Directory sector ID...............".PadRight(34)).Append(String.Empty).Append(String.Format("0x{0:X8}", m_Header.DirectorySectorID)).Append(String.Concat(" = ", CStr(m_Header.DirectorySectorID))).Append(String.Concat(" (0x", SectorIdToAbsoluteOffset(m_Header.DirectorySectorID).ToString("X"), "h).")).AppendLine()
+            s.Append("Directory sector count............".PadRight(34)).Append(m_Header.DirectorySectorCount).AppendLine()
 
             s.Append("Bytes in file.....................".PadRight(34)).Append(m_FileStream.Length.ToString("#,##0")).Append(" (").Append(m_FileStream.Length.ToFormattedString()).Append(")"c).AppendLine()
             s.Append("Max addressable sector count......".PadRight(34)).Append(m_maxAddressableSector).AppendLine().AppendLine().AppendLine()
@@ -234,7 +234,7 @@ Partial Public Class CompoundFile
     ''' </summary>
     Public ReadOnly Property PhysicalLength() As Long
         Get
-            Return m_maxAddressableSector * m_SectorLength
+            Return CLng(m_maxAddressableSector) * m_SectorLength
         End Get
     End Property
 

@@ -61,7 +61,7 @@ Public Class DirectoryEntry
 
     Public ReadOnly Property IsPropertySet As Boolean Implements IStorageEntry.IsPropertySet
         Get
-            Return Me.Name.StartsWith(propertySetStreamPrefix)
+            Return Me.Name.StartsWith(propertySetStreamPrefix, StringComparison.Ordinal)
         End Get
     End Property
 

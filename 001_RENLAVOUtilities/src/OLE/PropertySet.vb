@@ -146,8 +146,8 @@ Public Class PropertySet
             Case PropVariantType.VT_R8
                 pv.Data = reader.ReadDouble()
 
-            Case PropVariantType.VT_CY ' 8 byte signed int
-                pv.Data = New Decimal(reader.ReadInt64())
+            Case PropVariantType.VT_CY ' 8 byte signed int, in ten-thousandths
+                pv.Data = Decimal.FromOACurrency(reader.ReadInt64())
 
             Case PropVariantType.VT_DATE
                 Dim value = reader.ReadDouble()
@@ -166,7 +166,7 @@ Public Class PropertySet
                 Dim nBytes = TypedPropertyValue.Get4ByteAlignedValue(length)
                 Dim vector = reader.ReadBytes(length)
                 reader.Skip(nBytes - length)
-                pv.Data = System.Text.Encoding.Unicode.GetString(vector).TrimEnd(Convert.ToChar(0))
+                pv.Data = Text.Encoding.GetEncoding(CodePage).GetString(vector).TrimEnd(Convert.ToChar(0))
 
             Case PropVariantType.VT_ERROR
                 pv.Data = reader.ReadUInt32()
@@ -189,7 +189,11 @@ Public Class PropertySet
                 pv.Data = Nothing
 
             Case PropVariantType.VT_DECIMAL
-                pv.Data = reader.ReadDecimal()
+                ' Stored as reserved, scale and sign, then Hi32 and Lo64; the first four bytes without
+                ' the reserved word are the .NET flags.
+                Dim flags As Integer = reader.ReadInt32() And &HFFFF0000
+                Dim hi As Integer = reader.ReadInt32()
+                pv.Data = New Decimal({reader.ReadInt32(), reader.ReadInt32(), hi, flags})
 
             Case PropVariantType.VT_I1
                 pv.Data = reader.ReadSByte()
@@ -301,8 +305,9 @@ Public Class PropertySet
         Select Case entry.Id
             ' Code page and locale change the section settings and are kept out of Properties.
             Case 1 'PID_CODEPAGE
-                ' Data of Nothing, for example a VT_EMPTY code page, converts to 0.
-                m_codePage = CType(pv.Data, Integer)
+                ' Data of Nothing, for example a VT_EMPTY code page, converts to 0. The VT_I2 value is
+                ' unsigned, so 65001 read as -535 is taken back to 65001.
+                m_codePage = CType(pv.Data, Integer) And &HFFFF
             ' &H80000000 is the Integer -2147483648, matching the signed ID read from the stream.
             Case &H80000000 'PID_LOCALE
                 m_lcid = CType(pv.Data, Integer)

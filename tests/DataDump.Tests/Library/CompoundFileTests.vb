@@ -71,6 +71,32 @@ Public Class CompoundFileTests
         Return b
     End Function
 
+    ''' <summary>A property set stream of one section holding each property ID with its typed value.</summary>
+    Private Shared Function PropertyStream(ParamArray props As (Id As Integer, Value As Byte())()) As Byte()
+        Dim s(47 + 8 + 8 * props.Length) As Byte
+        s(0) = &HFE : s(1) = &HFF
+        Put(s, 24, 1)
+        Put(s, 44, 48)
+        Dim offset = 8 + 8 * props.Length
+        Put(s, 52, props.Length)
+        For i = 0 To props.Length - 1
+            Put(s, 56 + 8 * i, props(i).Id, offset)
+            offset += props(i).Value.Length
+        Next
+        Put(s, 48, offset)
+        Return s.Concat(props.SelectMany(Function(p) p.Value)).ToArray()
+    End Function
+
+    ''' <summary>A 4-byte type, then the little-endian bytes of each part.</summary>
+    Private Shared Function Typed(type As Integer, ParamArray parts As Object()) As Byte()
+        Using ms As New MemoryStream(), w As New BinaryWriter(ms)
+            w.Write(type)
+            For Each p In parts : w.Write(p) : Next
+            w.Flush()
+            Return ms.ToArray()
+        End Using
+    End Function
+
     Private Shared Function Big(length As Integer) As Byte()
         Return Enumerable.Range(0, length).Select(Function(i) CByte((i * 7) Mod 251)).ToArray()
     End Function
@@ -85,6 +111,14 @@ Public Class CompoundFileTests
             Assert.Equal({"Root Entry", "Data", ChrW(5) & "SummaryInformation"}, cf.DirectoryEntries.Select(Function(e) e.Name))
             Assert.Equal({"Root", "Stream", "Stream"}, cf.DirectoryEntries.Select(Function(e) e.Type.ToString()))
             Assert.True(cf.ContainsPropertySet("SummaryInformation"))
+        End Using
+
+        ' 32768 FAT sectors address 4194304 sectors of 512 bytes: 2 GiB, past Integer.
+        Dim big = Build()
+        Put(big, 44, 32768)
+        ReDim Preserve big(512 * 32769 - 1)
+        Using cf As New CompoundFile(New MemoryStream(big))
+            Assert.Equal(2147483648L, cf.PhysicalLength)
         End Using
     End Sub
 
@@ -110,6 +144,15 @@ Public Class CompoundFileTests
             Assert.Equal("Café", section.Properties(2).Data)
             Assert.Equal(3, section.Properties(14).Data)
         End Using
+
+        ' Code page 65001 is the VT_I2 -535 and also decodes VT_BSTR; VT_CY counts ten-thousandths and
+        ' VT_DECIMAL is reserved, scale, sign, Hi32, Lo64.
+        Dim other As New PropertySetStore()
+        other.ReadFrom(PropertyStream((1, Typed(2, &HFDE9S, 0S)), (2, Typed(8, 6, Encoding.UTF8.GetBytes("Café" & vbNullChar), 0S)),
+                                      (3, Typed(6, 123456789L)), (4, Typed(14, 0S, CByte(2), CByte(&H80), 0, 12345L))))
+        Dim utf8 = other.PropertySets.Single()
+        Assert.Equal(65001, utf8.CodePage)
+        Assert.Equal(New Object() {"Café", 12345.6789D, -123.45D}, utf8.Properties.Values.Select(Function(p) p.Data))
     End Sub
 
     <Theory>

@@ -35,13 +35,14 @@ Namespace Serialization.PropertyStore
 
             Try
                 storageSize = br.ReadUInt32()
+                ' Taken before the length check, so that Finally also seeks from here when it fails.
+                pos = br.BaseStream.Position
                 If Not br.CanRead(storageSize) Then
                     Return False
                 End If
 
                 ' Unlike a set's size, this size excludes its own field. A size of 200 read at
                 ' offset 0 ends at 204.
-                pos = br.BaseStream.Position
                 sPropertyStorageEndPos = pos + CLng(storageSize)
 
                 Do While br.BaseStream.Position < sPropertyStorageEndPos

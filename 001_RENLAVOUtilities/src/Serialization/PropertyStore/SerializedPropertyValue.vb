@@ -154,10 +154,10 @@ Namespace Serialization.PropertyStore
         Public Overrides Function ToString() As String
             Select Case Me.KeyType
                 Case PropertyKeyType.IntegerName
-                    Return String.Format("[{0}]= {1} ; {2}", Me.Id, Me.TypedProperty.Value, Me.TypedProperty.Type)
+                    Return String.Format("[{0}]= {1} ; {2}", Me.Id, Me.TypedProperty?.Value, Me.TypedProperty?.Type)
 
                 Case Else ' PropertyKeyType.StringName
-                    Return String.Format("'{0}' = {1} ; {2}", Me.Name, Me.TypedProperty.Value, Me.TypedProperty.Type)
+                    Return String.Format("'{0}' = {1} ; {2}", Me.Name, Me.TypedProperty?.Value, Me.TypedProperty?.Type)
 
             End Select
         End Function

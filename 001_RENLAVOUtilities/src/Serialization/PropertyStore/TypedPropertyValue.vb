@@ -124,7 +124,8 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 					Case PropVariantType.VT_R8
 						Me._value = reader.ReadDouble
 					Case PropVariantType.VT_CY
-						Me._value = New Decimal(reader.ReadInt64)
+						' A count of ten-thousandths.
+						Me._value = Decimal.FromOACurrency(reader.ReadInt64)
 					Case PropVariantType.VT_DATE
 						' FromOADate throws for out-of-range doubles, which the Catch turns into
 						' False.
@@ -151,7 +152,11 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 						Dim variantTypeHead As UInt32 = reader.ReadUInt32
 						Me._value = Nothing
 					Case PropVariantType.VT_DECIMAL
-						Me._value = reader.ReadDecimal
+						' Stored as reserved, scale and sign, then Hi32 and Lo64; the first four bytes
+						' without the reserved word are the .NET flags.
+						Dim flags As Integer = reader.ReadInt32 And &HFFFF0000
+						Dim hi As Integer = reader.ReadInt32
+						Me._value = New Decimal({reader.ReadInt32, reader.ReadInt32, hi, flags})
 
 					Case PropVariantType.VT_FILETIME
 						Me._value = Me.ReadFiletime(reader)
@@ -250,7 +255,8 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 		Dim clipboardFormatTag As Integer = reader.ReadInt32
 		Dim alignedByteCount As Integer = Get4ByteAlignedValue(byteCount)
 
-		Dim bytes As Byte() = reader.ReadBytes(byteCount) ' Padding bytes will be ignored
+		' The byte count includes the four-byte format tag.
+		Dim bytes As Byte() = reader.ReadBytes(byteCount - 4) ' Padding bytes will be ignored
 		reader.Skip(alignedByteCount - byteCount)
 
 		Return bytes
@@ -445,7 +451,7 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 			Case PropVariantType.VT_CY
 				Dim values As New List(Of Decimal)
 				For i As Integer = 0 To CInt(count) - 1
-					values.Add(New Decimal(reader.ReadInt64))
+					values.Add(Decimal.FromOACurrency(reader.ReadInt64))
 				Next
 				Return values.ToArray
 			Case PropVariantType.VT_DATE
