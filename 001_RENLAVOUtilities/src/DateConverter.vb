@@ -105,7 +105,7 @@ Public Class DateConverter
 
 	Public Shared Function FromFiletime(lowValue As UInteger, highValue As UInteger) As DateTime
 		Dim high As ULong = CULng(highValue)
-		Return FromFiletime(CLng(high << 32) + lowValue)
+		Return FromFiletime((high << 32) + lowValue)
 	End Function
 
 	Public Shared Function FromFiletime(ticks As ULong) As DateTime

@@ -81,7 +81,9 @@ Public Class FolderBrowserNative
         If ShellNative.SHILCreateFromPath(SelectedPath, lngPathPidl, Attr) = 0 Then
           If ShellNative.SHCreateShellItem(IntPtr.Zero, IntPtr.Zero, lngPathPidl, shell) = 0 Then
             dialog.SetCurrentItem(shell)
+            Marshal.ReleaseComObject(shell)
           End If
+          Marshal.FreeCoTaskMem(lngPathPidl)
         End If
       End If
 

@@ -204,14 +204,21 @@ Namespace Extensions
             ' UTF-8, 2 for UTF-16, 4 for UTF-32.
             Dim nullSize As Integer = encoding.GetByteCount(vbNullChar)
             Dim terminator(nullSize - 1) As Byte
-            Dim i As Integer = b.IndexOf(terminator)
+            ' Only whole code units are tested, so the zero high byte of one UTF-16 character and
+            ' the zero low byte of the next do not pass for a terminator.
+            Dim i As Integer = -1
+            For u As Integer = 0 To b.Length - nullSize Step nullSize
+                If b.Skip(u).Take(nullSize).SequenceEqual(terminator) Then i = u : Exit For
+            Next
 
-            ' A terminator at the very first byte gives an empty string.
-            If i <= 0 Then Return String.Empty
+            ' A terminator at the very first byte gives an empty string; without one the whole
+            ' field is the string.
+            If i = 0 Then Return String.Empty
+            If i < 0 Then i = b.Length
 
-            Dim p() As Byte = b.Take(i - 1 + nullSize).ToArray
+            Dim p() As Byte = b.Take(i).ToArray
 
-            b.ToList.RemoveRange(0, i - 1 + nullSize)
+            b.ToList.RemoveRange(0, i)
             ReadAsciiString = encoding.GetString(p)
         End Function
 
@@ -313,14 +320,14 @@ Namespace Extensions
             If encoding Is Nothing Then Throw New ArgumentNullException("Character encoding object cannot be null.")
 
             Dim buf As New List(Of Byte)
-            ' Reads in units as wide as one null character and stops when a unit's first byte is
-            ' 0; only that first byte is tested.
+            ' Reads in units as wide as one null character and stops at a unit whose bytes are
+            ' all 0.
             Dim t As Int32 = encoding.GetByteCount(vbNullChar)
             Dim ch() As Byte = reader.ReadBytes(t)
 
-            ' At the end of the stream ReadBytes returns an empty array and First throws
+            ' At the end of the stream ReadBytes returns an empty array and Max throws
             ' InvalidOperationException, so a missing terminator is not tolerated.
-            Do Until ch.First = 0
+            Do Until ch.Max = 0
                 buf.AddRange(ch)
                 ch = reader.ReadBytes(t)
             Loop
@@ -337,11 +344,11 @@ Namespace Extensions
             Dim bc As Integer = encoding.GetByteCount(vbNullChar)
             Dim b() As Byte
 
-            ' Stops at a unit whose first byte is 0, or once the stream end follows a unit. The
+            ' Stops at a unit whose bytes are all 0, or once the stream end follows a unit. The
             ' terminator is consumed and not stored.
             Do
                 b = reader.ReadBytes(bc)
-                If b.First = 0 Then Exit Do
+                If b.Max = 0 Then Exit Do
                 buffer.AddRange(b)
             Loop While reader.BaseStream.Position < reader.BaseStream.Length
 
@@ -664,7 +671,7 @@ Namespace Extensions
         ''' <returns>Returns the stream offset where the variable-length integer starts. If the offset is outside the stream or the last byte is greater than 127, the return value is -1.</returns>
         <Runtime.CompilerServices.Extension()>
         Public Function GetVarIntStartOffset(br As BinaryReader, lastByteOffset As Int64) As Int64
-            If lastByteOffset < 0 OrElse lastByteOffset > br.BaseStream.Length Then Return -1
+            If lastByteOffset < 0 OrElse lastByteOffset >= br.BaseStream.Length Then Return -1
 
             Dim buffer() As Byte
 
@@ -873,10 +880,10 @@ Namespace Extensions
 
             Dim bytes As Byte() = buffer.ToArray
 
-            ' BigInteger reads the bytes as little-endian two's complement. A positive value whose
+            ' BigInteger reads the bytes as little-endian two's complement. A magnitude whose
             ' top byte has bit 7 set therefore gets a zero byte appended, so FF becomes FF 00 =
-            ' 255 instead of -1.
-            If Not isNegative AndAlso (bytes(bytes.Length - 1) And &H80) <> 0 Then
+            ' 255 instead of -1. No chunks give zero.
+            If bytes.Length > 0 AndAlso (bytes(bytes.Length - 1) And &H80) <> 0 Then
                 Array.Resize(bytes, bytes.Length + 1)
                 bytes(bytes.Length - 1) = 0
             End If

@@ -37,11 +37,13 @@ Namespace Extensions
 
             ' Compute a connection to the host address
             Dim hostIP As IPAddress() = Dns.GetHostEntry(ntpHost).AddressList
-            ' Port 123 is NTP. Only the first resolved address is tried.
+            ' Port 123 is NTP. Only the first resolved address is tried, IPv4 or IPv6.
             Dim ep As New IPEndPoint(hostIP(0), 123)
-            Using socketClient As New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
+            Using socketClient As New Socket(ep.AddressFamily, SocketType.Dgram, ProtocolType.Udp)
                ' Connect to host
                socketClient.Connect(ep)
+               ' Without a reply, Receive gives up after 3000 ms and MinValue is returned.
+               socketClient.ReceiveTimeout = 3000
                ' Send network datetime data
                ' Request is always 48 bytes long (could be bigger if using encryption)
                socketClient.Send(networkDateTimeData)

@@ -43,13 +43,13 @@ Namespace Shell
                 Case HiddenId.Beef001D : Return New HiddenItem1D(hiddenItemId, encoding)
                 Case HiddenId.Beef001E : Return New HiddenItem1E(hiddenItemId, encoding)
                 Case HiddenId.Beef0021 : Return New HiddenItem21(hiddenItemId, encoding)
-                Case HiddenId.Beef0024 : Stop
+                Case HiddenId.Beef0024 : Return New HiddenItem24(hiddenItemId, encoding)
                 Case HiddenId.Beef0025 : Return New HiddenItem25(hiddenItemId, encoding)
                 Case HiddenId.Beef0026 : Return New HiddenItem26(hiddenItemId, encoding)
                 Case HiddenId.Beef0027 : Return New HiddenItem27(hiddenItemId, encoding)
                 Case HiddenId.FileAttributes : Return New HiddenItemFileAttributes(hiddenItemId, encoding)
-                Case HiddenId.Beef002B : Stop
-                Case HiddenId.Beef002C : Stop
+                Case HiddenId.Beef002B : Return New HiddenItem2B(hiddenItemId, encoding)
+                Case HiddenId.Beef002C : Return New HiddenItem2C(hiddenItemId, encoding)
                 Case Else
                     Return New HiddenItemUnknown(hiddenItemId, encoding)
             End Select

@@ -67,7 +67,7 @@ Public Module ItemIDListExtensions
             Return Nothing
 
         Catch ex As Exception
-            Return ex.Message.ToString()
+            Return Nothing
         Finally
             ' Frees the native list copy on every path, including the early returns.
             Marshal.FreeCoTaskMem(pidlPointer)
@@ -102,7 +102,7 @@ Public Module ItemIDListExtensions
             Return Nothing
 
         Catch ex As Exception
-            Return ex.Message.ToString()
+            Return Nothing
         Finally
             Marshal.FreeCoTaskMem(pidl)
         End Try

@@ -72,14 +72,15 @@ Public Class ItemPathComponent
                 short_name = reader.ReadNullTerminatedAnsiString(65001)
 
                 ' The last two bytes give the offset of the long-name block; zero or negative
-                ' means there is none, so LongName, Accessed and Created keep their defaults.
+                ' means there is none, so LongName, Accessed and Created keep their defaults, as
+                ' they do when the block fails to read.
                 reader.BaseStream.Seek(-2, SeekOrigin.[End])
                 Dim num1 As Integer = reader.ReadInt16()
                 If num1 <= 0 Then
                     Exit Sub
                 End If
                 Dim nameData = New LongFileNameData(num1)
-                nameData.TryRead(reader)
+                If Not nameData.TryRead(reader) Then Exit Sub
                 long_name = nameData.Name
                 ra = nameData.Accessed
                 ra_created = nameData.Created

@@ -4,8 +4,8 @@ Imports System.Text
 
 Namespace Shell
     ''' <summary>
-    ''' One recycle bin index record. The record size picks the layout, and sizes below 282 are
-    ''' rejected.
+    ''' One recycle bin index record. The record size picks the layout: 280, or 282 as a hidden
+    ''' block passes it, for the narrow one and larger sizes for the wide one; others are rejected.
     ''' </summary>
     Public Class RecycleDataEntry
         Implements IBinaryTryReadable
@@ -39,7 +39,7 @@ Namespace Shell
                 _blockOffset = reader.BaseStream.Position
                 ' Layout: a 260-byte path in the given encoding, then index, drive number,
                 ' deletion FILETIME and file size.
-                If _size = 282 Then
+                If _size = 280 OrElse _size = 282 Then
                     Dim pathData = reader.ReadBytes(260)
                     _OriginalFilePath = _encoding.GetString(pathData).TrimEnd(Convert.ToChar(0))
                     ' A zero first byte marks a removed entry. Its first path character is then

@@ -19,7 +19,7 @@ Public NotInheritable Class ShellFolder
     <DisplayName("Apple Software Update")>
     Public Shared CLSIDAppleSoftwareUpdate As New Guid("{7B81BE6A-CE2B-4676-A29E-EB907A5126C5}")
 
-    <DisplayName("Brieface")>
+    <DisplayName("Briefcase")>
     Public Shared CLSIDBriefcase As New Guid("{85BBD920-42A0-1069-A2E4-08002B30309D}")
 
     <DisplayName("Control Panel")>

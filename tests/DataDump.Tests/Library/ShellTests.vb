@@ -94,6 +94,17 @@ Public Class ShellTests
         Dim unknown = Assert.IsType(Of HiddenItemUnknown)(blocks(1))
         Assert.Equal(data.Skip(36), unknown.Data)
         Assert.Contains("""Id"":""0xBEEF9999""", JsonConvert.SerializeObject(unknown))
+
+        ' Blocks 0024, 002B and 002C have readers of their own that keep the bytes whole.
+        Dim raw = Bytes(CUShort(12), CUShort(0), &HBEEF0024, 1, CUShort(12), CUShort(0), &HBEEF002B, 2, CUShort(12), CUShort(0), &HBEEF002C, 3)
+        Dim kept As New HiddenItems(Encoding.UTF8)
+        Assert.True(kept.TryRead(Reader(raw)))
+        Assert.Equal({GetType(HiddenItem24), GetType(HiddenItem2B), GetType(HiddenItem2C)}, kept.Select(Function(i) i.GetType()))
+        ' A recycle bin index record of the 280-byte layout: path, index, drive, deletion time, size.
+        Dim entry As New RecycleDataEntry(Encoding.ASCII, 280)
+        Assert.True(entry.TryRead(Reader(Bytes(Encoding.ASCII.GetBytes("C:\a.txt".PadRight(260, vbNullChar)), 4, 2, ticks, 100UI))))
+        Assert.Equal("C:\a.txt", entry.OriginalFilePath)
+        Assert.Equal(written, entry.DeletedDate)
     End Sub
 
     <Fact>
@@ -177,11 +188,24 @@ Public Class ShellTests
     End Sub
 
     <Fact>
-    Public Sub TypedPropertyValue_PadsVectorsToFourBytesAndRejectsBadPadding()
+    Public Sub TypedPropertyValue_ReadsOleLayoutsAndPadsToFourBytes()
         Dim br = Reader(Bytes(CUShort(&H1000 Or PropVariantType.VT_I2), CUShort(0), 3UI, 1S, 2S, 3S, 0S, &H7E57UI))
         Dim vector As New TypedPropertyValue(65001)
         Assert.True(vector.TryRead(br))
         Assert.Equal(New Short() {1, 2, 3}, vector.Value)
+        Assert.Equal(&H7E57UI, br.ReadUInt32())
+
+        ' VT_CY counts ten-thousandths, alone or in a vector; VT_DECIMAL is reserved, scale, sign,
+        ' Hi32, Lo64; a VT_CF size of 7 counts the format tag, so 3 data bytes and 1 padding byte follow.
+        br = Reader(Bytes(CUShort(PropVariantType.VT_CY), CUShort(0), 123456789L,
+                          CUShort(&H1000 Or PropVariantType.VT_CY), CUShort(0), 1UI, -25000L,
+                          CUShort(PropVariantType.VT_DECIMAL), CUShort(0), 0S, CByte(2), CByte(&H80), 0, 12345L,
+                          CUShort(PropVariantType.VT_CF), CUShort(0), 7, 3, CByte(1), CByte(2), CByte(3), CByte(0), &H7E57UI))
+        For Each expected In New Object() {12345.6789D, New Decimal() {-2.5D}, -123.45D, New Byte() {1, 2, 3}}
+            Dim typed As New TypedPropertyValue(65001)
+            Assert.True(typed.TryRead(br))
+            Assert.Equal(expected, typed.Value)
+        Next
         Assert.Equal(&H7E57UI, br.ReadUInt32())
 
         Assert.False(New TypedPropertyValue(65001).TryRead(Reader(Bytes(CUShort(PropVariantType.VT_I4), CUShort(1), 5))))

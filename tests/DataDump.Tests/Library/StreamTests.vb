@@ -109,4 +109,24 @@ Public Class StreamTests
             Assert.Throws(Of Utils.SecureIoException)(Function() reader.ReadRawVarint64())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub BinaryReader_ReadsTerminatedStringsAndSignedBigIntegers()
+        ' U+0100 has a zero low byte in UTF-16.
+        Dim text = "A" & ChrW(&H100) & "B"
+        Dim unicode = Encoding.Unicode.GetBytes(text & vbNullChar)
+        Dim data = unicode.Concat(unicode).Concat(Encoding.ASCII.GetBytes("abcd")).
+            Concat(Encoding.Unicode.GetBytes(ChrW(&H100) & vbNullChar)).Concat(New Byte() {&H11, &HFF, 0}).ToArray()
+        Using reader As New BinaryReader(New MemoryStream(data))
+            Assert.Equal(text, reader.ReadNullTerminatedString(Encoding.Unicode))
+            Assert.Equal(text, reader.ReadNullTerminatedAnsiString(Encoding.Unicode))
+            ' A field filled to its end has no terminator; a UTF-16 terminator is left out whole.
+            Assert.Equal("abcd", reader.ReadAsciiString(Encoding.ASCII, 4))
+            Assert.Equal(CStr(ChrW(&H100)), reader.ReadAsciiString(Encoding.Unicode, 4))
+            ' Header &H11 is negative with one chunk, here of one byte, the magnitude 255; a
+            ' header of no chunks gives zero.
+            Assert.Equal("-255", reader.ReadBigInteger(1).ToString())
+            Assert.Equal("0", reader.ReadBigInteger().ToString())
+        End Using
+    End Sub
 End Class
