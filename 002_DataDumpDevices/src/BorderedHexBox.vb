@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Hex view that can draw its own border in the current skin's text-border color. It reapplies skin
-''' colors whenever the default look and feel changes.
+''' colors whenever the default look and feel changes, until it is disposed.
 ''' </summary>
 Friend NotInheritable Class BorderedHexBox
   Inherits Be.Windows.Forms.HexBox
@@ -22,6 +22,9 @@ Friend NotInheritable Class BorderedHexBox
     Me._borderColor = Color.LightGray
     Me._showBorder = False
     AddHandler DevExpress.LookAndFeel.UserLookAndFeel.Default.StyleChanged, AddressOf Me.OnLookAndFeelStyleChanged
+    AddHandler Disposed, Sub(sender As Object, e As EventArgs)
+                           RemoveHandler DevExpress.LookAndFeel.UserLookAndFeel.Default.StyleChanged, AddressOf Me.OnLookAndFeelStyleChanged
+                         End Sub
   End Sub
 
   Public Function GetShowBorder() As Boolean

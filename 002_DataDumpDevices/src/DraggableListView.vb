@@ -132,7 +132,8 @@ Friend NotInheritable Class DraggableListView
         Try
             If Items.Count > 0 Then
                 If _index = Items.Count Then
-                    Items(Items.Count - 1).Selected = True
+                    _index = Items.Count - 1
+                    Items(_index).Selected = True
                 Else
                     Items(_index).Selected = True
                 End If

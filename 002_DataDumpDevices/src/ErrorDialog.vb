@@ -77,8 +77,9 @@ Friend Class ErrorDialog
         Dim pnt0 As Point = New Point(0, 0)
         Dim pnt1 As Point = New Point(Me.HeaderPanel.Width, Me.HeaderPanel.Height)
 
-        Dim lgb As LinearGradientBrush = New LinearGradientBrush(pnt0, pnt1, maroonColor, closeColor)
-        e.Graphics.FillRectangle(lgb, 0, 0, Me.HeaderPanel.Width, Me.HeaderPanel.Height)
+        Using lgb As LinearGradientBrush = New LinearGradientBrush(pnt0, pnt1, maroonColor, closeColor)
+            e.Graphics.FillRectangle(lgb, 0, 0, Me.HeaderPanel.Width, Me.HeaderPanel.Height)
+        End Using
     End Sub
 
     Private Sub buildReportHeader(CachedErrorText As System.Text.StringBuilder)

@@ -37,6 +37,8 @@ Friend NotInheritable Class EvfImageReader
         Dim baseName As String = Path.GetFileNameWithoutExtension(currentPath)
         Dim folder As String = Path.GetDirectoryName(currentPath)
         Dim extension As String = Path.GetExtension(currentPath).ToLowerInvariant
+        ' The temporary extension has two parts, of which GetExtension gives only the last.
+        If currentPath.ToLowerInvariant.EndsWith(".evf.tmp") Then extension = ".evf.tmp"
 
         ' An unrecognised extension leaves kind at its default value, and that value is still used
         ' to build the next segment's file name.
@@ -67,6 +69,7 @@ Friend NotInheritable Class EvfImageReader
             If position = 0 Then
                 Try : segmentNumber = ReadFileHeader(reader)
                 Catch ex As Exception
+                    reader.Close()
                     errorMessage = ex.Message
                     errorDetails = StatusResources.GetStatusText11
                     Return False
@@ -81,10 +84,12 @@ Friend NotInheritable Class EvfImageReader
             Try
                 section = ReadSectionHeader(reader)
             Catch ex As Streams.InvalidImageException
+                reader.Close()
                 errorMessage = ex.Message
                 errorDetails = StatusResources.GetStatusText11
                 Return False
             Catch ex As Exception
+                reader.Close()
                 errorMessage = ex.Message
                 errorDetails = StatusResources.GetStatusText11
                 Return False

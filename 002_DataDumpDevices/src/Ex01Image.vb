@@ -91,6 +91,7 @@ Friend NotInheritable Class Ex01Image
                ' every file.
                firstTag = -1
             Catch ex As Exception
+               a_br.Close()
                Me.asLastMessage = ex.Message
                Me.ass_actionSuggestion = StatusResources.GetStatusText11()
                Return False
@@ -106,10 +107,12 @@ Friend NotInheritable Class Ex01Image
          Try
             rec = ReadRecord(a_br)
          Catch ex As InvalidImageException
+            a_br.Close()
             Me.asLastMessage = ex.Message
             Me.ass_actionSuggestion = StatusResources.GetStatusText11()
             Return False
          Catch ex As Exception
+            a_br.Close()
             Me.asLastMessage = ex.Message
             Me.ass_actionSuggestion = StatusResources.GetStatusText11()
             Return False
@@ -120,6 +123,7 @@ Friend NotInheritable Class Ex01Image
             ' Only these three tags may open a segment file; any other value rejects the image
             ' before the chain is followed.
             If firstTag <> &HD AndAlso firstTag <> &H7 AndAlso firstTag <> &HF Then
+               a_br.Close()
                Me.asLastMessage = String.Format(StatusResources.GetStatusText9(), Me.asCurrentFile)
                Me.ass_actionSuggestion = StatusResources.GetStatusText11()
                Return False
@@ -133,6 +137,7 @@ Friend NotInheritable Class Ex01Image
          If rec.Tag = 0 AndAlso rec.RecordSize = 0 AndAlso rec.DataSize = 0 AndAlso lastLoc >= &H40 Then
             rec.Next = CULng(lastLoc - &H40)
          ElseIf Not [Enum].IsDefined(GetType(Ex01Stream.LinkTag), CInt(rec.Tag)) Then
+            a_br.Close()
             Me.asLastMessage = String.Format(StatusResources.GetStatusText9(), Me.asCurrentFile)
             Me.ass_actionSuggestion = StatusResources.GetStatusText11()
             Return False

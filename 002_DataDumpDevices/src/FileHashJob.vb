@@ -151,6 +151,8 @@ Friend NotInheritable Class FileHashJob
 
     'Copy extent from file source to file destination
     Public Sub Begin(stream As Stream, start As Long, length As Long, destination As String, hashType As HashAlgorithmKind)
+        If _Worker.IsBusy Then Return
+
         _Stream = stream
         _StreamLength = stream.Length
 
@@ -161,8 +163,6 @@ Friend NotInheritable Class FileHashJob
 
         _Destination = destination
         _HashType = hashType
-
-        If _Worker.IsBusy Then Return
 
         _Worker.RunWorkerAsync()
 
@@ -292,11 +292,10 @@ Friend NotInheritable Class FileHashJob
         'Seek source to rigth position
         sourceReader.BaseStream.Seek(_StartPosition, SeekOrigin.Begin)
 
-        ' FileMode.Create overwrites an existing destination file.
-        Using destinationStream As New FileStream(_Destination, FileMode.Create, FileAccess.Write, FileShare.Write)
-
-            'Calculate hash
-            Dim hashEngine As HashAlgorithm = GetHashEngine(_HashType)
+        ' FileMode.Create overwrites an existing destination file. The hash engine, Nothing when no
+        ' algorithm is chosen, is disposed with it.
+        Using destinationStream As New FileStream(_Destination, FileMode.Create, FileAccess.Write, FileShare.Write),
+              hashEngine As HashAlgorithm = GetHashEngine(_HashType)
 
             For i As Long = 0L To copies - 1
 

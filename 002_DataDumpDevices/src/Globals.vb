@@ -72,12 +72,12 @@ Friend NotInheritable Class SourceLoader
     End Function
 
     ''' <summary>
-    ''' A call made while a load is still running only replaces the path. No second load starts, and
-    ''' the running load reads _filename again wherever it uses it.
+    ''' A call made while a load is still running is ignored, so the running load keeps its path.
     ''' </summary>
     Public Sub LoadSource(filename As String)
+        If _worker.IsBusy Then Return
         _filename = filename
-        If Not _worker.IsBusy Then _worker.RunWorkerAsync()
+        _worker.RunWorkerAsync()
     End Sub
 
 #Region "Worker Thread Callbacks"
@@ -159,7 +159,6 @@ Friend NotInheritable Class SourceLoader
 
                 _stream = New SegmentedStream(_filename)
                 _dataSourceSize = _stream.Length
-                SendReport(worker, SourceMode.Completed)
 
                 Return successful
             Case SourceType.Unknown, SourceType.Raw, SourceType.Image
@@ -176,7 +175,6 @@ Friend NotInheritable Class SourceLoader
                 ' but not writers.
                 _stream = New FileStream(_filename, FileMode.Open, FileAccess.Read, FileShare.Read)
                 _dataSourceSize = _stream.Length
-                SendReport(worker, SourceMode.Completed)
 
                 Return successful
             Case SourceType.EnCase
@@ -202,6 +200,7 @@ Friend NotInheritable Class SourceLoader
                 _dataSourceSize = _stream.Length
             Case Else
                 Log.Error("Try called on unsupported data source of type {type}", _sourceType)
+                Throw New NotSupportedException($"Can't open '{_filename}'. Unsupported data source type {_sourceType}.")
         End Select
 
         Return True

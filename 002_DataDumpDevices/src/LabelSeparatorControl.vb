@@ -15,7 +15,7 @@ Friend NotInheritable Class LabelSeparatorControl
     Public Sub New()
         InitializeComponent()
 
-        ' Skin colours are reapplied whenever the default look-and-feel changes.
+        ' Skin colours are reapplied whenever the default look-and-feel changes, until disposed.
         AddHandler UserLookAndFeel.Default.StyleChanged, AddressOf OnStyleChanged
         SetLook(UserLookAndFeel.Default)
 
@@ -92,12 +92,15 @@ Friend NotInheritable Class LabelSeparatorControl
         SetLook(look)
     End Sub
 
+    Private Sub Control_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        RemoveHandler UserLookAndFeel.Default.StyleChanged, AddressOf OnStyleChanged
+    End Sub
+
     Private Sub Control_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
         ' The line sits 5 px below the caption, so a label at top 0 and 21 px tall gives y = 26.
         Dim startY As Integer = L_Section.Top + L_Section.Height + 5
-        Dim pen As New Pen(_borderColor)
-        Using g = CreateGraphics()
-            g.DrawLine(pen, New Point(0, startY), New Point(Width, startY))
+        Using pen As New Pen(_borderColor)
+            e.Graphics.DrawLine(pen, New Point(0, startY), New Point(Width, startY))
         End Using
     End Sub
 End Class

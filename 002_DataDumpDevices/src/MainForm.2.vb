@@ -603,6 +603,7 @@ Partial Friend NotInheritable Class MainForm
                 SetSource(_fileIndex.GetSourcePath(), _fileIndex.GetSourceType())
                 ' A new source drops the previous output file, so the user must choose it again.
                 ClearFilePath()
+                _reader?.Close()
                 _sourceStream = _fileIndex.GetStream()
                 _reader = New BinaryReader(_sourceStream)
                 ' The preview starts at LBA 0 of the new source.
@@ -613,6 +614,7 @@ Partial Friend NotInheritable Class MainForm
                 ClearFilePath()
                 ' SetSource has just stored the device ID in _reportTitle, and the disk stream is
                 ' opened by that name. SetSource must therefore run before this line.
+                _reader?.Close()
                 _sourceStream = New DiskStream(_reportTitle)
                 _reader = New BinaryReader(_sourceStream)
                 ShowDataAt(_reader, 0)
@@ -752,9 +754,9 @@ Partial Friend NotInheritable Class MainForm
                         _byteOffset = _byteRate
                     End If
 
-                    ' Set new end
+                    ' Set new end, no further than the LBA count
                     If _byteOffset > _currentOffset Then
-                        _currentOffset = _byteOffset + _selectionLength
+                        _currentOffset = Math.Min(_byteOffset + _selectionLength, _byteRate)
                         SetSpinValue(GetSecondSpin(), _currentOffset)
                         SetTrackPosition(GetSecondTrackBar(), _currentOffset)
                     End If

@@ -180,6 +180,7 @@ Partial Friend NotInheritable Class MainForm
 
             Me.RefreshRanges()
         Catch ex As Exception
+            XtraMessageBox.Show(ex.Message, StringDecoder.Decode(1691296288), MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Runs in Finally so the suppression flag is always cleared, even when a step throws.
             Me.ResumeEvents()
@@ -209,6 +210,7 @@ Partial Friend NotInheritable Class MainForm
             ' Bytes load after the ranges refresh, always from the newly computed start offset.
             Me.ShowDataAt(Me._reader, Me._byteOffset)
         Catch ex As Exception
+            XtraMessageBox.Show(ex.Message, StringDecoder.Decode(1691296288), MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Me.ResumeEvents()
         End Try

@@ -33,21 +33,24 @@ Public Class SourcesTests
 
     ''' <summary>
     ''' Loads path as the main form does, on the window thread that takes the loader's reports, and
-    ''' returns its last report.
+    ''' returns its last report and the count of reports after Loading, once its worker is done.
     ''' </summary>
-    Private Shared Function Load(file As String) As (Loader As SourceLoader, Mode As SourceMode, Message As String)
+    Private Shared Function Load(file As String) As (Loader As SourceLoader, Mode As SourceMode, Message As String, Reports As Integer)
         Dim mode As SourceMode = SourceMode.Loading
         Dim message As String = Nothing
+        Dim reports As Integer = 0
         Dim loader As New SourceLoader(Sub(state, text)
                                            If state = SourceMode.Loading Then Return
                                            mode = state
                                            message = text
+                                           reports += 1
                                        End Sub)
+        Dim worker = DirectCast(GetType(SourceLoader).GetField("_worker", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(loader), ComponentModel.BackgroundWorker)
         OnFormThread(Sub()
                          loader.LoadSource(file)
-                         PumpUntil(Function() mode <> SourceMode.Loading, 10000)
+                         PumpUntil(Function() mode <> SourceMode.Loading AndAlso Not worker.IsBusy, 10000)
                      End Sub)
-        Return (loader, mode, message)
+        Return (loader, mode, message, reports)
     End Function
 
     ''' <summary>Reads the whole stream with one call that asks for more than it holds.</summary>
@@ -160,6 +163,7 @@ Public Class SourcesTests
         Dim result = Load(Write("disk.dd", data))
 
         Assert.Equal(SourceMode.Loaded, result.Mode)
+        Assert.Equal(1, result.Reports)
         Assert.Equal(SourceType.Raw, result.Loader.GetSourceType())
         Assert.Equal(5000L, result.Loader.GetLength())
         Assert.Equal(data, ReadAll(result.Loader.GetStream()))
@@ -176,6 +180,7 @@ Public Class SourcesTests
         Dim result = Load(Path.Combine(_folder, "disk.001"))
 
         Assert.Equal(SourceMode.Loaded, result.Mode)
+        Assert.Equal(1, result.Reports)
         Assert.Equal(SourceType.SplitRaw, result.Loader.GetSourceType())
         Dim stream = result.Loader.GetStream()
         ' The set ends at the first missing number; a read crosses the files.

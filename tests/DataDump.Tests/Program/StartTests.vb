@@ -131,6 +131,16 @@ Public Class StartTests
                          Assert.Equal(512L, shown.Length)
                          Assert.Equal(8, shown.ReadByte(0))
                          Assert.Equal(8, shown.ReadByte(511))
+
+                         ' Sectors 8 to 12, then the start spinner moved to 14, past the end (its handler
+                         ' called as the spinners' dispatch calls it): the end follows it by the length,
+                         ' but no further than the 16 sectors.
+                         form.GetSecondTrackBar().Value = 7500000
+                         form.GetFirstSpin().Value = 14
+                         GetType(MainForm).GetMethod("OnOffsetChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {form.GetFirstSpin()})
+                         Assert.Equal(16D, form.GetSecondSpin().Value)
+                         Assert.Equal(2D, form.GetThirdSpin().Value)
+                         Assert.Equal(14, form.GetFilterSettings().ByteProvider.ReadByte(0))
                      End Sub, image)
         Finally
             IO.File.Delete(image)
@@ -147,7 +157,19 @@ Public Class StartTests
             settings.SetMode(CInt(HashAlgorithmKind.SHA512))
             ' The palette is saved as the main window closes.
             UserLookAndFeel.Default.SetSkinStyle("DevExpress Style", "Dark Side")
-            WithForm(Sub(form) form.Close())
+            Dim separator As LabelSeparatorControl = Nothing
+            Dim hexView As BorderedHexBox = Nothing
+            WithForm(Sub(form)
+                         separator = DirectCast(form.Controls.Find("_viewSettings", True).Single(), LabelSeparatorControl)
+                         hexView = form.GetFilterSettings()
+                         form.Close()
+                     End Sub)
+            ' The closed window's separator and hex view take no more style changes.
+            separator.SetAccentColor(Drawing.Color.Red)
+            hexView.BackColor = Drawing.Color.Red
+            UserLookAndFeel.Default.SetSkinStyle("DevExpress Style", "Dark Side")
+            Assert.Equal(Drawing.Color.Red, separator.GetAccentColor())
+            Assert.Equal(Drawing.Color.Red, hexView.BackColor)
 
             Dim nextRun As AppSettings = DirectCast(Activator.CreateInstance(GetType(AppSettings), True), AppSettings)
             Assert.Equal(Path.GetTempPath(), nextRun.GetFolderPath())
