@@ -15,24 +15,16 @@ Public Class TripleDESCrypto
     Public Function DecryptBytes(ByVal buffer As Byte()) As Byte()
         Using stream = New MemoryStream(buffer)
             Using crypt As New CryptoStream(stream, tripleDes.CreateDecryptor(), CryptoStreamMode.Read)
-                ' The buffer takes the ciphertext length; it is cut to the plaintext read, which
-                ' the removed padding makes shorter.
-                Dim result As Byte() = New Byte(stream.Length - 1) {}
-                Dim count As Integer = 0
+                Dim result As Byte()
                 Try
-                    ' Read may return less than asked, so it is called until the end.
-                    Dim read As Integer
-                    Do
-                        read = crypt.Read(result, count, result.Length - count)
-                        count += read
-                    Loop While read > 0
+                    ' Read to the end, so the result has the plaintext's length, without the padding.
+                    result = Extensions.StreamExtension.ToArray(crypt)
                 Catch ex As CryptographicException
 
                     Throw
 
                 End Try
 
-                Array.Resize(result, count)
                 Return result
 
             End Using
