@@ -322,14 +322,14 @@ Namespace Extensions
             Dim buf As New List(Of Byte)
             ' Reads in units as wide as one null character and stops at a unit whose bytes are
             ' all 0.
-            Dim t As Int32 = encoding.GetByteCount(vbNullChar)
-            Dim ch() As Byte = reader.ReadBytes(t)
+            Dim unitSize As Int32 = encoding.GetByteCount(vbNullChar)
+            Dim ch() As Byte = reader.ReadBytes(unitSize)
 
             ' At the end of the stream ReadBytes returns an empty array and Max throws
             ' InvalidOperationException, so a missing terminator is not tolerated.
             Do Until ch.Max = 0
                 buf.AddRange(ch)
-                ch = reader.ReadBytes(t)
+                ch = reader.ReadBytes(unitSize)
             Loop
 
             Return encoding.GetString(buf.ToArray)
@@ -443,7 +443,7 @@ Namespace Extensions
         Public Function ReadUnicodeStringWithMaxLength(ByVal reader As IO.BinaryReader, ByVal maxByteLength As Int32) As String
             ReadUnicodeStringWithMaxLength = String.Empty
 
-            Dim sceneStartOffset As Int64 = reader.BaseStream.Position
+            Dim startOffset As Int64 = reader.BaseStream.Position
             Dim fileLength As Int64 = reader.BaseStream.Length
             Dim b1 As Byte
             Dim b2 As Byte
@@ -462,7 +462,7 @@ Namespace Extensions
                 If totalByteLength >= maxByteLength Then Exit Do
             Loop
 
-            Dim byteCount As Int32 = (reader.BaseStream.Position - sceneStartOffset)
+            Dim byteCount As Int32 = (reader.BaseStream.Position - startOffset)
 
             If byteCount = 0 Then Return String.Empty
 
@@ -740,9 +740,9 @@ Namespace Extensions
             Do
                 Dim b As Byte = br.ReadByte
 
-                Dim tmp As UInt32 = (b And &H7F)
+                Dim group As UInt32 = (b And &H7F)
 
-                result = (result << 7) Or tmp
+                result = (result << 7) Or group
                 If ((b And &H80) = 0) Then Return result
 
                 i += 1
@@ -750,8 +750,8 @@ Namespace Extensions
 
             ' A ninth byte is taken whole, so 8 × 7 + 8 = 64 bits fill the result. Example: 81 00
             ' gives (1 << 7) Or 0 = 128.
-            Dim bb As Byte = br.ReadByte
-            result = (result << 8) Or bb
+            Dim lastByte As Byte = br.ReadByte
+            result = (result << 8) Or lastByte
 
             Return result
         End Function
@@ -779,32 +779,32 @@ Namespace Extensions
 
         <System.Runtime.CompilerServices.Extension()>
         Public Function ReadRawVarint32(ByVal br As IO.BinaryReader) As UInt32
-            Dim result As UInteger = 0UI, num As Integer = 0
+            Dim result As UInteger = 0UI, shift As Integer = 0
 
             Do
-                Dim num2 As Int32 = br.ReadByte
+                Dim b As Int32 = br.ReadByte
 
-                If num2 = -1 Then Throw SecureIoException.CreateError2()
+                If b = -1 Then Throw SecureIoException.CreateError2()
 
                 ' Only the low 32 bits are kept; at shift 28 the upper bits of the fifth group
                 ' fall off the UInteger.
-                result = result Or (CUInt(num2 And &H7F) << num)
-                num += 7
-                If (num2 And &H80) = 0 Then
+                result = result Or (CUInt(b And &H7F) << shift)
+                shift += 7
+                If (b And &H80) = 0 Then
                     Return result
                 End If
-            Loop While num < 32
+            Loop While shift < 32
 
             ' Bytes 6 to 10 of a longer encoding are consumed but add nothing, so the stream ends
             ' after the whole value. More than 10 bytes throws.
-            While num < 64
-                Dim num3 As Int32 = br.ReadByte
+            While shift < 64
+                Dim b As Int32 = br.ReadByte
 
-                If num3 = -1 Then Throw SecureIoException.CreateError2()
+                If b = -1 Then Throw SecureIoException.CreateError2()
 
-                If 0 = (num3 And &H80) Then Return result
+                If 0 = (b And &H80) Then Return result
 
-                num += 7
+                shift += 7
             End While
             Throw SecureIoException.CreateError4()
         End Function
