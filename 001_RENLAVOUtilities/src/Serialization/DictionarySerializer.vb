@@ -24,11 +24,11 @@ Public Class DictionarySerializer
             Return
         End If
 
-        Dim prime As New Dictionary(Of Integer, Object)()
-        Deserialize(buffer, prime)
+        Dim integerKeyed As New Dictionary(Of Integer, Object)()
+        Deserialize(buffer, integerKeyed)
         dictionary = New Dictionary(Of T, Object)()
 
-        For Each kvp In prime
+        For Each kvp In integerKeyed
             ' T must be an enumeration or Enum.ToObject throws. Integer keys with no named member
             ' still come back as raw enum values.
             dictionary.Add(CType([Enum].ToObject(GetType(T), kvp.Key), T), kvp.Value)
@@ -218,13 +218,13 @@ Public Class DictionarySerializer
         End If
 
 
-        Dim prime As New Dictionary(Of Int32, Object)()
+        Dim integerKeyed As New Dictionary(Of Int32, Object)()
 
         For Each kvp In dictionary
-            prime.Add(System.Convert.ToInt32(kvp.Key), kvp.Value)
+            integerKeyed.Add(System.Convert.ToInt32(kvp.Key), kvp.Value)
         Next
 
-        Return Serialize(prime)
+        Return Serialize(integerKeyed)
     End Function
 
     Public Shared Function Serialize(ByVal dictionary As Dictionary(Of Int32, Object)) As Byte()
@@ -527,8 +527,8 @@ Public Class DictionarySerializer
                 Dim values As New List(Of Object)()
 
                 For i As Integer = 0 To _len - 1
-                    Dim t = reader.ReadInt32()
-                    Dim value = ReadObject(reader, t)
+                    Dim kind = reader.ReadInt32()
+                    Dim value = ReadObject(reader, kind)
                     values.Add(value)
                 Next
 
@@ -538,13 +538,13 @@ Public Class DictionarySerializer
                 Dim values = New Dictionary(Of String, Object)()
 
                 For i As Integer = 0 To _len - 1
-                    Dim t = reader.ReadInt32()
-                    Dim tkey = ReadObject(reader, t)
-                    t = reader.ReadInt32()
-                    Dim tvalue = ReadObject(reader, t)
+                    Dim kind = reader.ReadInt32()
+                    Dim key = ReadObject(reader, kind)
+                    kind = reader.ReadInt32()
+                    Dim item = ReadObject(reader, kind)
                     ' Keys are read as typed objects and written with the String kind, so ToString
                     ' gives back the original key.
-                    values.Add(tkey.ToString(), tvalue)
+                    values.Add(key.ToString(), item)
                 Next
 
                 Return values
@@ -553,11 +553,11 @@ Public Class DictionarySerializer
                 Dim values = New Dictionary(Of Integer, Object)()
 
                 For i As Integer = 0 To _len - 1
-                    Dim t = reader.ReadInt32()
-                    Dim tkey = ReadObject(reader, t)
-                    t = reader.ReadInt32()
-                    Dim tvalue = ReadObject(reader, t)
-                    values.Add(CInt(tkey), tvalue)
+                    Dim kind = reader.ReadInt32()
+                    Dim key = ReadObject(reader, kind)
+                    kind = reader.ReadInt32()
+                    Dim item = ReadObject(reader, kind)
+                    values.Add(CInt(key), item)
                 Next
 
                 Return values
@@ -657,9 +657,9 @@ Public Class DictionarySerializer
                 ' Elements are typed one by one, so an unsupported element throws
                 ' ApplicationException mid-write.
                 For Each obj In _value
-                    Dim t = GetDictionaryValueType(obj)
-                    writer.Write(CType(t, Integer))
-                    WriteDictionaryValue(writer, obj, t)
+                    Dim kind = GetDictionaryValueType(obj)
+                    writer.Write(CType(kind, Integer))
+                    WriteDictionaryValue(writer, obj, kind)
                 Next
             Case ValueKind.StringObjectDictionary
                 Dim _value = CType(value, Dictionary(Of String, Object))
@@ -668,24 +668,24 @@ Public Class DictionarySerializer
                 For Each kvp In _value
                     ' Keys carry a kind code too, because the reader decodes them through
                     ' ReadObject like any value.
-                    Dim tkey = GetDictionaryValueType(kvp.Key)
-                    writer.Write(CType(tkey, Integer))
-                    WriteDictionaryValue(writer, kvp.Key, tkey)
-                    Dim tvalue = GetDictionaryValueType(kvp.Value)
-                    writer.Write(CType(tvalue, Integer))
-                    WriteDictionaryValue(writer, kvp.Value, tvalue)
+                    Dim keyKind = GetDictionaryValueType(kvp.Key)
+                    writer.Write(CType(keyKind, Integer))
+                    WriteDictionaryValue(writer, kvp.Key, keyKind)
+                    Dim itemKind = GetDictionaryValueType(kvp.Value)
+                    writer.Write(CType(itemKind, Integer))
+                    WriteDictionaryValue(writer, kvp.Value, itemKind)
                 Next
             Case ValueKind.IntegerObjectDictionary
                 Dim _value = CType(value, Dictionary(Of Integer, Object))
                 writer.Write(_value.Count)
 
                 For Each kvp In _value
-                    Dim tkey = GetDictionaryValueType(kvp.Key)
-                    writer.Write(CType(tkey, Integer))
-                    WriteDictionaryValue(writer, kvp.Key, tkey)
-                    Dim tvalue = GetDictionaryValueType(kvp.Value)
-                    writer.Write(CType(tvalue, Integer))
-                    WriteDictionaryValue(writer, kvp.Value, tvalue)
+                    Dim keyKind = GetDictionaryValueType(kvp.Key)
+                    writer.Write(CType(keyKind, Integer))
+                    WriteDictionaryValue(writer, kvp.Key, keyKind)
+                    Dim itemKind = GetDictionaryValueType(kvp.Value)
+                    writer.Write(CType(itemKind, Integer))
+                    WriteDictionaryValue(writer, kvp.Value, itemKind)
                 Next
             Case ValueKind.Unknown
                 ' A value must be classified before it is written. This kind has no payload
