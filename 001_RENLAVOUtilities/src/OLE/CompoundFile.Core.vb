@@ -429,7 +429,7 @@ Partial Public Class CompoundFile
         Dim substream As New MemoryStream()
         Dim loopIndex As Integer
         Dim bReader As BinaryReader = New BinaryReader(m_FileStream)
-        Dim sectorToRead As Integer = CInt(SectorLength + GetStreamPosition(sectorChain.Count, m_SectorLength, streamLength))
+        Dim bytesInLastSector As Integer = CInt(SectorLength + GetStreamPosition(sectorChain.Count, m_SectorLength, streamLength))
 
         For loopIndex = 0 To sectorChain.Count - 1
             ' Don't read in anymore bytes than required - extremely important to consider long files 
@@ -440,8 +440,8 @@ Partial Public Class CompoundFile
             Dim bytes() As Byte = Nothing
 
             ' The final loop
-            If loopIndex = sectorChain.Count - 1 AndAlso sectorToRead <> 0 Then
-                bytes = bReader.ReadBytes(sectorToRead)
+            If loopIndex = sectorChain.Count - 1 AndAlso bytesInLastSector <> 0 Then
+                bytes = bReader.ReadBytes(bytesInLastSector)
             Else
                 bytes = bReader.ReadBytes(m_SectorLength)
             End If
@@ -484,21 +484,21 @@ Partial Public Class CompoundFile
         ' entry of the file. The chain of sectors of the root entry can 
         ' therefore be determined, then traversed to read in the short sectors
         ' from the stream.
-        Dim sectorToRead As Integer = CInt(m_ShortSectorLength + GetStreamPosition(shortSectorChain.Count, m_ShortSectorLength, streamLength))
+        Dim bytesInLastSector As Integer = CInt(m_ShortSectorLength + GetStreamPosition(shortSectorChain.Count, m_ShortSectorLength, streamLength))
         Dim startSector As Integer
-        Dim shortSectorCount As Integer
+        Dim rootSectorIndex As Integer
         Dim shortSectorOffset As Integer
         Dim rootChain As List(Of Integer) = GetSectorChain(m_DirectoryEntries(0).SectorID, SectorChainKind.FAT)
 
         For loopIndex = 0 To shortSectorChain.Count - 1
             Dim shortSectorId As Integer = shortSectorChain(loopIndex)
-            shortSectorCount = shortSectorId \ m_shortSectorFac
+            rootSectorIndex = shortSectorId \ m_shortSectorFac
             shortSectorOffset = (shortSectorId Mod m_shortSectorFac) * m_ShortSectorLength
 
-            If shortSectorCount < 0 OrElse shortSectorCount >= rootChain.Count Then
+            If rootSectorIndex < 0 OrElse rootSectorIndex >= rootChain.Count Then
                 Throw New CFCorruptedFileException("The file is corrupted: a short sector lies outside the mini stream.")
             End If
-            startSector = rootChain(shortSectorCount)
+            startSector = rootChain(rootSectorIndex)
 
             Dim streamPos As Long = SectorIdToAbsoluteOffset(startSector)
             reader.BaseStream.Seek(streamPos + shortSectorOffset, SeekOrigin.Begin)
@@ -506,8 +506,8 @@ Partial Public Class CompoundFile
             Dim bytes() As Byte = Nothing
 
             ' The final loop
-            If loopIndex = shortSectorChain.Count - 1 AndAlso sectorToRead <> 0 Then
-                bytes = reader.ReadBytes(sectorToRead)
+            If loopIndex = shortSectorChain.Count - 1 AndAlso bytesInLastSector <> 0 Then
+                bytes = reader.ReadBytes(bytesInLastSector)
             Else
                 bytes = reader.ReadBytes(m_ShortSectorLength)
             End If

@@ -148,11 +148,11 @@ Public Class DirectoryEntry
     End Function
 
     Public Overrides Function ToString() As String
-        Dim tMfr As String = My.Resources.DirectoryEntry_ToString
+        Dim formatText As String = My.Resources.DirectoryEntry_ToString
         ' Anything that is not a stream, including root and invalid entries, is labelled as a
         ' storage.
-        Dim tp As String = If(Type = STGType.Stream, My.Resources.Stream, My.Resources.Storage)
-        Return String.Format(tMfr, tp, Me.Name, Me.SectorID)
+        Dim typeName As String = If(Type = STGType.Stream, My.Resources.Stream, My.Resources.Storage)
+        Return String.Format(formatText, typeName, Me.Name, Me.SectorID)
     End Function
 
     Public Function GetNameBytes() As Byte()
@@ -183,8 +183,8 @@ Public Structure PropertyEntry
     Public Offset As Integer
 
     Public Overrides Function ToString() As String
-        Dim tMfr As String = My.Resources.PropertyEntry_ToString
-        Return String.Format(tMfr, Id, Offset)
+        Dim formatText As String = My.Resources.PropertyEntry_ToString
+        Return String.Format(formatText, Id, Offset)
     End Function
 End Structure
 End Namespace

@@ -113,8 +113,8 @@ Public Class PropertySet
     ''' Returns a string that represents the key bits of information of the property set.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim tMfr As String = My.Resources.PropertySet_ToString
-        Return String.Format(tMfr, FMTID.ToString, m_Properties.Count)
+        Dim formatText As String = My.Resources.PropertySet_ToString
+        Return String.Format(formatText, FMTID.ToString, m_Properties.Count)
     End Function
 
     ''' <summary>
@@ -614,13 +614,13 @@ Public Class PropertySetStore
             prop.Offset = reader.ReadInt32()
             propertyEntries.Add(prop)
         Next
-        Dim figExtendedSection As PropertySet
+        Dim section As PropertySet
         ' Sections are read in listed order, and each seeks to its own offset, so their physical
         ' order in the stream does not matter.
         For Each pse In propertyEntries
-            figExtendedSection = New PropertySet(pse.FMTID, pse.Offset)
-            figExtendedSection.ReadFrom(reader)
-            m_propertySets.Add(figExtendedSection)
+            section = New PropertySet(pse.FMTID, pse.Offset)
+            section.ReadFrom(reader)
+            m_propertySets.Add(section)
         Next
     End Sub
 

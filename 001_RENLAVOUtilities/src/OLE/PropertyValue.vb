@@ -12,9 +12,9 @@ Public Structure PropertyValue
     ''' Returns a string that represents the current object.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim tMfr As String = My.Resources.PropertyValue_ToString
+        Dim formatText As String = My.Resources.PropertyValue_ToString
         ' Nothing data prints as an empty string, so empty and null variants still format.
-        Return String.Format(tMfr, Type, If(Data Is Nothing, String.Empty, Data.ToString))
+        Return String.Format(formatText, Type, If(Data Is Nothing, String.Empty, Data.ToString))
     End Function
 End Structure
 End Namespace
