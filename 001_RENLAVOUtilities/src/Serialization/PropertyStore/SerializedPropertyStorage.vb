@@ -9,7 +9,7 @@ Namespace Serialization.PropertyStore
     ''' </summary>
     <DebuggerDisplay("FmtId = {FormatId}, Name = {DisplayName}")>
     Public Class SerializedPropertyStorage
-        Private ReadOnly _maxStringLength As Integer
+        Private ReadOnly _codePage As Integer
         Private ReadOnly _properties As List(Of SerializedPropertyValue)
 
         Private _formatId As Guid
@@ -18,7 +18,7 @@ Namespace Serialization.PropertyStore
         Private _terminatorFound As Boolean
 
         Public Sub New(ByVal br As BinaryReader, ByVal encoding As Text.Encoding)
-            Me._maxStringLength = encoding.CodePage
+            Me._codePage = encoding.CodePage
             Me._properties = New List(Of SerializedPropertyValue)
 
             With Me
@@ -112,7 +112,7 @@ Namespace Serialization.PropertyStore
                 ' At least one value is always read. The loop ends on a failed read, on a
                 ' zero-size value, or on reaching the set's end.
                 Do
-                    value = New SerializedPropertyValue(keyType, [codePage]:=Me._maxStringLength)
+                    value = New SerializedPropertyValue(keyType, [codePage]:=Me._codePage)
                     If Not value.TryRead(br) OrElse value.TerminatorFound Then
                         Exit Do
                     End If

@@ -10,7 +10,7 @@ Namespace Serialization.PropertyStore
     Public Class SerializedPropertyValue
         Implements IBinaryTryReadable
 
-        Private ReadOnly _maxStringLength As Integer
+        Private ReadOnly _codePage As Integer
         Private ReadOnly _keyType As PropertyKeyType
 
         Private _id As UInteger
@@ -23,7 +23,7 @@ Namespace Serialization.PropertyStore
 
         Public Sub New(ByVal keyType As PropertyKeyType, ByVal codePage As Integer)
             Me._keyType = keyType
-            Me._maxStringLength = codePage
+            Me._codePage = codePage
         End Sub
 
         Public ReadOnly Property Id As UInteger
@@ -72,7 +72,7 @@ Namespace Serialization.PropertyStore
             Return Me._TryReadStringNameProperty(reader)
         End Function
         Private Function _TryReadIntegerNameProperty(ByVal br As BinaryReader) As Boolean
-            Dim value As Boolean
+            Dim succeeded As Boolean
 
             Try
                 With Me
@@ -87,18 +87,18 @@ Namespace Serialization.PropertyStore
                         Return True
                     End If
                     Me._id = br.ReadUInt32()
-                    Dim val = br.ReadByte()
+                    Dim reserved = br.ReadByte()
                     ' A nonzero reserved byte is treated as damaged data and fails the read, which
                     ' ends the enclosing set.
-                    If (val <> 0) Then
-                        value = False
+                    If (reserved <> 0) Then
+                        succeeded = False
                     Else
-                        Me._typedProperty = New TypedPropertyValue(Me._maxStringLength)
-                        value = Me._typedProperty.TryRead(br)
+                        Me._typedProperty = New TypedPropertyValue(Me._codePage)
+                        succeeded = Me._typedProperty.TryRead(br)
                     End If
                 End With
             Catch ' Ignore any errors
-                value = False
+                succeeded = False
             Finally
                 ' Always moves to the declared end of the value, so the next value starts
                 ' correctly however much TypedPropertyValue consumed. A value at 40 with size 24
@@ -107,12 +107,12 @@ Namespace Serialization.PropertyStore
                 br.BaseStream.Seek(offset:=(Me._startPos + CLng(Me._memSize)), origin:=SeekOrigin.Begin)
             End Try
 
-            Return value
+            Return succeeded
         End Function
 
         Private Function _TryReadStringNameProperty(ByVal br As BinaryReader) As Boolean
             Dim bytesToRead As Integer, bytes() As Byte
-            Dim value As Boolean
+            Dim succeeded As Boolean
 
             Try
                 With Me
@@ -127,28 +127,28 @@ Namespace Serialization.PropertyStore
                         ' Name length in bytes, not characters.
                         bytesToRead = br.ReadInt32()
                     End If
-                    Dim val = br.ReadByte()
-                    If (val <> 0) Then
-                        value = False
+                    Dim reserved = br.ReadByte()
+                    If (reserved <> 0) Then
+                        succeeded = False
                     Else
                         bytes = br.ReadBytes(bytesToRead)
                         ' The name is UTF-16 with its NUL padding trimmed. "Ab" plus a terminating
                         ' NUL takes 6 bytes.
                         Me._name = Encoding.Unicode.GetString(bytes).Trim(System.Convert.ToChar(0))
 
-                        Me._typedProperty = New TypedPropertyValue(Me._maxStringLength)
-                        value = Me._typedProperty.TryRead(br)
+                        Me._typedProperty = New TypedPropertyValue(Me._codePage)
+                        succeeded = Me._typedProperty.TryRead(br)
                     End If
                 End With
             Catch ' Ignore any errors
-                value = False
+                succeeded = False
             Finally
                 ' Same realignment as for integer names. If the size itself could not be read on a
                 ' new instance, _memSize is still 0 and this seeks back to _startPos.
                 br.BaseStream.Seek(offset:=(Me._startPos + CLng(Me._memSize)), origin:=SeekOrigin.Begin)
             End Try
 
-            Return value
+            Return succeeded
         End Function
 
         Public Overrides Function ToString() As String

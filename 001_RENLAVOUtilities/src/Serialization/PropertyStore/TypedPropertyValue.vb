@@ -375,9 +375,9 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 				Next
 				' Byte elements are padded to a multiple of four, e.g. 5 elements -> 3 padding
 				' bytes.
-				Dim alignedByteCount As Integer = Get4ByteAlignedValue(CInt(count)) - CInt(count)
-				If alignedByteCount > 0 Then
-					reader.Skip(alignedByteCount)
+				Dim paddingByteCount As Integer = Get4ByteAlignedValue(CInt(count)) - CInt(count)
+				If paddingByteCount > 0 Then
+					reader.Skip(paddingByteCount)
 				End If
 				Return values.ToArray
 			Case PropVariantType.VT_UI1
@@ -385,9 +385,9 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 				For i As Integer = 0 To CInt(count) - 1
 					values.Add(reader.ReadByte)
 				Next
-				Dim alignedByteCount As Integer = Get4ByteAlignedValue(CInt(count)) - CInt(count)
-				If alignedByteCount > 0 Then
-					reader.Skip(alignedByteCount)
+				Dim paddingByteCount As Integer = Get4ByteAlignedValue(CInt(count)) - CInt(count)
+				If paddingByteCount > 0 Then
+					reader.Skip(paddingByteCount)
 				End If
 				Return values.ToArray
 			Case PropVariantType.VT_I2
@@ -396,9 +396,9 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 					values.Add(reader.ReadInt16)
 				Next
 				' Example: 3 two-byte elements use 6 bytes, followed by 2 padding bytes.
-				Dim alignedByteCount As Integer = Get4ByteAlignedValue(CInt(count) * 2) - CInt(count) * 2
-				If alignedByteCount > 0 Then
-					reader.Skip(alignedByteCount)
+				Dim paddingByteCount As Integer = Get4ByteAlignedValue(CInt(count) * 2) - CInt(count) * 2
+				If paddingByteCount > 0 Then
+					reader.Skip(paddingByteCount)
 				End If
 				Return values.ToArray
 			Case PropVariantType.VT_UI2
@@ -406,9 +406,9 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 				For i As Integer = 0 To CInt(count) - 1
 					values.Add(reader.ReadUInt16)
 				Next
-				Dim alignedByteCount As Integer = Get4ByteAlignedValue(CInt(count) * 2) - CInt(count) * 2
-				If alignedByteCount > 0 Then
-					reader.Skip(alignedByteCount)
+				Dim paddingByteCount As Integer = Get4ByteAlignedValue(CInt(count) * 2) - CInt(count) * 2
+				If paddingByteCount > 0 Then
+					reader.Skip(paddingByteCount)
 				End If
 				Return values.ToArray
 			' Four- and eight-byte elements need no padding.

@@ -52,14 +52,14 @@ Public Class VtStream : Implements IBinaryTryReadable
 			' The name length is rounded up before reading, so the padding is consumed with the
 			' name, e.g. 10 -> 12 bytes.
 			Dim valueByteCount As Integer = TypedPropertyValue.Get4ByteAlignedValue(reader.ReadInt32)
-			Dim dataSizeBytes As Integer = valueByteCount
-			If Not reader.CanRead(dataSizeBytes) Then
+			Dim nameByteCount As Integer = valueByteCount
+			If Not reader.CanRead(nameByteCount) Then
 				Return False
 			End If
 
-			Dim dataBytes As Byte() = reader.ReadBytes(dataSizeBytes)
+			Dim nameBytes As Byte() = reader.ReadBytes(nameByteCount)
 			' The name is decoded as UTF-16, with NULs trimmed from both ends.
-			Me._name = System.Text.Encoding.Unicode.GetString(dataBytes).Trim(System.Convert.ToChar(0))
+			Me._name = System.Text.Encoding.Unicode.GetString(nameBytes).Trim(System.Convert.ToChar(0))
 
 			Dim streamSizeBytes As Integer = TypedPropertyValue.Get4ByteAlignedValue(reader.ReadInt32)
 			' If the stream bytes are not available, Data and DataStream stay Nothing and TryRead
