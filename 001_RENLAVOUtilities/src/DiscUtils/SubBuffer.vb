@@ -89,11 +89,11 @@ Namespace DiscUtils
         ''' of the last extent returned will be truncated.</remarks>
         Public Overrides Function GetExtentsInRange(ByVal start As Long, ByVal count As Long) As IEnumerable(Of StreamExtent)
             Dim pFirst As Long = Me._first + start
-            ' pLength is an exclusive end position in the parent, clamped to the window end.
+            ' pEnd is an exclusive end position in the parent, clamped to the window end.
             ' Example: first 100, length 50, start 40, count 20 gives pFirst 140 and end min(160,
             ' 150) = 150, so 10 bytes are asked for.
-            Dim pLength As Long = Math.Min(pFirst + count, Me._first + Me._length)
-            Return Me.FilterAndTransformExtents(Me._parent.GetExtentsInRange(pFirst, pLength - pFirst))
+            Dim pEnd As Long = Math.Min(pFirst + count, Me._first + Me._length)
+            Return Me.FilterAndTransformExtents(Me._parent.GetExtentsInRange(pFirst, pEnd - pFirst))
         End Function
 
         ''' <summary>

@@ -21,18 +21,18 @@ Public Class MftEntryInfoAdapter
         Get
             ' The last FileName attribute in the entry's attribute order is taken as the most
             ' recent.
-            Return If(Me.tmpFileNames.Count > 0, Me.tmpFileNames(Me.tmpFileNames.Count - 1), Nothing)
+            Return If(Me._fileNames.Count > 0, Me._fileNames(Me._fileNames.Count - 1), Nothing)
         End Get
     End Property
 
     Public ReadOnly Property FileNameAttributes As List(Of FileNameAttribute)
         Get
             ' Returns the internal list itself, so changes by callers show up in this adapter.
-            Return Me.tmpFileNames
+            Return Me._fileNames
         End Get
     End Property
 
-    Private ReadOnly tmpFileNames As New List(Of FileNameAttribute)
+    Private ReadOnly _fileNames As New List(Of FileNameAttribute)
 
     Private _objectIdAttribute As ObjectIdAttribute
 
@@ -62,7 +62,7 @@ Public Class MftEntryInfoAdapter
                     ' class.
                     Me._standardInformationAttribute = CType(attr, StandardInformationAttribute)
                 Case AttributeType.FileName
-                    Me.tmpFileNames.Add(CType(attr, FileNameAttribute))
+                    Me._fileNames.Add(CType(attr, FileNameAttribute))
                 Case AttributeType.ObjectId
                     Me._objectIdAttribute = CType(attr, ObjectIdAttribute)
             End Select
