@@ -631,12 +631,10 @@ Namespace Extensions
         ''' <param name="br">BinaryReader</param>
         <Runtime.CompilerServices.Extension()>
         Public Function ReadUInt24BE(br As BinaryReader) As UInt32
-            Dim pack As Byte() = New Byte(2) {}, result As Int32
+            Dim pack As Byte() = New Byte(2) {}
 
             pack = br.ReadBytes(3)
-            result = (CInt(pack(0)) << 16) Or (CInt(pack(1)) << 8) Or pack(2)
-
-            Return result
+            Return (CInt(pack(0)) << 16) Or (CInt(pack(1)) << 8) Or pack(2)
         End Function
 
         ''' <summary>

@@ -75,9 +75,7 @@ Namespace Extensions
 
             ' BitConverter.ToString separates bytes with dashes. Removing them leaves 32 uppercase
             ' hex characters for the 16-byte MD5 digest.
-            Dim s As String = crypt.ComputeHash(bytes).ToHexString().Replace("-", String.Empty)
-
-            Return s
+            Return crypt.ComputeHash(bytes).ToHexString().Replace("-", String.Empty)
 
          End Using
 
@@ -96,9 +94,7 @@ Namespace Extensions
          ' Returns the raw 16-byte digest, not text. Use ComputeHash for the hex string.
          Using md5 As MD5CryptoServiceProvider = New MD5CryptoServiceProvider()
 
-            Dim result() As Byte = md5.ComputeHash(bytes)
-
-            Return result
+            Return md5.ComputeHash(bytes)
 
          End Using
 
@@ -118,14 +114,13 @@ Namespace Extensions
             Return False
          End If
 
-         Dim result As Boolean = True
          For Each b As Byte In buffer
             If b <> 0 Then
                Return False
             End If
          Next
 
-         Return result
+         Return True
 
       End Function
 

@@ -88,8 +88,7 @@ Namespace Extensions
          Try
             Dim span As TimeSpan = (value - epoch)
             ' CLng rounds half to even instead of truncating, so 2.5 s gives 2 and 3.5 s gives 4.
-            Dim seconds As Long = CLng(span.TotalSeconds)
-            unixTime = seconds
+            unixTime = CLng(span.TotalSeconds)
          Catch
             Return unixTime
          End Try
@@ -104,9 +103,7 @@ Namespace Extensions
 
          Dim epoch As DateTime = New DateTime(1970, 1, 1, 0, 0, 0)
          ' A tick is 100 ns, so \ 10 gives microseconds, truncated toward zero. 15 ticks gives 1.
-         Dim microseconds As Long = (value - epoch).Ticks \ 10
-
-         Return microseconds
+         Return (value - epoch).Ticks \ 10
 
       End Function
 
@@ -119,10 +116,8 @@ Namespace Extensions
       <System.Runtime.CompilerServices.Extension()>
       Public Function IsEmpty(value As DateTime) As Boolean
 
-         Dim s As DateTime = value
-
          ' Only the exact MinValue counts as empty.
-         Return s = DateTime.MinValue
+         Return value = DateTime.MinValue
 
       End Function
 

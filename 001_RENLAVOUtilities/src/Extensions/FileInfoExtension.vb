@@ -60,10 +60,9 @@ Namespace Extensions
       <System.Runtime.CompilerServices.Extension()>
       Public Function IsZeroLength(f As FileInfo) As Boolean
 
-         Dim fi As FileInfo = f
          ' Length comes from the FileInfo's cached state, and FileInfo throws
          ' FileNotFoundException for a missing file.
-         Return (fi.Length = 0)
+         Return (f.Length = 0)
 
       End Function
 

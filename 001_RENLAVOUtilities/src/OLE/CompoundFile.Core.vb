@@ -48,8 +48,7 @@ Partial Public Class CompoundFile
 
         Try
             If Not PathHelper.HasLongPathPrefix(fullPath) Then
-                Dim newFilePath As String = PathHelper.AddLongPathPrefix(fullPath)
-                fullPath = newFilePath
+                fullPath = PathHelper.AddLongPathPrefix(fullPath)
             End If
 
             handleToFile = NativeMethods.CreateFile(fullPath, NativeConstants.EFileAccess.GenericRead, NativeConstants.EFileShare.Read, IntPtr.Zero, NativeConstants.ECreationDisposition.OpenExisting, 0, IntPtr.Zero)

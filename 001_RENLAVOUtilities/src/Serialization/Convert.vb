@@ -13,9 +13,7 @@ Public Class Convert
         texts(1) = value.R.ToString()
         texts(2) = value.G.ToString()
         texts(3) = value.B.ToString()
-        Dim theString As String = String.Join(separator, texts)
-
-        Return theString
+        Return String.Join(separator, texts)
     End Function
 
     Public Shared Function ToColor(ByVal value As String) As System.Drawing.Color

@@ -57,8 +57,7 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 	''' </returns>
 	Public Function TryRead(reader As BinaryReader) As Boolean Implements IBinaryTryReadable.TryRead
 		Try
-			Dim typeHead As UInt16 = reader.ReadUInt16
-			Dim rawType As UInt16 = typeHead
+			Dim rawType As UInt16 = reader.ReadUInt16
 			' Type and Name keep the full raw value, including the vector and array modifier bits,
 			' so they can differ from the base type used for decoding.
 			Me._type = DirectCast(rawType, PropVariantType)
@@ -184,7 +183,7 @@ Public Class TypedPropertyValue : Implements IBinaryTryReadable
 					Case Else
 						' The full raw type is kept, and no payload bytes are consumed for such
 						' types, so the reader stays at the start of the payload.
-						Me._value = New UnknownPropVariant(typeHead)
+						Me._value = New UnknownPropVariant(rawType)
 
 				End Select
 			End If

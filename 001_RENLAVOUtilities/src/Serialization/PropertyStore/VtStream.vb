@@ -51,8 +51,7 @@ Public Class VtStream : Implements IBinaryTryReadable
 		Try
 			' The name length is rounded up before reading, so the padding is consumed with the
 			' name, e.g. 10 -> 12 bytes.
-			Dim valueByteCount As Integer = TypedPropertyValue.Get4ByteAlignedValue(reader.ReadInt32)
-			Dim nameByteCount As Integer = valueByteCount
+			Dim nameByteCount As Integer = TypedPropertyValue.Get4ByteAlignedValue(reader.ReadInt32)
 			If Not reader.CanRead(nameByteCount) Then
 				Return False
 			End If
