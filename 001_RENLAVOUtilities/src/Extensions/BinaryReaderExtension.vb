@@ -384,19 +384,19 @@ Namespace Extensions
             If reader Is Nothing Then Throw New ArgumentNullException("The BinaryReader object cannot be null.")
 
             Dim buffer As New List(Of Byte)
-            Dim b1 As Byte
-            Dim b2 As Byte
+            Dim lowByte As Byte
+            Dim highByte As Byte
 
             ' Only whole 2-byte units are read, so an odd trailing byte is left in the stream. The
             ' 00 00 terminator is consumed, not stored.
             Do While (reader.BaseStream.Position + 2) <= reader.BaseStream.Length
-                b1 = reader.ReadByte
-                b2 = reader.ReadByte
+                lowByte = reader.ReadByte
+                highByte = reader.ReadByte
 
-                If b1 = 0 AndAlso b2 = 0 Then Exit Do
+                If lowByte = 0 AndAlso highByte = 0 Then Exit Do
 
-                buffer.Add(b1)
-                buffer.Add(b2)
+                buffer.Add(lowByte)
+                buffer.Add(highByte)
             Loop
 
             If buffer.Count = 0 Then Return String.Empty
@@ -445,20 +445,20 @@ Namespace Extensions
 
             Dim startOffset As Int64 = reader.BaseStream.Position
             Dim fileLength As Int64 = reader.BaseStream.Length
-            Dim b1 As Byte
-            Dim b2 As Byte
+            Dim lowByte As Byte
+            Dim highByte As Byte
             Dim totalByteLength As Int32
 
             ' Scans whole 2-byte units until a 00 00 unit or until maxByteLength bytes are
             ' consumed. The limit is checked after each unit, so at least one unit is taken when 2
             ' bytes remain.
             Do While (fileLength - reader.BaseStream.Position) >= 2
-                b1 = reader.ReadByte
-                b2 = reader.ReadByte
+                lowByte = reader.ReadByte
+                highByte = reader.ReadByte
 
                 totalByteLength += 2
 
-                If b1 = 0 AndAlso b2 = 0 Then Exit Do
+                If lowByte = 0 AndAlso highByte = 0 Then Exit Do
                 If totalByteLength >= maxByteLength Then Exit Do
             Loop
 

@@ -34,10 +34,10 @@ Namespace Extensions
          End If
 
          ' Holds the bytes after the preamble, count - offset elements in all.
-         Dim temp(count - offset - 1) As Byte
-         Array.Copy(bytes, preamble.Length, temp, 0, count - offset)
+         Dim content(count - offset - 1) As Byte
+         Array.Copy(bytes, preamble.Length, content, 0, count - offset)
 
-         Return e.GetString(temp)
+         Return e.GetString(content)
 
       End Function
 
