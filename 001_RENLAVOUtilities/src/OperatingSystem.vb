@@ -15,38 +15,38 @@ Public Class OperatingSystem
             Case 5
                 Select Case minorVersion
                     Case 0
-                        Return ResourceStrings3.GetResourceString3()
+                        Return OperatingSystemNames.GetResourceString3()
                     Case 1
-                        Return ResourceStrings3.GetResourceString9()
+                        Return OperatingSystemNames.GetResourceString9()
                     Case 2
-                        Return ResourceStrings3.GetResourceString8()
+                        Return OperatingSystemNames.GetResourceString8()
                     Case Else
-                        Return ResourceStrings3.GetResourceString1()
+                        Return OperatingSystemNames.GetResourceString1()
                 End Select
             Case 6
                 Select Case minorVersion
                     Case 0
-                        Return ResourceStrings3.GetResourceString7()
+                        Return OperatingSystemNames.GetResourceString7()
                     Case 1
-                        Return ResourceStrings3.GetResourceString4()
+                        Return OperatingSystemNames.GetResourceString4()
                     Case 2
-                        Return ResourceStrings3.GetResourceString5()
+                        Return OperatingSystemNames.GetResourceString5()
                     Case 3
-                        Return ResourceStrings3.GetResourceString6()
+                        Return OperatingSystemNames.GetResourceString6()
                     Case Else
-                        Return ResourceStrings3.GetResourceString1()
+                        Return OperatingSystemNames.GetResourceString1()
                 End Select
             ' Major 10 has an entry only for minor 0; every other minor of 10 gets the same
             ' default as an unknown major.
             Case 10
                 Select Case minorVersion
                     Case 0
-                        Return ResourceStrings3.GetResourceString2()
+                        Return OperatingSystemNames.GetResourceString2()
                     Case Else
-                        Return ResourceStrings3.GetResourceString1()
+                        Return OperatingSystemNames.GetResourceString1()
                 End Select
             Case Else
-                Return ResourceStrings3.GetResourceString1()
+                Return OperatingSystemNames.GetResourceString1()
         End Select
     End Function
 End Class

@@ -8,7 +8,7 @@ Public Class LibraryResourcesTests
 
     <Fact>
     Public Sub HiddenAndNamedResourcesAnswer()
-        Assert.Equal(String.Empty, ResourceStrings2.LocalizedText01())
+        Assert.Equal(String.Empty, UnitStrings.LocalizedText01())
         Dim id As New Guid("0badc0de-0000-4000-8000-000000000001")
         Assert.Contains(id.ToString(), Shell.KnownFolder.GetDisplayName(id))
     End Sub

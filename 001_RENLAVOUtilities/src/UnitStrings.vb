@@ -3,7 +3,7 @@
 ''' </summary>
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "17.0.0.0")>
 <Global.System.Diagnostics.DebuggerNonUserCodeAttribute>
-Friend NotInheritable Class ResourceStrings2
+Friend NotInheritable Class UnitStrings
     ''' <summary>
     ''' Shared by all callers and created once, on first use.
     ''' </summary>
@@ -20,7 +20,7 @@ Friend NotInheritable Class ResourceStrings2
         If Object.ReferenceEquals(resourceMan, Nothing) Then
             Dim Temp_Manager As Global.System.Resources.ResourceManager =
                                         New Global.System.Resources.ResourceManager(ResourceStrings.hb(1013804818),
-                                        GetType(ResourceStrings2).Assembly)
+                                        GetType(UnitStrings).Assembly)
             resourceMan = Temp_Manager
         End If
         Return resourceMan

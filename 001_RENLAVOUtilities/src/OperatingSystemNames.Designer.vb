@@ -6,7 +6,7 @@ Namespace Global
     '''</summary>
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "17.0.0.0"),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
-    Friend NotInheritable Class ResourceStrings3
+    Friend NotInheritable Class OperatingSystemNames
 
         Private Shared resourceMan As Global.System.Resources.ResourceManager
 
@@ -17,7 +17,7 @@ Namespace Global
         '''</summary>
         Friend Shared Function GetResourceManager() As Global.System.Resources.ResourceManager
             If Object.ReferenceEquals(resourceMan, Nothing) Then
-                Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager(ResourceStrings.hb(1013803272), GetType(ResourceStrings3).Assembly)
+                Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager(ResourceStrings.hb(1013803272), GetType(OperatingSystemNames).Assembly)
                 resourceMan = temp
             End If
             Return resourceMan
