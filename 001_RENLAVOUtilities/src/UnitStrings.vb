@@ -18,10 +18,8 @@ Friend NotInheritable Class UnitStrings
         ' There is no lock, so concurrent first calls may each build a manager; the last
         ' assignment is the one kept.
         If Object.ReferenceEquals(resourceMan, Nothing) Then
-            Dim Temp_Manager As Global.System.Resources.ResourceManager =
-                                        New Global.System.Resources.ResourceManager(ResourceStrings.hb(1013804818),
+            resourceMan = New Global.System.Resources.ResourceManager(ResourceStrings.hb(1013804818),
                                         GetType(UnitStrings).Assembly)
-            resourceMan = Temp_Manager
         End If
         Return resourceMan
     End Function
