@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class SecureIoException
         Return New SecureIoException(ResourceStrings.hb(1013798177))
     End Function
 
-    Friend Shared Function CreateError2() As SecureIoException
+    Friend Shared Function CreateTruncatedError() As SecureIoException
         Return New SecureIoException(ResourceStrings.hb(1013798034))
     End Function
 
@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class SecureIoException
         Return New SecureIoException(ResourceStrings.hb(1013798850))
     End Function
 
-    Friend Shared Function CreateError4() As SecureIoException
+    Friend Shared Function CreateMalformedVarintError() As SecureIoException
         Return New SecureIoException(ResourceStrings.hb(1013798748))
     End Function
 

@@ -764,7 +764,7 @@ Namespace Extensions
             For shift = 0 To 63 Step 7
                 Dim b As Int32 = br.ReadByte
 
-                If b = -1 Then Throw SecureIoException.CreateError2()
+                If b = -1 Then Throw SecureIoException.CreateTruncatedError()
 
                 result = result Or (CULng(b And &H7F) << shift)
 
@@ -772,7 +772,7 @@ Namespace Extensions
                     Return result
                 End If
             Next
-            Throw SecureIoException.CreateError4()
+            Throw SecureIoException.CreateMalformedVarintError()
         End Function
 
         <System.Runtime.CompilerServices.Extension()>
@@ -782,7 +782,7 @@ Namespace Extensions
             Do
                 Dim b As Int32 = br.ReadByte
 
-                If b = -1 Then Throw SecureIoException.CreateError2()
+                If b = -1 Then Throw SecureIoException.CreateTruncatedError()
 
                 ' Only the low 32 bits are kept; at shift 28 the upper bits of the fifth group
                 ' fall off the UInteger.
@@ -798,13 +798,13 @@ Namespace Extensions
             While shift < 64
                 Dim b As Int32 = br.ReadByte
 
-                If b = -1 Then Throw SecureIoException.CreateError2()
+                If b = -1 Then Throw SecureIoException.CreateTruncatedError()
 
                 If 0 = (b And &H80) Then Return result
 
                 shift += 7
             End While
-            Throw SecureIoException.CreateError4()
+            Throw SecureIoException.CreateMalformedVarintError()
         End Function
 
         <System.Runtime.CompilerServices.Extension()>
