@@ -165,9 +165,9 @@ Public NotInheritable Class EnvironmentHelper
         ' The fields are separated by semicolons: OS name, architecture guess, installed UI
         ' culture, ANSI encoding name and its code page.
         Return String.Join(";",
-                           MyServices2.Computer.Info.OSFullName.Trim,
+                           My.Computer.Info.OSFullName.Trim,
                            GetArchitectureInfo,
-                           MyServices2.Computer.Info.InstalledUICulture,
+                           My.Computer.Info.InstalledUICulture,
                            System.Text.Encoding.Default.EncodingName.ToString,
                            System.Text.Encoding.Default.CodePage
         )
