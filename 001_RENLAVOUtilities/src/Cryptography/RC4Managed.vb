@@ -24,48 +24,48 @@ Public Class RC4Managed
     End Function
 
     Public Function Encrypt(ByVal inputBuffer As Byte()) As Byte()
-        Dim array As Byte() = New Byte(255) {}
+        Dim state As Byte() = New Byte(255) {}
         ' The state is rebuilt on every call, so each call starts the keystream afresh; the same
         ' key and input always give the same output.
-        Me.InitializeState(array)
-        Return Me.Process(array, inputBuffer)
+        Me.InitializeState(state)
+        Return Me.Process(state, inputBuffer)
     End Function
 
-    Private Sub InitializeState(ByRef a As Byte())
+    Private Sub InitializeState(ByRef state As Byte())
         Dim i As Integer
         For i = 0 To 255
-            a(i) = CByte(i)
+            state(i) = CByte(i)
         Next
 
-        Dim num As Integer = 0
+        Dim swapIndex As Integer = 0
         For j = 0 To 255
             ' The key repeats cyclically: with a 5-byte key, j = 5 uses keyBytes(0).
-            num = (num + a(j) + Me.keyBytes(j Mod Me.keyLength)) Mod 256
-            Me.Swap(a, j, num)
+            swapIndex = (swapIndex + state(j) + Me.keyBytes(j Mod Me.keyLength)) Mod 256
+            Me.Swap(state, j, swapIndex)
         Next
     End Sub
 
     Private Sub Swap(ByRef a As Byte(), ByVal b As Integer, ByVal c As Integer)
-        Dim b2 As Byte = a(b)
+        Dim temp As Byte = a(b)
         a(b) = a(c)
-        a(c) = b2
+        a(c) = temp
     End Sub
 
-    Private Function Process(ByRef a As Byte(), ByVal b As Byte()) As Byte()
-        Dim array As Byte() = New Byte(b.Length - 1) {}
-        Dim num As Integer = 0
-        Dim num2 As Integer = 0
+    Private Function Process(ByRef state As Byte(), ByVal input As Byte()) As Byte()
+        Dim output As Byte() = New Byte(input.Length - 1) {}
+        Dim first As Integer = 0
+        Dim second As Integer = 0
 
-        For i = 0 To b.Length - 1
-            num = (num + 1) Mod 256
-            num2 = (num2 + a(num)) Mod 256
-            Me.Swap(a, num, num2)
+        For i = 0 To input.Length - 1
+            first = (first + 1) Mod 256
+            second = (second + state(first)) Mod 256
+            Me.Swap(state, first, second)
             ' Two bytes sum to at most 510, so Mod 256 keeps the index in range.
-            Dim num3 As Integer = (CInt(a(num)) + a(num2)) Mod 256
-            array(i) = CByte(CInt(b(i)) Xor CInt(a(num3)))
+            Dim keyIndex As Integer = (CInt(state(first)) + state(second)) Mod 256
+            output(i) = CByte(CInt(input(i)) Xor CInt(state(keyIndex)))
         Next
 
-        Return array
+        Return output
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
