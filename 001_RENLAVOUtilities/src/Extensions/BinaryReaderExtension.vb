@@ -809,12 +809,12 @@ Namespace Extensions
 
         <System.Runtime.CompilerServices.Extension()>
         Public Function ReadSInt32(ByVal br As IO.BinaryReader) As Int32
-            Return GrayCodec.FromGray32(ReadRawVarint32(br))
+            Return ZigZagCodec.FromZigZag32(ReadRawVarint32(br))
         End Function
 
         <System.Runtime.CompilerServices.Extension()>
         Public Function ReadSInt64(ByVal br As IO.BinaryReader) As Int64
-            Return GrayCodec.FromGray64(ReadRawVarint64(br))
+            Return ZigZagCodec.FromZigZag64(ReadRawVarint64(br))
         End Function
 
         <System.Runtime.CompilerServices.Extension()>
