@@ -86,8 +86,7 @@ Public Class DebugHelper
         End If
 
         Dim logName = GetLogName(prefix)
-        Dim result = Path.Combine(exportFolder, logName)
-        Return result
+        Return Path.Combine(exportFolder, logName)
     End Function
 
     ''' <summary>

@@ -93,8 +93,7 @@ Namespace Converters
                     ' Only a boxed Guid is accepted. A Guid string, a byte array or DBNull gives
                     ' null rather than an exception.
                     If TypeOf value Is Guid Then
-                        Dim guidValue As New Guid?(CType(value, Guid))
-                        nullable = guidValue
+                        nullable = New Guid?(CType(value, Guid))
                     Else
                         nullable = New Guid?()
                     End If
@@ -125,8 +124,7 @@ Namespace Converters
                     ' Only a boxed DateTime is accepted. A date string or DBNull gives null and is
                     ' not parsed.
                     If TypeOf value Is DateTime Then
-                        Dim time As New DateTime?(CType(value, DateTime))
-                        nullable = time
+                        nullable = New DateTime?(CType(value, DateTime))
                     Else
                         nullable = New DateTime?()
                     End If

@@ -36,8 +36,7 @@ Public MustInherit Class SingletonBase(Of T As Class)
         Try
 
             ' Use Activator to create an instance of the class type with a private constructor 
-            Dim instance As T = TryCast(Activator.CreateInstance(GetType(T), True), T)
-            Return instance
+            Return TryCast(Activator.CreateInstance(GetType(T), True), T)
 
         Catch ex As Exception
             Throw New InvalidOperationException($"Instance creation failed for {GetType(T).Name}.", ex)
