@@ -17,9 +17,9 @@ Public Class Hashing
     End Function
 
     Public Shared Function HMACSHA512(ByVal buffer As Byte()) As Byte()
-        ' Keyless overloads use fixed keys from ByteTables, so results match only code using the
+        ' Keyless overloads use fixed keys from HmacKeys, so results match only code using the
         ' same table.
-        Using h As New HMACSHA512(ByteTables.PrimaryBytes)
+        Using h As New HMACSHA512(HmacKeys.Sha512Key)
             Return h.ComputeHash(buffer)
 
         End Using
@@ -27,7 +27,7 @@ Public Class Hashing
 
     Public Shared Function HMACSHA384(ByVal buffer As Byte()) As Byte()
         ' Output is 48 bytes, 96 hex chars.
-        Using h As New HMACSHA384(ByteTables.SecondaryBytes)
+        Using h As New HMACSHA384(HmacKeys.Sha384Key)
             Return h.ComputeHash(buffer)
 
         End Using
@@ -57,7 +57,7 @@ Public Class Hashing
     End Function
 
     Public Shared Function HMACSHA1(ByVal buffer As Byte()) As Byte()
-        Using h As New HMACSHA1(ByteTables.TertiaryBytes)
+        Using h As New HMACSHA1(HmacKeys.Sha1Key)
             Return h.ComputeHash(buffer)
 
         End Using
@@ -72,7 +72,7 @@ Public Class Hashing
     End Function
 
     Public Shared Function HMACMD5(ByVal buffer As Byte()) As Byte()
-        Using h As New HMACMD5(ByteTables.QuaternaryBytes)
+        Using h As New HMACMD5(HmacKeys.Md5Key)
             Return h.ComputeHash(buffer)
 
         End Using
