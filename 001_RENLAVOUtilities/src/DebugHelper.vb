@@ -92,7 +92,7 @@ Public Class DebugHelper
     ''' <summary>
     ''' Notes a property key that has no known name in the debug output.
     ''' </summary>
-    Public Shared Sub ReserveGuid(ByVal formatId As Guid, ByVal propertyId As UInteger)
+    Public Shared Sub ReportUnknownPropertyKey(ByVal formatId As Guid, ByVal propertyId As UInteger)
         Debug.WriteLine(String.Format("Unknown property key {0:B} {1}", formatId, propertyId))
     End Sub
 End Class

@@ -119,7 +119,7 @@ Namespace Serialization.PropertyStore
                     If keyType = PropertyKeyType.IntegerName Then
                         value.DisplayName = PropertyKeyMap.GetDisplayName(Me.FormatId, value.Id)
                         If value.DisplayName = "{REDACTED_FORMAT_STRING}" Then
-                            DebugHelper.ReserveGuid(Me.FormatId, value.Id)
+                            DebugHelper.ReportUnknownPropertyKey(Me.FormatId, value.Id)
                             value.DisplayName = "{REDACTED_FORMAT_STRING}"
                         End If
                     End If
