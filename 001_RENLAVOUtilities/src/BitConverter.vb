@@ -423,7 +423,7 @@ Public Class BitConverter
     Dim shtResult As Short = 0
 
     For i As Integer = 0 To 1
-      shtResult = CType(shtResult << 8, Short) Or CType(buffer(offset + i), Short)
+      shtResult = shtResult << 8 Or CType(buffer(offset + i), Short)
     Next
 
     Return shtResult
@@ -434,7 +434,7 @@ Public Class BitConverter
     Dim ushtResult As UShort = 0
 
     For i As Integer = 0 To 1
-      ushtResult = CType(ushtResult << 8, UShort) Or CType(buffer(offset + i), UShort)
+      ushtResult = ushtResult << 8 Or CType(buffer(offset + i), UShort)
     Next
 
     Return ushtResult

@@ -336,7 +336,7 @@ Public Class TextFormatter
         Dim center As String = "Int32"
         ' Any non-zero value is reported as True, and zero as False. The raw hex is kept next
         ' to the flag.
-        Dim right As String = String.Format("0x{0:X8} ({1})", value, CBool((value <> 0)).ToString())
+        Dim right As String = String.Format("0x{0:X8} ({1})", value, (value <> 0).ToString())
         If String.IsNullOrEmpty(information) Then
             AppendRow(left, center, right)
         Else
@@ -347,7 +347,7 @@ Public Class TextFormatter
     Public Sub AppendBoolean(ByVal value As UInt32, Optional ByVal information As String = "")
         Dim left As String = String.Empty
         Dim center As String = "UInt32"
-        Dim right As String = String.Format("0x{0:X8} ({1})", value, CBool((value <> 0)).ToString())
+        Dim right As String = String.Format("0x{0:X8} ({1})", value, (value <> 0).ToString())
         If String.IsNullOrEmpty(information) Then
             AppendRow(left, center, right)
         Else

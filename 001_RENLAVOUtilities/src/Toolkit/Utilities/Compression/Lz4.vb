@@ -47,7 +47,7 @@ Namespace Global.Toolkit.Utilities.Compression
             ip_0 += 1
 
             ' Get the literal length
-            i = token >> CInt(4)
+            i = token >> 4
 
             If i = 15 Then
                current_block_size = src(ip_0)
@@ -62,7 +62,7 @@ Namespace Global.Toolkit.Utilities.Compression
 
             End If
 
-            cpy_0 = CInt(op_0 + i)
+            cpy_0 = op_0 + i
 
             If cpy_0 > cpy_Endindex Then
                ' The last sequence must end exactly at the end of dst
@@ -94,7 +94,7 @@ Namespace Global.Toolkit.Utilities.Compression
             End If
 
             ' Get the match length
-            i = token And CInt(15)
+            i = token And 15
             If i = 15 Then
                While src(ip_0) = 255
                   ip_0 += 1
@@ -191,7 +191,7 @@ Namespace Global.Toolkit.Utilities.Compression
             ip_0 += 1
 
             ' Get the literal length
-            i = CType(token >> CInt(4), Byte)
+            i = CType(token >> 4, Byte)
             If i = 15 Then
                current_block_size = src(ip_0)
                ip_0 += 1
@@ -204,12 +204,12 @@ Namespace Global.Toolkit.Utilities.Compression
                i += current_block_size
             End If
 
-            cpy_0 = CType(op_0 + i, Integer)
+            cpy_0 = op_0 + i
 
             If cpy_0 > cpy_Endindex Then
                ' The last sequence must end exactly at the end of dst
                If cpy_0 <> end_index Then
-                  Return -CType(ip_0 - src_0, Integer)
+                  Return -(ip_0 - src_0)
                End If
 
                ' The last sequence holds only literals
@@ -232,7 +232,7 @@ Namespace Global.Toolkit.Utilities.Compression
             ip_0 += 2
             ' The match must not start before dst_0
             If match_0 < dst_0 Then
-               Return -CType(ip_0 - src_0, Integer)
+               Return -(ip_0 - src_0)
             End If
 
             ' Get the match length
@@ -275,7 +275,7 @@ Namespace Global.Toolkit.Utilities.Compression
 
             If match_End_index > Cpy_End_cpy Then
                If (match_End_index > lastLiterals_Endindex) Then
-                  Return -CType(ip_0 - src_0, Integer)
+                  Return -(ip_0 - src_0)
                End If
 
                If op_0 < cpy_Endindex Then
@@ -300,7 +300,7 @@ Namespace Global.Toolkit.Utilities.Compression
             End If
          End While
 
-         Return CType(ip_0 - src_0, Integer)
+         Return ip_0 - src_0
 
       End Function
 #End Region
