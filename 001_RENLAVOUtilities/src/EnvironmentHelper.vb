@@ -178,11 +178,9 @@ Public NotInheritable Class EnvironmentHelper
 
         Try
             Dim view As RegistryView
-            Dim loadRegView As Integer
-            ' 256 is RegistryView.Registry64 and 512 is Registry32, so a 32-bit process on 64-bit
+            ' Registry64 on 64-bit Windows and Registry32 otherwise, so a 32-bit process on 64-bit
             ' Windows reads the native key rather than the redirected one.
-            loadRegView = If(Environment.Is64BitOperatingSystem, 256, 512)
-            view = CType(loadRegView, RegistryView)
+            view = If(Environment.Is64BitOperatingSystem, RegistryView.Registry64, RegistryView.Registry32)
             Dim registryKey As RegistryKey =
                     RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, view).OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
             ' properties like Computer Name, Domain, Registered Owner, Registered Organization, Version
