@@ -117,11 +117,11 @@ Public Class AdvancedStreamSearcher
             ' Reading 31 bytes past the block while advancing only BufferSize makes consecutive
             ' blocks overlap. A match that crosses a block boundary by up to 31 bytes is still
             ' seen whole, and the HashSet drops positions found twice in the overlap.
-            Dim i As Long = _bufferSize + 31
-            Dim j As Long = _end - _position
+            Dim readSize As Long = _bufferSize + 31
+            Dim remaining As Long = _end - _position
             ' Clipped to the end of the region, so no byte past offset plus length is read or
             ' searched.
-            Dim size As Integer = CInt(Math.Min(i, j))
+            Dim size As Integer = CInt(Math.Min(readSize, remaining))
             Dim buffer(size - 1) As Byte
             Dim read As Integer = _stream.Read(buffer, 0, size)
             If read = 0 Then Return False
@@ -148,10 +148,10 @@ Public Class AdvancedStreamSearcher
     ''' <param name="length">The length of the search data.</param>
     Private Sub Search(expression As Regex, data As Byte(), position As Long, length As Integer)
         Dim s As String = _enc.GetString(data, 0, length)
-        Dim m As MatchCollection = expression.Matches(s)
-        For Each i As Match In m
+        Dim matches As MatchCollection = expression.Matches(s)
+        For Each match As Match In matches
             ' Stored as absolute stream positions: the block start plus the match index.
-            _hits.Add(position + i.Index)
+            _hits.Add(position + match.Index)
         Next
     End Sub
 End Class

@@ -124,7 +124,7 @@ Public NotInheritable Class EnvironmentHelper
 
     Public Shared Function GetNetworkTime() As DateTime
         Dim ntpData(47) As Byte
-        Dim acc As UInt32
+        Dim fraction As UInt32
         Dim dt As DateTime
         dt = DateTime.UtcNow
         ' 0x1B sets leap indicator 0, version 3 and mode 3 (client) in a 48-byte NTP request.
@@ -146,12 +146,12 @@ Public NotInheritable Class EnvironmentHelper
             ' Bytes 40 to 47 are the transmit timestamp, sent big-endian: whole seconds since
             ' 1900, then a 32-bit fraction.
             Dim seconds As UInt32 = System.BitConverter.ToUInt32(ntpData, 40)
-            acc = System.BitConverter.ToUInt32(ntpData, 44)
+            fraction = System.BitConverter.ToUInt32(ntpData, 44)
             seconds = BitConverter.SwapEndian(seconds)
-            acc = BitConverter.SwapEndian(acc)
+            fraction = BitConverter.SwapEndian(fraction)
             ' The fraction becomes milliseconds: 0x40000000 / 2^32 is 0.25 s, adding 250 ms. Fix
             ' drops any remainder below a millisecond.
-            Dim milliseconds As Double = (CType(seconds, Long) * 1000 + ((CType(acc, Long) * 1000) / &H100000000L))
+            Dim milliseconds As Double = (CType(seconds, Long) * 1000 + ((CType(fraction, Long) * 1000) / &H100000000L))
             dt = New Date(1900, 1, 1, 0, 0, 0, System.DateTimeKind.Utc).AddMilliseconds(Fix(milliseconds))
         Catch
             ' Any failure returns the local UTC clock, so callers cannot tell network time from

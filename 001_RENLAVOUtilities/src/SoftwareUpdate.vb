@@ -110,7 +110,7 @@ Public Class SoftwareUpdate
         If String.IsNullOrEmpty(_httpResponseText) Then Return False
 
         Try
-            Dim invariantUs As New CultureInfo("en-US")
+            Dim usCulture As New CultureInfo("en-US")
             Dim splittedResponse As String()
 
             splittedResponse = response.Split(New String() {Environment.NewLine},
@@ -123,7 +123,7 @@ Public Class SoftwareUpdate
             _availableVersion = New Version(splittedResponse(0))
             ' The result is ignored, so a date not in English "yyyy MMM dd" form leaves
             ' ReleaseDate at DateTime.MinValue.
-            DateTime.TryParseExact(splittedResponse(1), "yyyy MMM dd", invariantUs, DateTimeStyles.None, _releaseDate)
+            DateTime.TryParseExact(splittedResponse(1), "yyyy MMM dd", usCulture, DateTimeStyles.None, _releaseDate)
             _sha = splittedResponse(2)
             _downloadUrl = splittedResponse(3)
         Catch

@@ -212,19 +212,19 @@ Public Class StreamSearcher
     ''' <param name="rx"> The regex. </param>
     ''' <param name="buffer"> The buffer. </param>
     ''' <param name="searchOffset"> The search offset. </param>
-    ''' <param name="done"> The done. </param>
+    ''' <param name="bytesRead"> The bytes read. </param>
     ''' <returns>
     ''' The 0-based position of the match if found; otherwise, -1.
     ''' </returns>
     Private Function CheckRegexMatch(rx As Regex,
                                      buffer As Byte(),
                                      searchOffset As Long,
-                                     done As Integer) As Long
+                                     bytesRead As Integer) As Long
         ' Code page 28591 maps every byte to exactly one character, so a character index in the
         ' string equals the byte offset in the buffer.
         Dim str As String = Me._e.GetString(buffer,
                                             0,
-                                            done)
+                                            bytesRead)
         Dim match As Match = rx.Match(str)
         If match.Success Then
             ' The result is an absolute stream position, not one relative to the search offset: a

@@ -68,21 +68,21 @@ Public Class WinHexScript
         Dim appName As String = ResourceStrings.hb(1013400984)
         Dim dirName As String = ResourceStrings.hb(1013400967)
 
-        ' ProgramFiles holds the x86 folder and ProgramFilesX86 the native one, so the x86
+        ' x86Folder holds the x86 folder and nativeFolder the native one, so the x86
         ' location is probed first.
-        Dim ProgramFiles As String = Environment.
+        Dim x86Folder As String = Environment.
                                      GetFolderPath(Environment.SpecialFolder.ProgramFilesX86)
-        Dim ProgramFilesX86 As String = Environment.
+        Dim nativeFolder As String = Environment.
                                         GetFolderPath(Environment.SpecialFolder.ProgramFiles)
 
-        sp_x86 = Path.Combine(ProgramFiles, dirName, appName)
+        sp_x86 = Path.Combine(x86Folder, dirName, appName)
 
         If File.Exists(sp_x86) Then
 
             filePath = sp_x86
         Else
 
-            sp = Path.Combine(ProgramFilesX86, dirName, appName)
+            sp = Path.Combine(nativeFolder, dirName, appName)
 
             If File.Exists(sp) Then
 
