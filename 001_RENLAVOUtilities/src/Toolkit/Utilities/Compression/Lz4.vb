@@ -5,11 +5,11 @@ Namespace Global.Toolkit.Utilities.Compression
       ''' <summary>
       ''' Offset correction table for short matches
       ''' </summary>
-      Private Shared ReadOnly MEMHASH_VALUE32_shift() As Integer = {0, 3, 2, 3, 0, 0, 0, 0}
+      Private Shared ReadOnly ShortOffsetCorrections32() As Integer = {0, 3, 2, 3, 0, 0, 0, 0}
       ''' <summary>
       ''' Offset correction table for short matches in 64-bit decoding
       ''' </summary>
-      Private Shared ReadOnly mem_hash64_shift() As Integer = {0, 0, 0, -1, 0, 1, 2, 3}
+      Private Shared ReadOnly ShortOffsetCorrections64() As Integer = {0, 0, 0, -1, 0, 1, 2, 3}
 #End Region
 
 #Region "Methods"
@@ -25,9 +25,9 @@ Namespace Global.Toolkit.Utilities.Compression
       ''' <param name="dst_len">The length of the decompressed data.</param>
       ''' <returns>The number of bytes read from src, negative if the data is malformed.</returns>
       Public Shared Function LZ4_uncompress_safe32(src() As Byte, dst() As Byte, src_0 As Integer, dst_0 As Integer, dst_len As Integer) As Integer
-         Dim i As Integer, current_block_size As Integer, match_0 As Integer, current_block_size1 As Integer
+         Dim i As Integer, current_block_size As Integer, match_0 As Integer, copiedLength As Integer
          Dim token As Byte
-         Dim dec32Table As Integer() = MEMHASH_VALUE32_shift
+         Dim dec32Table As Integer() = ShortOffsetCorrections32
          Dim ip_0 As Integer = src_0
          Dim op_0 As Integer = dst_0
          Dim end_index As Integer = op_0 + dst_len
@@ -78,9 +78,9 @@ Namespace Global.Toolkit.Utilities.Compression
 
             ' Copy the literals
             If op_0 < cpy_0 Then
-               current_block_size1 = CopyLiterals(src, ip_0, dst, op_0, cpy_0)
-               ip_0 += current_block_size1
-               op_0 += current_block_size1
+               copiedLength = CopyLiterals(src, ip_0, dst, op_0, cpy_0)
+               ip_0 += copiedLength
+               op_0 += copiedLength
             End If
             ip_0 -= op_0 - cpy_0
             op_0 = cpy_0
@@ -168,10 +168,10 @@ Namespace Global.Toolkit.Utilities.Compression
       ''' <param name="dst_len">The length of the decompressed data.</param>
       ''' <returns>System.Int32.</returns>
       Public Shared Function LZ4_uncompress_safe64(src() As Byte, dst() As Byte, src_0 As Integer, dst_0 As Integer, dst_len As Integer) As Integer
-         Dim i As Integer, current_block_size As Integer, match_0 As Integer, current_block_size1 As Integer
+         Dim i As Integer, current_block_size As Integer, match_0 As Integer, copiedLength As Integer
          Dim token As UInt32
-         Dim dec32Table As Integer() = MEMHASH_VALUE32_shift
-         Dim dec64Table() As Integer = mem_hash64_shift
+         Dim dec32Table As Integer() = ShortOffsetCorrections32
+         Dim dec64Table() As Integer = ShortOffsetCorrections64
          Dim ip_0 As Integer = src_0
          Dim op_0 As Integer = dst_0
          Dim end_index As Integer = op_0 + dst_len
@@ -220,9 +220,9 @@ Namespace Global.Toolkit.Utilities.Compression
 
             ' Copy the literals
             If op_0 < cpy_0 Then
-               current_block_size1 = CopyLiterals(src, ip_0, dst, op_0, cpy_0)
-               ip_0 += current_block_size1
-               op_0 += current_block_size1
+               copiedLength = CopyLiterals(src, ip_0, dst, op_0, cpy_0)
+               ip_0 += copiedLength
+               op_0 += copiedLength
             End If
             ip_0 -= op_0 - cpy_0
             op_0 = cpy_0
