@@ -65,7 +65,7 @@ Public Class TextFormatter
     ''' Same layout as AppendSubTitle but without the leading blank line, so it sits directly
     ''' under the previous row.
     ''' </summary>
-    Public Sub AppendSubTitle2(ByVal subTitle As String)
+    Public Sub AppendSubTitleNoLeadingBlank(ByVal subTitle As String)
         Dim left As String = String.Empty
         Dim right As String = subTitle
         _builder.Append(left.PadRight(13))
@@ -73,7 +73,7 @@ Public Class TextFormatter
         _builder.AppendLine()
     End Sub
 
-    Public Sub AppendSubTitle2(ByVal offset As Long, ByVal subTitle As String)
+    Public Sub AppendSubTitleNoLeadingBlank(ByVal offset As Long, ByVal subTitle As String)
         Dim left As String = String.Format("0x{0:x8}", offset)
         Dim right As String = subTitle
         _builder.Append(left.PadRight(13))
