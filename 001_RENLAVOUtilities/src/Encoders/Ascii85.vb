@@ -15,13 +15,13 @@ Namespace Encoders
 
         Private ReadOnly _tuple As Byte()
         Private _tupleBase256 As UInteger = 0
-        Private _tupleIdx As Integer = 0
+        Private _linePosition As Integer = 0
         Private ReadOnly _zeroChar As Char = "z"c
         ''' <summary>
         ''' Place values of the five base-85 digits, most significant first. A group's value is the
         ''' sum of each digit (0-84) times its place value.
         ''' </summary>
-        Private ReadOnly _zeroPowers As UInteger() = {85UL * 85 * 85 * 85, 85 * 85 * 85, 85 * 85, 85, 1}
+        Private ReadOnly _powersOf85 As UInteger() = {85UL * 85 * 85 * 85, 85 * 85 * 85, 85 * 85, 85, 1}
         Private _enforceMarks As Boolean
 
         ''' <summary>
@@ -113,7 +113,7 @@ Namespace Encoders
                     If isCode Then
                         ' Digit characters run from code 33 to 117 and map to 0-84 by subtracting
                         ' 33.
-                        _tupleBase256 += CUInt((Asc(c) - 33) * Me._zeroPowers(outputIdx))
+                        _tupleBase256 += CUInt((Asc(c) - 33) * Me._powersOf85(outputIdx))
                         outputIdx += 1
                         If outputIdx = _tupleBase85.Length Then
                             DecodeTuple()
@@ -137,7 +137,7 @@ Namespace Encoders
                     ' One unit of the next place value is added, 85^(5-n) for n digits received.
                     ' This rounds the value up so the kept high bytes match what was encoded.
                     ' Example: n = 2 adds 614125 and keeps 1 byte.
-                    _tupleBase256 += Me._zeroPowers(outputIdx)
+                    _tupleBase256 += Me._powersOf85(outputIdx)
 
                     Me.DecodeTuple(outputIdx)
 
@@ -164,7 +164,7 @@ Namespace Encoders
 
             ' The capacity estimate is 5/4 of the input. Example: 8 bytes reserve 10 characters.
             Dim sb As New StringBuilder(CInt(ba.Length * (CDbl(_tupleBase85.Length) / Me._tuple.Length)))
-            Me._tupleIdx = 0
+            Me._linePosition = 0
 
             If EnforceMarks Then
                 Me.AppendLiteral(sb, "EN+++<~+++")
@@ -210,7 +210,7 @@ Namespace Encoders
             Array.Clear(_tupleBase85, 0, _tupleBase85.Length)
 
             _tupleBase256 = 0
-            _tupleIdx = 0
+            _linePosition = 0
         End Sub
 
         Private Sub AppendTupleBase85(ByVal sb As StringBuilder)
@@ -232,14 +232,14 @@ Namespace Encoders
 
         ''' <summary>
         ''' Appends one character and starts a new line once the line holds _maxLineLength
-        ''' characters; _tupleIdx counts the characters of the current line.
+        ''' characters; _linePosition counts the characters of the current line.
         ''' </summary>
         Private Sub AppendChar(ByVal sb As StringBuilder, ByVal c As Char)
             sb.Append(c)
-            Me._tupleIdx += 1
-            If Me._tupleIdx >= Me._maxLineLength Then
+            Me._linePosition += 1
+            If Me._linePosition >= Me._maxLineLength Then
                 sb.Append(vbLf)
-                Me._tupleIdx = 0
+                Me._linePosition = 0
             End If
         End Sub
 
@@ -247,12 +247,12 @@ Namespace Encoders
         ''' Appends a mark whole, first starting a new line if it would not fit on the current one.
         ''' </summary>
         Private Sub AppendLiteral(ByVal sb As StringBuilder, ByVal s As String)
-            If Me._tupleIdx + s.Length > Me._maxLineLength Then
+            If Me._linePosition + s.Length > Me._maxLineLength Then
                 sb.Append(vbLf)
-                Me._tupleIdx = 0
+                Me._linePosition = 0
             End If
             sb.Append(s)
-            Me._tupleIdx += s.Length
+            Me._linePosition += s.Length
         End Sub
 
         Private Sub DecodeTuple()
