@@ -9,7 +9,7 @@ Public Class AsciiValidator
     ''' Only the code page is kept, so Validate can build an ASCII encoding with exception
     ''' fallbacks.
     ''' </summary>
-    Private ReadOnly _encoding As Integer = Encoding.ASCII.CodePage
+    Private ReadOnly _codePage As Integer = Encoding.ASCII.CodePage
     Private _decoderException As Boolean
     Private _length As Integer
     Private _originalLength As Integer
@@ -72,7 +72,7 @@ Public Class AsciiValidator
         Try
             ' With exception fallbacks, any byte above 0x7F throws instead of being replaced with
             ' '?'.
-            Dim enc As Encoding = Encoding.GetEncoding(_encoding, New EncoderExceptionFallback(),
+            Dim enc As Encoding = Encoding.GetEncoding(_codePage, New EncoderExceptionFallback(),
                                                    New DecoderExceptionFallback())
             _originalLength = buffer.Length
             ' Set before decoding so that Recover can shorten it on failure, while OriginalLength

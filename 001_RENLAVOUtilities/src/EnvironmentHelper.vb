@@ -110,9 +110,9 @@ Public NotInheritable Class EnvironmentHelper
             s.Read(b, 0, b.Length)
         End Using
 
-        Dim i As Integer = System.BitConverter.ToInt32(b, 60)
+        Dim peOffset As Integer = System.BitConverter.ToInt32(b, 60)
         ' For example, a value of 128 at offset 60 puts the timestamp at bytes 136 to 139.
-        Dim secondsSince1970 As Integer = System.BitConverter.ToInt32(b, i + 8)
+        Dim secondsSince1970 As Integer = System.BitConverter.ToInt32(b, peOffset + 8)
         Dim dt As New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
         dt = dt.AddSeconds(secondsSince1970)
         Return dt
