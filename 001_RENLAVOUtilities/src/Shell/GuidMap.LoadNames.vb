@@ -8,7 +8,7 @@ Partial Public Class GuidMap
         ''' Fills the table with the shell folder names, then with the names of the format ID
         ''' fields. Where two fields share a value, the first one read keeps its name.
         ''' </summary>
-        Private Sub akp()
+        Private Sub LoadNames()
             For Each folder In ShellFolder.Folders
                 _names(folder.Key) = folder.Value
             Next

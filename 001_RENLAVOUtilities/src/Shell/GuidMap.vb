@@ -29,11 +29,11 @@ Partial Public Class GuidMap
         Private Sub EnsureLoaded()
             If Not _loaded Then
                 SyncLock Me
-                    ' Checked again under the lock so a thread that waited does not run akp a
+                    ' Checked again under the lock so a thread that waited does not run LoadNames a
                     ' second time.
                     If Not _loaded Then
-                        akp()
-                        ' Set only after akp returns, so if akp throws, the flag stays false and
+                        LoadNames()
+                        ' Set only after LoadNames returns, so if LoadNames throws, the flag stays false and
                         ' the next call retries the load.
                         _loaded = True
                     End If
