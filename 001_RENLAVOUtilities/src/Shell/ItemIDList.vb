@@ -48,7 +48,7 @@ Public Class ItemIDList
         ' Checked before any read, so a declared length longer than the remaining stream fails
         ' without consuming bytes.
         If _length > (reader.BaseStream.Length - reader.BaseStream.Position) Then
-            Throw New InvalidItemIDListException(msg.ItemIDList_NotEnoughData)
+            Throw New InvalidItemIDListException(Messages.ItemIDList_NotEnoughData)
         End If
 
         ' A zero length means an empty list with no terminator to read. Items stays empty and
@@ -83,7 +83,7 @@ Public Class ItemIDList
 
                 ' A list ending before the declared length is accepted, and only an overrun fails.
                 If i > _length Then
-                    Throw New InvalidItemIDListException(msg.ItemIDList_NotEnoughData)
+                    Throw New InvalidItemIDListException(Messages.ItemIDList_NotEnoughData)
                 End If
 
                 ' Any item size of 2 or less leaves Data Nothing, and that ends the list.
@@ -99,7 +99,7 @@ Public Class ItemIDList
 
             ' Every failure, including the bound checks above, is rethrown as one exception type
             ' with the original as the inner exception.
-            Throw New InvalidItemIDListException(msg.ShellItemList_ReadError, ex)
+            Throw New InvalidItemIDListException(Messages.ShellItemList_ReadError, ex)
 
         End Try
 

@@ -32,7 +32,7 @@ Public Class ItemIDReader
             ' Checked first so a truncated item throws, rather than ReadBytes quietly returning
             ' fewer bytes.
             If (reader.BaseStream.Length - reader.BaseStream.Position) < dataSize Then
-                Throw New InvalidItemIDListException(msg.ItemIDReader_NotEnoughData)
+                Throw New InvalidItemIDListException(Messages.ItemIDReader_NotEnoughData)
             End If
 
             _item.Data = reader.ReadBytes(dataSize)

@@ -2,7 +2,7 @@ Namespace Shell
 ''' <summary>
 ''' The messages of the shell item readers.
 ''' </summary>
-Friend NotInheritable Class msg
+Friend NotInheritable Class Messages
     Friend Const ItemIDList_NotEnoughData As String = "The item ID list is longer than the data that remains."
     Friend Const ItemIDReader_NotEnoughData As String = "The item ID is longer than the data that remains."
     Friend Const ShellItemList_ReadError As String = "The item ID list could not be read."
