@@ -64,7 +64,7 @@ Public Class IDDrive
 
             ' 25 bytes is the fixed part: size 2, flags 1, drive name 4, size 8, free space 8,
             ' signature 2.
-            If DataFormat.Requires(size >= 25, String.Format(Messages.ShellItem_InvalidFormat_x_, size, 25), Messages.HiddenItems_ItemId_02, Messages.HiddenItems_ItemId_01) Then
+            If DataFormat.Requires(size >= 25, String.Format(Messages.ShellItem_InvalidFormat_x_, size, 25), Messages.IDDrive_MemberName, Messages.IDDrive_SourceFile) Then
                 ' Nothing converts to False here, and the reader is left just after the size
                 ' field.
                 Return Nothing
@@ -94,7 +94,7 @@ Public Class IDDrive
 
         Catch ex As Exception
             ' Fields read before the failure keep their values.
-            DataFormat.ProcessingError(ex, Messages.HiddenItems_ItemId_02, Messages.HiddenItems_ItemId_01)
+            DataFormat.ProcessingError(ex, Messages.IDDrive_MemberName, Messages.IDDrive_SourceFile)
             Return False
         End Try
 

@@ -7,7 +7,7 @@ Friend NotInheritable Class Messages
     Friend Const ItemIDReader_NotEnoughData As String = "The item ID is longer than the data that remains."
     Friend Const ShellItemList_ReadError As String = "The item ID list could not be read."
     Friend Const ShellItem_InvalidFormat_x_ As String = "Invalid shell item: its size is {0}, but at least {1} bytes are needed."
-    Friend Const HiddenItems_ItemId_01 As String = "IDDrive.vb"
-    Friend Const HiddenItems_ItemId_02 As String = "TryRead"
+    Friend Const IDDrive_SourceFile As String = "IDDrive.vb"
+    Friend Const IDDrive_MemberName As String = "TryRead"
 End Class
 End Namespace
