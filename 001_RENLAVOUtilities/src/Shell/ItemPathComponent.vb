@@ -75,11 +75,11 @@ Public Class ItemPathComponent
                 ' means there is none, so LongName, Accessed and Created keep their defaults, as
                 ' they do when the block fails to read.
                 reader.BaseStream.Seek(-2, SeekOrigin.[End])
-                Dim num1 As Integer = reader.ReadInt16()
-                If num1 <= 0 Then
+                Dim longNameOffset As Integer = reader.ReadInt16()
+                If longNameOffset <= 0 Then
                     Exit Sub
                 End If
-                Dim nameData = New LongFileNameData(num1)
+                Dim nameData = New LongFileNameData(longNameOffset)
                 If Not nameData.TryRead(reader) Then Exit Sub
                 long_name = nameData.Name
                 ra = nameData.Accessed

@@ -53,11 +53,11 @@ Public Class ItemUri
                 ' The last two bytes give the offset of the extra block that holds the fragment;
                 ' zero or negative means there is none and Fragment stays empty.
                 reader.BaseStream.Seek(-2, SeekOrigin.[End])
-                Dim num1 As Integer = reader.ReadInt16()
-                If num1 <= 0 Then
+                Dim extraDataOffset As Integer = reader.ReadInt16()
+                If extraDataOffset <= 0 Then
                     Exit Sub
                 End If
-                Dim extraUriData = New ExtraUriData(num1)
+                Dim extraUriData = New ExtraUriData(extraDataOffset)
                 extraUriData.ReadFrom(reader)
                 fragment_value = extraUriData.Fragment
             End Using

@@ -60,15 +60,15 @@ Public Class LongFileNameData
         Try
             reader.BaseStream.Position = offset
             ver = reader.ReadInt16()
-            Dim num As Integer = reader.ReadInt32()
-            If num.Equals(-1091633148) Then
+            Dim signature As Integer = reader.ReadInt32()
+            If signature.Equals(-1091633148) Then
 
                 cr = DateConverter.FromWinDos(reader.ReadUInt32())
                 ra = DateConverter.FromWinDos(reader.ReadUInt32())
-                Dim num2 As Short = reader.ReadInt16()
+                Dim nameOffset As Short = reader.ReadInt16()
                 ' The name offset counts from two bytes before the block start: offset 20 with
-                ' num2 46 puts the name at position 64.
-                reader.BaseStream.Position = offset - 2 + num2
+                ' nameOffset 46 puts the name at position 64.
+                reader.BaseStream.Position = offset - 2 + nameOffset
                 n = reader.ReadNullTerminatedUnicodeString()
 
                 Return True

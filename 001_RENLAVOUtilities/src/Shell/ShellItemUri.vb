@@ -54,9 +54,9 @@ Public Class ShellItemUri
                 ' The length-prefixed data block is optional; without it, Data keeps its previous
                 ' value, which is Nothing on the first call.
                 If (reader.BaseStream.Position < reader.BaseStream.Length) Then
-                    Dim num As Integer = reader.ReadInt32()
-                    ' ReadBytes returns fewer than num bytes if the input ends early.
-                    Me._data = reader.ReadBytes(num)
+                    Dim dataLength As Integer = reader.ReadInt32()
+                    ' ReadBytes returns fewer than dataLength bytes if the input ends early.
+                    Me._data = reader.ReadBytes(dataLength)
                 End If
             End Using
         Catch
