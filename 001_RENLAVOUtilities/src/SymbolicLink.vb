@@ -51,7 +51,7 @@ Public Class SymbolicLink
 
         ' Only a buffer whose Size field holds exactly this value is read further; any other
         ' reparse data yields Nothing.
-        If reparseDataBuffer.Size <> &HA000000CUI Then
+        If reparseDataBuffer.Size <> Shell.ReparseTag.SymbolicLink Then
             Return Nothing
         End If
 

@@ -30,7 +30,7 @@ Namespace Shell
         Public Overrides Function TryRead() As Boolean
             Try
                 Using br As New IO.BinaryReader(_hiddenItemId.Data.ToMemoryStream())
-                    br.Skip(8)
+                    br.Skip(HeaderSize)
                     Select Case _version
                         Case 0
                             _Folder = br.ReadUInt16()

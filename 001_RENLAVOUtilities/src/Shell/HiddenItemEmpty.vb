@@ -33,7 +33,7 @@ Namespace Shell
         Public Overrides Function TryRead() As Boolean
             Try
                 Using br As New IO.BinaryReader(_hiddenItemId.Data.ToMemoryStream())
-                    br.Skip(8)
+                    br.Skip(HeaderSize)
                     Select Case _version
                         Case 0
                             If Not TryReadVersion0(br) Then Return False
@@ -61,14 +61,14 @@ Namespace Shell
                 _Data = _hiddenItemId.Data
             ElseIf _hiddenItemId.Size = 42 Then
                 ' In a 42-byte block a GUID starts right after the 8-byte header.
-                br.BaseStream.Position = 8
+                br.BaseStream.Position = HeaderSize
                 Dim folderId As Guid = br.ReadGuid()
                 GuidMap.GetDisplayName(folderId)
                 _Data = _hiddenItemId.Data
             Else
                 ' The UInt16 at offset 8 is passed over, and the UTF-16 name is read from offset
                 ' 10 (&HA).
-                br.BaseStream.Position = 8
+                br.BaseStream.Position = HeaderSize
                 br.ReadUInt16()
                 Dim offsetA As UInt32 = &HA
                 If offsetA > 0 AndAlso offsetA < br.BaseStream.Length() Then

@@ -33,7 +33,7 @@ This format was determined from analyzing binary data.", "File Attributes", "She
                 End If
 
                 Using br As New IO.BinaryReader(_hiddenItemId.Data.ToMemoryStream())
-                    br.Skip(8)
+                    br.Skip(HeaderSize)
                     Select Case _version
                         Case 0
                             ' Only 16 bits are stored, so attribute flags above &HFFFF never

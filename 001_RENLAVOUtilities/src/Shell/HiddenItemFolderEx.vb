@@ -31,7 +31,7 @@ Namespace Shell
                 CheckKnown()
 
                 Using br As New IO.BinaryReader(_hiddenItemId.Data.ToMemoryStream())
-                    br.Skip(8)
+                    br.Skip(HeaderSize)
 
                     ' Both dates are stored as 32-bit DOS date-times.
                     DateCreated = DateConverter.FromWinDos(br.ReadUInt32)

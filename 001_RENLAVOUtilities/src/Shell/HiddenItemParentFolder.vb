@@ -31,7 +31,7 @@ Public Class HiddenItemParentFolder : Inherits HiddenItem
   Public Overrides Function TryRead() As Boolean
     Try
       Using reader As New BinaryReader(_hiddenItemId.Data.ToMemoryStream())
-        reader.Skip(8)
+        reader.Skip(HeaderSize)
 
         Select Case _version
           Case &H0

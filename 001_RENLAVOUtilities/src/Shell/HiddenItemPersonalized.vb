@@ -24,7 +24,7 @@ Public Class HiddenItemPersonalized : Inherits HiddenItem
   Public Overrides Function TryRead() As Boolean
     Try
       Using reader As New BinaryReader(_hiddenItemId.Data.ToMemoryStream())
-        reader.Skip(8)
+        reader.Skip(HeaderSize)
         _userName = reader.ReadNullTerminatedUnicodeString()
       End Using
 

@@ -66,7 +66,7 @@ Public Class HiddenItemRecycle : Inherits HiddenItem
 
     Using reader
 
-      reader.Skip(8)
+      reader.Skip(HeaderSize)
 
       Select Case _version
         Case &H3

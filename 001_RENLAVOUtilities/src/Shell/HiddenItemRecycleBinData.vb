@@ -34,11 +34,11 @@ Public Class HiddenItemRecycleBinData : Inherits HiddenItem
       If _hiddenItemId.Size < 290 Then Return False
 
       Using reader As New BinaryReader(_hiddenItemId.Data.ToMemoryStream())
-        reader.Skip(8)
+        reader.Skip(HeaderSize)
         Select Case _version
           Case &H0
             ' The entry gets the content length without the header: a 298-byte block gives 290.
-            Dim entry = New RecycleDataEntry(_encoding, _hiddenItemId.Size - 8)
+            Dim entry = New RecycleDataEntry(_encoding, _hiddenItemId.Size - HeaderSize)
             If entry.TryRead(reader) Then
               _recycleDataEntry = entry
               Return True

@@ -66,7 +66,7 @@ Public Class HiddenItemRecycleBinOriginal : Inherits HiddenItem
     Try
       Using reader As New BinaryReader(_hiddenItemId.Data.ToMemoryStream())
 
-        reader.Skip(8)
+        reader.Skip(HeaderSize)
 
         Select Case _version
           Case &H3

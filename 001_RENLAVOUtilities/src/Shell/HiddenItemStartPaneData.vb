@@ -34,7 +34,7 @@ Public Class HiddenItemStartPaneData : Inherits HiddenItem
   Public Overrides Function TryRead() As Boolean
     Try
       Using reader As New BinaryReader(_hiddenItemId.Data.ToMemoryStream())
-        reader.Skip(8)
+        reader.Skip(HeaderSize)
         Select Case _version
           Case &H0
             ' The 8 bytes after the header decide the layout. All zero puts the target path at

@@ -36,7 +36,7 @@ Public Class HiddenItemUri : Inherits HiddenItem
   Public Overrides Function TryRead() As Boolean
     Try
       Using reader As New BinaryReader(_hiddenItemId.Data.ToMemoryStream())
-        reader.Skip(8)
+        reader.Skip(HeaderSize)
         Select Case _version
           Case &H0
             ' The folder class GUID takes offsets 8 to 23.

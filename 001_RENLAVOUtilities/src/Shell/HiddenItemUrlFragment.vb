@@ -40,7 +40,7 @@ Public Class HiddenItemUrlFragment
             ' in Data and leaves Fragment as Nothing.
             Using reader As New BinaryReader(_hiddenItemId.Data.ToMemoryStream())
 
-                reader.Skip(8) 'Skip type and unknown data.
+                reader.Skip(HeaderSize) 'Skip type and unknown data.
 
                 Select Case _version
 

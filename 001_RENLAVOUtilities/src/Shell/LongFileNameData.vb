@@ -61,7 +61,7 @@ Public Class LongFileNameData
             reader.BaseStream.Position = offset
             ver = reader.ReadInt16()
             Dim signature As Integer = reader.ReadInt32()
-            If signature.Equals(-1091633148) Then
+            If signature.Equals(HiddenId.IdFolderEx) Then
 
                 cr = DateConverter.FromWinDos(reader.ReadUInt32())
                 ra = DateConverter.FromWinDos(reader.ReadUInt32())
