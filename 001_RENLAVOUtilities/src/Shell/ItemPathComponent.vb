@@ -5,8 +5,8 @@ Imports Newtonsoft.Json
 Namespace Shell
 Public Class ItemPathComponent
     Private ReadOnly rf As ItemRootFolder
-    Private ra As DateTime
-    Private ra_size As FileAttributes
+    Private ra_accessed As DateTime
+    Private ra_fileAttributes As FileAttributes
     Private ra_created As DateTime
     Private ra_lastModified As DateTime
     Private long_name As String = String.Empty
@@ -20,13 +20,13 @@ Public Class ItemPathComponent
 
     Public ReadOnly Property Accessed As DateTime
         Get
-            Return ra
+            Return ra_accessed
         End Get
     End Property
 
     Public ReadOnly Property Attributes As FileAttributes
         Get
-            Return ra_size
+            Return ra_fileAttributes
         End Get
     End Property
 
@@ -68,7 +68,7 @@ Public Class ItemPathComponent
                 ra_attributes = reader.ReadByte()
                 reader.Skip(4)
                 ra_lastModified = DateConverter.FromWinDos(reader.ReadUInt32())
-                ra_size = CType(reader.ReadInt16(), FileAttributes)
+                ra_fileAttributes = CType(reader.ReadInt16(), FileAttributes)
                 short_name = reader.ReadNullTerminatedAnsiString(65001)
 
                 ' The last two bytes give the offset of the long-name block; zero or negative
@@ -82,7 +82,7 @@ Public Class ItemPathComponent
                 Dim nameData = New LongFileNameData(longNameOffset)
                 If Not nameData.TryRead(reader) Then Exit Sub
                 long_name = nameData.Name
-                ra = nameData.Accessed
+                ra_accessed = nameData.Accessed
                 ra_created = nameData.Created
             End Using
         Catch ex As ArgumentOutOfRangeException

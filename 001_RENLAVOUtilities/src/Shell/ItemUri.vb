@@ -5,7 +5,7 @@ Namespace Shell
 Public Class ItemUri
     Private ReadOnly rf As ItemRootFolder
     Private cp As Integer
-    Private f As Byte
+    Private flag_value As Byte
     Private fragment_value As String = String.Empty
     Private url_value As String = String.Empty
 
@@ -21,7 +21,7 @@ Public Class ItemUri
 
     Public ReadOnly Property Flag As Byte
         Get
-            Return f
+            Return flag_value
         End Get
     End Property
 
@@ -46,7 +46,7 @@ Public Class ItemUri
         Try
             Using reader As BinaryReader = New BinaryReader(data.ToMemoryStream())
                 reader.BaseStream.Seek(1, SeekOrigin.Begin)
-                f = reader.ReadByte()
+                flag_value = reader.ReadByte()
                 cp = reader.ReadInt32()
                 url_value = reader.ReadNullTerminatedUnicodeString()
 

@@ -4,8 +4,8 @@ Imports RENLAVO.Utilities.Extensions
 Namespace Shell
 Public Class ItemVolumeName
     Private ReadOnly rf As ItemRootFolder
-    Private n As String = String.Empty
-    Private d As Byte()
+    Private _name As String = String.Empty
+    Private _data As Byte()
 
     Public Sub New(rootFolder As ItemRootFolder)
         rf = rootFolder
@@ -13,13 +13,13 @@ Public Class ItemVolumeName
 
     Public ReadOnly Property Name As String
         Get
-            Return n
+            Return _name
         End Get
     End Property
 
     Public ReadOnly Property Data As Byte()
         Get
-            Return d
+            Return _data
         End Get
     End Property
 
@@ -31,8 +31,8 @@ Public Class ItemVolumeName
         Try
             Using reader As BinaryReader = New BinaryReader(data.ToMemoryStream())
                 reader.BaseStream.Seek(1, SeekOrigin.Begin)
-                n = reader.ReadNullTerminatedAnsiString(65001)
-                Me.d = reader.ReadToEnd()
+                _name = reader.ReadNullTerminatedAnsiString(65001)
+                Me._data = reader.ReadToEnd()
             End Using
         Catch
             Throw

@@ -8,11 +8,11 @@ Public Class LongFileNameData
 
     Private ReadOnly offset As Long
 
-    Private ra As DateTime
+    Private _accessed As DateTime
 
-    Private cr As DateTime
+    Private _created As DateTime
 
-    Private n As String
+    Private _name As String
 
     Private ver As Integer
 
@@ -26,19 +26,19 @@ Public Class LongFileNameData
 
     Public ReadOnly Property Accessed As DateTime
         Get
-            Return ra
+            Return _accessed
         End Get
     End Property
 
     Public ReadOnly Property Created As DateTime
         Get
-            Return cr
+            Return _created
         End Get
     End Property
 
     Public ReadOnly Property Name As String
         Get
-            Return n
+            Return _name
         End Get
     End Property
 
@@ -63,13 +63,13 @@ Public Class LongFileNameData
             Dim signature As Integer = reader.ReadInt32()
             If signature.Equals(HiddenId.IdFolderEx) Then
 
-                cr = DateConverter.FromWinDos(reader.ReadUInt32())
-                ra = DateConverter.FromWinDos(reader.ReadUInt32())
+                _created = DateConverter.FromWinDos(reader.ReadUInt32())
+                _accessed = DateConverter.FromWinDos(reader.ReadUInt32())
                 Dim nameOffset As Short = reader.ReadInt16()
                 ' The name offset counts from two bytes before the block start: offset 20 with
                 ' nameOffset 46 puts the name at position 64.
                 reader.BaseStream.Position = offset - 2 + nameOffset
-                n = reader.ReadNullTerminatedUnicodeString()
+                _name = reader.ReadNullTerminatedUnicodeString()
 
                 Return True
             End If
