@@ -48,15 +48,15 @@ Namespace Shell
                                 Return False
                             End If
 
-                            Dim guid As Guid = binaryReader.ReadGuid()
-                            _shellFolder = New GuidFolder(guid)
+                            Dim shellFolderId As Guid = binaryReader.ReadGuid()
+                            _shellFolder = New GuidFolder(shellFolderId)
                             ' A block with only one GUID returns False, but ShellFolder stays set.
                             If Not binaryReader.CanRead(16) Then
                                 Return False
                             End If
 
-                            Dim guid2 As Guid = binaryReader.ReadGuid()
-                            _view = New GuidFolder(guid2)
+                            Dim viewId As Guid = binaryReader.ReadGuid()
+                            _view = New GuidFolder(viewId)
                         ' The raw bytes include the header, and ShellFolder and View stay Nothing
                         ' and serialize as null.
                         Case Else

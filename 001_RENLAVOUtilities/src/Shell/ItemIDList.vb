@@ -73,9 +73,9 @@ Public Class ItemIDList
 
                 Dim item As New ItemID(Nothing)
 
-                Dim reader2 As New ItemIDReader(item)
+                Dim itemReader As New ItemIDReader(item)
 
-                reader2.ReadFrom(reader)
+                itemReader.ReadFrom(reader)
 
                 ' The terminator counts as 2 bytes, so i ends at the total including the terminal
                 ' zero. For example, items of Length 20 and 10 plus the terminator give 32.

@@ -17,8 +17,8 @@ Public NotInheritable Class KnownFolder
         For Each field In GetType(KnownFolder).GetFields(Reflection.BindingFlags.[Static] Or Reflection.BindingFlags.[Public])
             If field.FieldType Is GetType(Guid) Then
                 Dim value As Guid = CType(field.GetValue(Nothing), Guid)
-                Dim attribute1 As RENLAVO.Utilities.Attributes.DisplayNameAttribute = CType(field.GetCustomAttribute(GetType(RENLAVO.Utilities.Attributes.DisplayNameAttribute)), RENLAVO.Utilities.Attributes.DisplayNameAttribute)
-                folder_names.Add(value, attribute1.Name)
+                Dim displayNameAttribute As RENLAVO.Utilities.Attributes.DisplayNameAttribute = CType(field.GetCustomAttribute(GetType(RENLAVO.Utilities.Attributes.DisplayNameAttribute)), RENLAVO.Utilities.Attributes.DisplayNameAttribute)
+                folder_names.Add(value, displayNameAttribute.Name)
             End If
         Next
     End Sub
