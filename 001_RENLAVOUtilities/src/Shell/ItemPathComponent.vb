@@ -93,7 +93,7 @@ Public Class ItemPathComponent
     End Sub
 
     Private Function GetPadding(padAfter As Long, alignOffset As Integer) As Long
-        Return padAfter + CType(CType(alignOffset, Long) - CType(padAfter, Long) Mod CType(alignOffset, Long), Long) Mod CType(alignOffset, Long)
+        Return padAfter + (CType(alignOffset, Long) - padAfter Mod CType(alignOffset, Long)) Mod CType(alignOffset, Long)
     End Function
 
 End Class
