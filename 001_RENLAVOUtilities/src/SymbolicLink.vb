@@ -20,7 +20,7 @@ Public Class SymbolicLink
 #End Region
 
     Friend Shared Function ReadLinkTarget(ByVal fileOrFolder As String) As String
-        Dim reparseDataBuffer As ShellDataBlock
+        Dim reparseDataBuffer As ReparseDataBuffer
 
         ' OpenReparsePoint opens the link itself rather than its target, and BackupSemantics lets
         ' directories be opened too.
@@ -29,7 +29,7 @@ Public Class SymbolicLink
                 Return Nothing
             End If
 
-            Dim outBufferSize = Marshal.SizeOf(GetType(ShellDataBlock))
+            Dim outBufferSize = Marshal.SizeOf(GetType(ReparseDataBuffer))
 
 
             Dim outBuffer As IntPtr = IntPtr.Zero
@@ -43,25 +43,25 @@ Public Class SymbolicLink
                 If Not success Then
                     Return Nothing
                 End If
-                reparseDataBuffer = Marshal.PtrToStructure(Of ShellDataBlock)(outBuffer)
+                reparseDataBuffer = Marshal.PtrToStructure(Of ReparseDataBuffer)(outBuffer)
             Finally
                 Marshal.FreeHGlobal(outBuffer)
             End Try
         End Using
 
-        ' Only a buffer whose Size field holds exactly this value is read further; any other
+        ' Only a buffer whose ReparseTag field holds exactly this value is read further; any other
         ' reparse data yields Nothing.
-        If reparseDataBuffer.Size <> Shell.ReparseTag.SymbolicLink Then
+        If reparseDataBuffer.ReparseTag <> Shell.ReparseTag.SymbolicLink Then
             Return Nothing
         End If
 
-        ' Reserved1 is used as a byte offset and Reserved2 as a byte count into Payload, decoded
+        ' PrintNameOffset is used as a byte offset and PrintNameLength as a byte count into PathBuffer, decoded
         ' as UTF-16.
-        Dim filePath As String = Encoding.Unicode.GetString(reparseDataBuffer.Payload, CInt(reparseDataBuffer.Reserved1), CInt(reparseDataBuffer.Reserved2))
+        Dim filePath As String = Encoding.Unicode.GetString(reparseDataBuffer.PathBuffer, CInt(reparseDataBuffer.PrintNameOffset), CInt(reparseDataBuffer.PrintNameLength))
 
-        ' Bit 0 of Timestamp marks a relative target, resolved against the link's own folder.
+        ' Bit 0 of Flags marks a relative target, resolved against the link's own folder.
         ' Trimming the separator makes "C:\a\link\" resolve from "C:\a".
-        If ((reparseDataBuffer.Timestamp And 1UI) = 1UI) Then
+        If ((reparseDataBuffer.Flags And 1UI) = 1UI) Then
             ' Target is relative path.
             filePath = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(fileOrFolder.TrimEnd(Path.DirectorySeparatorChar)), filePath))
         End If
