@@ -5,40 +5,40 @@ Imports System.Runtime.InteropServices
 ''' after the inherited set.
 ''' </summary>
 <ComImport(), Guid("D57C7288-D4AD-4768-BE02-9D969532D960"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
-Friend Interface IItemCollectionEx
-    Inherits IItemCollection
+Friend Interface IFileOpenDialog
+    Inherits IFileDialog
 
     <PreserveSig>
-    Shadows Function QueryHandle(<[In]()> handle As IntPtr) As Integer
+    Shadows Function Show(<[In]()> handle As IntPtr) As Integer
     ''' <summary>
-    ''' This takes the slot position of SetItemAt in IItemCollection, but passes items by reference.
+    ''' This takes the slot position of SetFileTypes in IFileDialog, but passes items by reference.
     ''' </summary>
-    Sub SetItemHandle(<[In]()> count As UInteger, <[In]()> ByRef items As IntPtr)
-    Shadows Sub RemoveAt(<[In]()> index As UInteger)
-    Shadows Sub GetCount(ByRef count As UInteger)
+    Shadows Sub SetFileTypes(<[In]()> count As UInteger, <[In]()> ByRef items As IntPtr)
+    Shadows Sub SetFileTypeIndex(<[In]()> index As UInteger)
+    Shadows Sub GetFileTypeIndex(ByRef index As UInteger)
     Shadows Sub Advise(<[In](), MarshalAs(UnmanagedType.Interface)> sink As IntPtr, ByRef cookie As UInteger)
-    Shadows Sub SelectIndex(<[In]()> index As UInteger)
-    Shadows Sub SetFlags(<[In]()> flags As ShellNative.ItemFlags)
-    Shadows Sub GetFlags(ByRef flags As ShellNative.ItemFlags)
-    Shadows Sub SetDefaultItem(<[In](), MarshalAs(UnmanagedType.Interface)> item As IShellItem2)
-    Shadows Sub SetCurrentItem(<[In](), MarshalAs(UnmanagedType.Interface)> item As IShellItem2)
-    Shadows Sub GetParent(<MarshalAs(UnmanagedType.Interface)> ByRef item As IShellItem2)
-    Shadows Sub GetSibling(<MarshalAs(UnmanagedType.Interface)> ByRef item As IShellItem2)
-    Shadows Sub SetName(<[In](), MarshalAs(UnmanagedType.LPWStr)> name As String)
-    Shadows Sub GetName(<MarshalAs(UnmanagedType.LPWStr)> ByRef name As String)
-    Shadows Sub SetDisplayName(<[In](), MarshalAs(UnmanagedType.LPWStr)> displayName As String)
-    Shadows Sub SetPath(<[In](), MarshalAs(UnmanagedType.LPWStr)> path As String)
-    Shadows Sub SetLabel(<[In](), MarshalAs(UnmanagedType.LPWStr)> label As String)
-    Shadows Sub GetOwner(<MarshalAs(UnmanagedType.Interface)> ByRef item As IShellItem2)
-    Shadows Sub CompareWith(<[In](), MarshalAs(UnmanagedType.Interface)> item As IShellItem2, flags As ShellNative.CompareFlags)
-    Shadows Sub SetIconPath(<[In](), MarshalAs(UnmanagedType.LPWStr)> iconPath As String)
-    Shadows Sub SetError(<MarshalAs(UnmanagedType.Error)> errorCode As Integer)
-    Shadows Sub GetClassId(<[In]()> ByRef classId As Guid)
-    Shadows Sub Reset()
-    Shadows Sub Attach(<MarshalAs(UnmanagedType.Interface)> handle As IntPtr)
+    Shadows Sub Unadvise(<[In]()> cookie As UInteger)
+    Shadows Sub SetOptions(<[In]()> flags As ShellNative.FILEOPENDIALOGOPTIONS)
+    Shadows Sub GetOptions(ByRef flags As ShellNative.FILEOPENDIALOGOPTIONS)
+    Shadows Sub SetDefaultFolder(<[In](), MarshalAs(UnmanagedType.Interface)> item As IShellItem)
+    Shadows Sub SetFolder(<[In](), MarshalAs(UnmanagedType.Interface)> item As IShellItem)
+    Shadows Sub GetFolder(<MarshalAs(UnmanagedType.Interface)> ByRef item As IShellItem)
+    Shadows Sub GetCurrentSelection(<MarshalAs(UnmanagedType.Interface)> ByRef item As IShellItem)
+    Shadows Sub SetFileName(<[In](), MarshalAs(UnmanagedType.LPWStr)> name As String)
+    Shadows Sub GetFileName(<MarshalAs(UnmanagedType.LPWStr)> ByRef name As String)
+    Shadows Sub SetTitle(<[In](), MarshalAs(UnmanagedType.LPWStr)> title As String)
+    Shadows Sub SetOkButtonLabel(<[In](), MarshalAs(UnmanagedType.LPWStr)> text As String)
+    Shadows Sub SetFileNameLabel(<[In](), MarshalAs(UnmanagedType.LPWStr)> label As String)
+    Shadows Sub GetResult(<MarshalAs(UnmanagedType.Interface)> ByRef item As IShellItem)
+    Shadows Sub AddPlace(<[In](), MarshalAs(UnmanagedType.Interface)> item As IShellItem, flags As ShellNative.FDAP)
+    Shadows Sub SetDefaultExtension(<[In](), MarshalAs(UnmanagedType.LPWStr)> extension As String)
+    Shadows Sub Close(<MarshalAs(UnmanagedType.Error)> errorCode As Integer)
+    Shadows Sub SetClientGuid(<[In]()> ByRef clientId As Guid)
+    Shadows Sub ClearClientData()
+    Shadows Sub SetFilter(<MarshalAs(UnmanagedType.Interface)> filter As IntPtr)
     ''' <summary>
-    ''' SetFactory and GetFactory are the only slots appended beyond the inherited set.
+    ''' GetResults and GetSelectedItems are the only slots appended beyond the inherited set.
     ''' </summary>
-    Sub SetFactory(<MarshalAs(UnmanagedType.Interface)> ByRef factory As IItemFactory)
-    Sub GetFactory(<MarshalAs(UnmanagedType.Interface)> ByRef factory As IItemFactory)
+    Sub GetResults(<MarshalAs(UnmanagedType.Interface)> ByRef items As IShellItemArray)
+    Sub GetSelectedItems(<MarshalAs(UnmanagedType.Interface)> ByRef items As IShellItemArray)
 End Interface

@@ -5,19 +5,19 @@ Imports System.Runtime.InteropServices
 ''' exceptions.
 ''' </summary>
 <ComImport(), Guid("B63EA76D-1F85-456F-A19C-48159EFA858B"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
-Friend Interface IItemFactory
+Friend Interface IShellItemArray
 
     <PreserveSig>
     Function BindToHandler(<[In](), MarshalAs(UnmanagedType.Interface)> bindContext As IntPtr, <[In]()> ByRef handlerId As Guid, <[In]()> ByRef interfaceId As Guid, ByRef result As IntPtr) As HResult
 
     <PreserveSig>
-    Function CreateItemByIndex(<[In]()> index As Integer, <[In]()> ByRef interfaceId As Guid, ByRef result As IntPtr) As HResult
+    Function GetPropertyStore(<[In]()> flags As Integer, <[In]()> ByRef interfaceId As Guid, ByRef result As IntPtr) As HResult
 
     <PreserveSig>
-    Function CreateItemFromHandle(<[In]()> ByRef handle As IntPtr, <[In]()> ByRef interfaceId As Guid, ByRef result As IntPtr) As HResult
+    Function GetPropertyDescriptionList(<[In]()> ByRef keyType As IntPtr, <[In]()> ByRef interfaceId As Guid, ByRef result As IntPtr) As HResult
 
     <PreserveSig>
-    Function ResolveItem(<[In]()> identifier As ShellNative.ItemIdentifier, <[In]()> mask As ShellNative.ItemAttributes, ByRef attributes As ShellNative.ItemAttributes) As HResult
+    Function GetAttributes(<[In]()> attribFlags As ShellNative.SIATTRIBFLAGS, <[In]()> mask As ShellNative.SFGAOF, ByRef attributes As ShellNative.SFGAOF) As HResult
 
     <PreserveSig>
     Function GetCount(ByRef count As UInteger) As HResult
@@ -26,9 +26,9 @@ Friend Interface IItemFactory
     ''' Check the returned HResult before using item.
     ''' </summary>
     <PreserveSig>
-    Function GetItemAt(<[In]()> index As UInteger, <MarshalAs(UnmanagedType.Interface)> ByRef item As IShellItem2) As HResult
+    Function GetItemAt(<[In]()> index As UInteger, <MarshalAs(UnmanagedType.Interface)> ByRef item As IShellItem) As HResult
 
     <PreserveSig>
-    Function ReleaseItem(<MarshalAs(UnmanagedType.Interface)> ByRef handle As IntPtr) As HResult
+    Function EnumItems(<MarshalAs(UnmanagedType.Interface)> ByRef enumerator As IntPtr) As HResult
 
 End Interface

@@ -19,7 +19,7 @@ Friend NotInheritable Class ShellNative
     ''' pidlParent and psfParent may be IntPtr.Zero when pidl is absolute.
     ''' </summary>
     <DllImport("shell32.dll", EntryPoint:="SHCreateShellItem")>
-    Friend Shared Function SHCreateShellItem(pidlParent As IntPtr, psfParent As IntPtr, pidl As IntPtr, <MarshalAs(UnmanagedType.Interface)> ByRef ppsi As IShellItem2) As Integer
+    Friend Shared Function SHCreateShellItem(pidlParent As IntPtr, psfParent As IntPtr, pidl As IntPtr, <MarshalAs(UnmanagedType.Interface)> ByRef ppsi As IShellItem) As Integer
     End Function
 #End Region
 
@@ -28,7 +28,7 @@ Friend NotInheritable Class ShellNative
     ''' The options of the file dialog (FOS_ values).
     ''' </summary>
     <Flags>
-    Friend Enum ItemFlags As UInteger
+    Friend Enum FILEOPENDIALOGOPTIONS As UInteger
         PICKFOLDERS = &H20UI
         FORCEFILESYSTEM = &H40UI
         ALLOWMULTISELECT = &H200UI
@@ -38,7 +38,7 @@ Friend NotInheritable Class ShellNative
     ''' The attributes of a shell item (SFGAO_ values).
     ''' </summary>
     <Flags>
-    Friend Enum ItemAttributes As UInteger
+    Friend Enum SFGAOF As UInteger
         FOLDER = &H20000000UI
         FILESYSTEM = &H40000000UI
     End Enum
@@ -46,7 +46,7 @@ Friend NotInheritable Class ShellNative
     ''' <summary>
     ''' Where a place is added in the file dialog (FDAP_ values).
     ''' </summary>
-    Friend Enum CompareFlags As UInteger
+    Friend Enum FDAP As UInteger
         BOTTOM = 0UI
         TOP = 1UI
     End Enum
@@ -54,7 +54,7 @@ Friend NotInheritable Class ShellNative
     ''' <summary>
     ''' How the attributes of several shell items are combined (SIATTRIBFLAGS_ values).
     ''' </summary>
-    Friend Enum ItemIdentifier As UInteger
+    Friend Enum SIATTRIBFLAGS As UInteger
         [AND] = 1UI
         [OR] = 2UI
     End Enum
@@ -72,7 +72,7 @@ End Enum
 ''' <summary>
 ''' How two shell items are compared (SICHINTF_ values).
 ''' </summary>
-Friend Enum ShellContext As UInteger
+Friend Enum SICHINTF As UInteger
     DISPLAY = 0UI
     CANONICAL = &H10000000UI
 End Enum

@@ -69,9 +69,9 @@ Public Class FolderBrowserNative
     ' Without an owner, the calling thread's active window becomes the parent.
     lngHandle = If(owner Is Nothing, GetActiveWindow(), owner.Handle)
 
-    Dim dialog As IItemCollectionEx = DirectCast(New FileOpenDialogRcw(), IItemCollectionEx)
+    Dim dialog As IFileOpenDialog = DirectCast(New FileOpenDialogRcw(), IFileOpenDialog)
     Try
-      Dim shell As IShellItem2 = Nothing
+      Dim shell As IShellItem = Nothing
 
       ' The start folder is set only if both shell calls return 0; otherwise the dialog opens at
       ' its default.
@@ -80,26 +80,26 @@ Public Class FolderBrowserNative
         Dim Attr As UInteger = 0
         If ShellNative.SHILCreateFromPath(SelectedPath, lngPathPidl, Attr) = 0 Then
           If ShellNative.SHCreateShellItem(IntPtr.Zero, IntPtr.Zero, lngPathPidl, shell) = 0 Then
-            dialog.SetCurrentItem(shell)
+            dialog.SetFolder(shell)
             Marshal.ReleaseComObject(shell)
           End If
           Marshal.FreeCoTaskMem(lngPathPidl)
         End If
       End If
 
-      Dim options As ShellNative.ItemFlags
+      Dim options As ShellNative.FILEOPENDIALOGOPTIONS
       ' Existing flags are kept; the folder options are added to them.
-      dialog.GetFlags(options)
+      dialog.GetOptions(options)
 
-      options = options Or ShellNative.ItemFlags.PICKFOLDERS Or ShellNative.ItemFlags.FORCEFILESYSTEM
+      options = options Or ShellNative.FILEOPENDIALOGOPTIONS.PICKFOLDERS Or ShellNative.FILEOPENDIALOGOPTIONS.FORCEFILESYSTEM
       If allowMultiSelect = False Then
-        dialog.SetFlags(options)
+        dialog.SetOptions(options)
       Else
-        dialog.SetFlags(options Or ShellNative.ItemFlags.ALLOWMULTISELECT)
+        dialog.SetOptions(options Or ShellNative.FILEOPENDIALOGOPTIONS.ALLOWMULTISELECT)
       End If
 
 
-      Dim hr As Integer = dialog.QueryHandle(lngHandle)
+      Dim hr As Integer = dialog.Show(lngHandle)
       ' &H800704C7 maps to Cancel, any other non-zero result to Abort; SelectedPath is left
       ' unchanged.
       If hr = &H800704C7 Then
@@ -109,19 +109,19 @@ Public Class FolderBrowserNative
       End If ' End If
 
       If allowMultiSelect = False Then
-        dialog.GetOwner(shell)
+        dialog.GetResult(shell)
         Dim result As String = String.Empty
         Call shell.GetDisplayName(RENLAVO.Utilities.Shell.SIGDN.FILESYSPATH, result)
 
         SelectedPath = result
       Else
-        Dim items As IItemFactory = Nothing
-        Call dialog.SetFactory(items)
+        Dim items As IShellItemArray = Nothing
+        Call dialog.GetResults(items)
         Dim itemCount As UInteger = 0
         Call items.GetCount(itemCount)
 
         For i As UInteger = 0 To itemCount - 1 Step 1
-          Dim item As IShellItem2 = Nothing
+          Dim item As IShellItem = Nothing
 
           If items.GetItemAt(i, item) = 0 Then
             Dim result As String = String.Empty
