@@ -78,8 +78,8 @@ Public Class FolderBrowserNative
       If Not String.IsNullOrEmpty(SelectedPath) Then
         Dim lngPathPidl As IntPtr
         Dim Attr As UInteger = 0
-        If ShellNative.SHILCreateFromPath(SelectedPath, lngPathPidl, Attr) = 0 Then
-          If ShellNative.SHCreateShellItem(IntPtr.Zero, IntPtr.Zero, lngPathPidl, shell) = 0 Then
+        If ShellNative.SHILCreateFromPath(SelectedPath, lngPathPidl, Attr) = HResult.Ok Then
+          If ShellNative.SHCreateShellItem(IntPtr.Zero, IntPtr.Zero, lngPathPidl, shell) = HResult.Ok Then
             dialog.SetFolder(shell)
             Marshal.ReleaseComObject(shell)
           End If
@@ -104,7 +104,7 @@ Public Class FolderBrowserNative
       ' unchanged.
       If hr = &H800704C7 Then
         Return DialogResult.Cancel
-      ElseIf hr <> &H0 Then
+      ElseIf hr <> HResult.Ok Then
         Return DialogResult.Abort
       End If ' End If
 
@@ -123,7 +123,7 @@ Public Class FolderBrowserNative
         For i As UInteger = 0 To itemCount - 1 Step 1
           Dim item As IShellItem = Nothing
 
-          If items.GetItemAt(i, item) = 0 Then
+          If items.GetItemAt(i, item) = HResult.Ok Then
             Dim result As String = String.Empty
             Call item.GetDisplayName(RENLAVO.Utilities.Shell.SIGDN.FILESYSPATH, result)
 
