@@ -65,9 +65,9 @@ Public Class FolderBrowserNative
 #Region "Methods"
 
   Public Function ShowDialog(ByVal owner As IWin32Window) As DialogResult
-    Dim lngHandle As IntPtr
+    Dim ownerHandle As IntPtr
     ' Without an owner, the calling thread's active window becomes the parent.
-    lngHandle = If(owner Is Nothing, GetActiveWindow(), owner.Handle)
+    ownerHandle = If(owner Is Nothing, GetActiveWindow(), owner.Handle)
 
     Dim dialog As IFileOpenDialog = DirectCast(New FileOpenDialogRcw(), IFileOpenDialog)
     Try
@@ -76,14 +76,14 @@ Public Class FolderBrowserNative
       ' The start folder is set only if both shell calls return 0; otherwise the dialog opens at
       ' its default.
       If Not String.IsNullOrEmpty(SelectedPath) Then
-        Dim lngPathPidl As IntPtr
+        Dim pathPidl As IntPtr
         Dim Attr As UInteger = 0
-        If ShellNative.SHILCreateFromPath(SelectedPath, lngPathPidl, Attr) = HResult.Ok Then
-          If ShellNative.SHCreateShellItem(IntPtr.Zero, IntPtr.Zero, lngPathPidl, shell) = HResult.Ok Then
+        If ShellNative.SHILCreateFromPath(SelectedPath, pathPidl, Attr) = HResult.Ok Then
+          If ShellNative.SHCreateShellItem(IntPtr.Zero, IntPtr.Zero, pathPidl, shell) = HResult.Ok Then
             dialog.SetFolder(shell)
             Marshal.ReleaseComObject(shell)
           End If
-          Marshal.FreeCoTaskMem(lngPathPidl)
+          Marshal.FreeCoTaskMem(pathPidl)
         End If
       End If
 
@@ -99,7 +99,7 @@ Public Class FolderBrowserNative
       End If
 
 
-      Dim hr As Integer = dialog.Show(lngHandle)
+      Dim hr As Integer = dialog.Show(ownerHandle)
       ' &H800704C7 maps to Cancel, any other non-zero result to Abort; SelectedPath is left
       ' unchanged.
       If hr = &H800704C7 Then
