@@ -13,8 +13,8 @@ Friend NotInheritable Class Ex01Image
    Private asCurrentFile As String = String.Empty                          ' segment file currently being read
    Private asLastMessage As String = String.Empty                          ' LastError retaining value
    Private ReadOnly asUserArgument As String = String.Empty                ' selection / user-supplied string
-   Private ass_actionSuggestion As String = String.Empty                   ' solution / suggestion on how to fix error
-   Private ass_disposed As Boolean                                         ' Flag: Has Dispose already been called? 
+   Private asActionSuggestion As String = String.Empty                     ' solution / suggestion on how to fix error
+   Private disposed As Boolean                                             ' Flag: Has Dispose already been called? 
 
    ''' -----------------------------------------------------------------------------------------------------------------------
    ''' <summary>
@@ -50,7 +50,7 @@ Friend NotInheritable Class Ex01Image
    ''' -----------------------------------------------------------------------------------------------------------------------
    Public Function GetErrorResolution() As String
 
-      Return Me.ass_actionSuggestion
+      Return Me.asActionSuggestion
 
    End Function
 
@@ -78,43 +78,43 @@ Friend NotInheritable Class Ex01Image
       Dim lastSeg As UInteger = 0
       Dim lastLoc As Long = 0
       Dim firstTag As Integer = -1
-      Dim a_br As BinaryReader = New BinaryReader(New FileStream(Me.asCurrentFile, FileMode.Open, FileAccess.Read, FileShare.Read))
+      Dim reader As BinaryReader = New BinaryReader(New FileStream(Me.asCurrentFile, FileMode.Open, FileAccess.Read, FileShare.Read))
       Do
          If lastLoc = 0L Then
             Try
                ' This reads from the start of the current file, so lastSeg is always the number of
                ' the file now open.
-               lastSeg = GetLastSegment(a_br)
+               lastSeg = GetLastSegment(reader)
                ' Every record is 64 bytes and the chain starts at the last record of the file.
-               a_br.BaseStream.Seek(-64, SeekOrigin.[End])
+               reader.BaseStream.Seek(-64, SeekOrigin.[End])
                ' The first record of each segment file is checked again, so the tag is reset for
                ' every file.
                firstTag = -1
             Catch ex As Exception
-               a_br.Close()
+               reader.Close()
                Me.asLastMessage = ex.Message
-               Me.ass_actionSuggestion = StatusResources.GetStatusText11()
+               Me.asActionSuggestion = StatusResources.GetStatusText11()
                Return False
             End Try
          ElseIf lastLoc <> rec.Next Then
             ' Positions in Next are absolute offsets from the start of the current segment file.
-            a_br.BaseStream.Seek(CLng(rec.Next), SeekOrigin.Begin)
+            reader.BaseStream.Seek(CLng(rec.Next), SeekOrigin.Begin)
          End If
 
          ' lastLoc holds where this record starts, which the empty-slot step and the loop test
          ' rely on.
-         lastLoc = a_br.BaseStream.Position
+         lastLoc = reader.BaseStream.Position
          Try
-            rec = ReadRecord(a_br)
+            rec = ReadRecord(reader)
          Catch ex As InvalidImageException
-            a_br.Close()
+            reader.Close()
             Me.asLastMessage = ex.Message
-            Me.ass_actionSuggestion = StatusResources.GetStatusText11()
+            Me.asActionSuggestion = StatusResources.GetStatusText11()
             Return False
          Catch ex As Exception
-            a_br.Close()
+            reader.Close()
             Me.asLastMessage = ex.Message
-            Me.ass_actionSuggestion = StatusResources.GetStatusText11()
+            Me.asActionSuggestion = StatusResources.GetStatusText11()
             Return False
          End Try
 
@@ -123,9 +123,9 @@ Friend NotInheritable Class Ex01Image
             ' Only these three tags may open a segment file; any other value rejects the image
             ' before the chain is followed.
             If firstTag <> &HD AndAlso firstTag <> &H7 AndAlso firstTag <> &HF Then
-               a_br.Close()
+               reader.Close()
                Me.asLastMessage = String.Format(StatusResources.GetStatusText9(), Me.asCurrentFile)
-               Me.ass_actionSuggestion = StatusResources.GetStatusText11()
+               Me.asActionSuggestion = StatusResources.GetStatusText11()
                Return False
             End If
          End If
@@ -137,9 +137,9 @@ Friend NotInheritable Class Ex01Image
          If rec.Tag = 0 AndAlso rec.RecordSize = 0 AndAlso rec.DataSize = 0 AndAlso lastLoc >= &H40 Then
             rec.Next = CULng(lastLoc - &H40)
          ElseIf Not [Enum].IsDefined(GetType(Ex01Stream.LinkTag), CInt(rec.Tag)) Then
-            a_br.Close()
+            reader.Close()
             Me.asLastMessage = String.Format(StatusResources.GetStatusText9(), Me.asCurrentFile)
-            Me.ass_actionSuggestion = StatusResources.GetStatusText11()
+            Me.asActionSuggestion = StatusResources.GetStatusText11()
             Return False
          End If
 
@@ -147,34 +147,34 @@ Friend NotInheritable Class Ex01Image
          ' the segment numbered one past the current header's number; for example, segment 1 leads
          ' to the file name with the extension for segment 2.
          If rec.Next = 0UL AndAlso firstTag = &HD Then
-            a_br.Close()
+            reader.Close()
             ' Resetting lastLoc makes the next pass re-read the new file's header and start again
             ' from its last record.
             lastLoc = 0L
             Me.asCurrentFile = Path.Combine(dir, name & ExtensionHelper.GetFileExtension(CInt(lastSeg) + 1, filetype))
             Try
-               a_br = New BinaryReader(New FileStream(Me.asCurrentFile, FileMode.Open, FileAccess.Read, FileShare.Read))
+               reader = New BinaryReader(New FileStream(Me.asCurrentFile, FileMode.Open, FileAccess.Read, FileShare.Read))
             Catch ex As FileNotFoundException
                Me.asLastMessage = ex.Message
-               Me.ass_actionSuggestion = StatusResources.GetStatusText8()
+               Me.asActionSuggestion = StatusResources.GetStatusText8()
                Return False
             Catch ex As Exception
                Me.asLastMessage = ex.Message
-               Me.ass_actionSuggestion = StatusResources.GetStatusText20()
+               Me.asActionSuggestion = StatusResources.GetStatusText20()
                Return False
             End Try
          End If
       Loop While rec.Next <> 0UL OrElse (firstTag <> &HF AndAlso lastLoc = 0L)
 
-      a_br.Dispose()
+      reader.Dispose()
       ' A chain that ends with first tag 7 still fails, but with its own message and resolution.
       If firstTag = 7 Then
          Me.asLastMessage = String.Format(StatusResources.GetStatusText12(), Me.asCurrentFile)
-         Me.ass_actionSuggestion = StatusResources.GetStatusText14()
+         Me.asActionSuggestion = StatusResources.GetStatusText14()
          Return False
       ElseIf firstTag <> &HF Then
          Me.asLastMessage = String.Format(StatusResources.GetStatusText9(), Me.asCurrentFile)
-         Me.ass_actionSuggestion = StatusResources.GetStatusText11()
+         Me.asActionSuggestion = StatusResources.GetStatusText11()
          Return False
       Else
          Return True
@@ -192,11 +192,11 @@ Friend NotInheritable Class Ex01Image
       If String.IsNullOrEmpty(Me.asUserArgument) Then
          ' The argument is null or empty here, so nothing useful is inserted into the message.
          Me.asLastMessage = String.Format(StatusResources.GetStatusText16(), Me.asUserArgument)
-         Me.ass_actionSuggestion = StatusResources.GetStatusText17()
+         Me.asActionSuggestion = StatusResources.GetStatusText17()
          Return False
       ElseIf Not File.Exists(Me.asUserArgument) Then
          Me.asLastMessage = String.Format(StatusResources.GetStatusText4(), Me.asUserArgument)
-         Me.ass_actionSuggestion = StatusResources.GetStatusText5()
+         Me.asActionSuggestion = StatusResources.GetStatusText5()
          Return False
       Else
          Try
@@ -205,7 +205,7 @@ Friend NotInheritable Class Ex01Image
                ' instead of a read error.
                If reader.BaseStream.Length = 0L Then
                   Me.asLastMessage = StatusResources.GetStatusText18()
-                  Me.ass_actionSuggestion = StatusResources.GetStatusText19()
+                  Me.asActionSuggestion = StatusResources.GetStatusText19()
                   Return False
                End If
                Dim signature As Long = reader.ReadInt64()
@@ -213,13 +213,13 @@ Friend NotInheritable Class Ex01Image
                ' ReadInt64 throw, and the catch below reports it.
                If signature <> 36321323789997637L AndAlso signature <> 36321323789993292L Then
                   Me.asLastMessage = String.Format(StatusResources.GetStatusText9(), Me.asUserArgument)
-                  Me.ass_actionSuggestion = StatusResources.GetStatusText11()
+                  Me.asActionSuggestion = StatusResources.GetStatusText11()
                   Return False
                End If
             End Using
          Catch ex As Exception
             Me.asLastMessage = ex.Message
-            Me.ass_actionSuggestion = StatusResources.GetStatusText20()
+            Me.asActionSuggestion = StatusResources.GetStatusText20()
             Return False
          End Try
          Return True
@@ -230,12 +230,12 @@ Friend NotInheritable Class Ex01Image
    ''' <summary>
    '''   Reads one link record at the current position of the reader.
    ''' </summary>
-   ''' <param name="a_br">BinaryReader to read from.</param>
+   ''' <param name="reader">BinaryReader to read from.</param>
    ''' -----------------------------------------------------------------------------------------------------------------------
-   Private Function ReadRecord(ByVal a_br As BinaryReader) As Ex01Stream.LinkRecord
+   Private Function ReadRecord(ByVal reader As BinaryReader) As Ex01Stream.LinkRecord
       Dim rec As Ex01Stream.LinkRecord
-      rec.Tag = a_br.ReadUInt32()
-      rec.Flags = a_br.ReadUInt32()
+      rec.Tag = reader.ReadUInt32()
+      rec.Flags = reader.ReadUInt32()
 
       ' A record with flag bit 0x2 set stops the walk. This plain Exception is caught by the
       ' general handler in ReadImage.
@@ -243,22 +243,22 @@ Friend NotInheritable Class Ex01Image
          Throw New Exception(String.Format(StatusResources.GetStatusText7(), Me.asCurrentFile))
       End If
 
-      rec.[Next] = a_br.ReadUInt64()
-      rec.DataSize = a_br.ReadUInt64()
-      rec.RecordSize = a_br.ReadUInt32()
-      rec.PadSize = a_br.ReadUInt32()
+      rec.[Next] = reader.ReadUInt64()
+      rec.DataSize = reader.ReadUInt64()
+      rec.RecordSize = reader.ReadUInt32()
+      rec.PadSize = reader.ReadUInt32()
 
       rec.MD5Hash = New Byte(15) {}
       For i As Integer = 0 To 15
-         rec.MD5Hash(i) = a_br.ReadByte()
+         rec.MD5Hash(i) = reader.ReadByte()
       Next
 
       rec.ReservedNull = New UInteger(2) {}
       For i As Integer = 0 To 2
-         rec.ReservedNull(i) = a_br.ReadUInt32()
+         rec.ReservedNull(i) = reader.ReadUInt32()
       Next
 
-      rec.Adler32 = a_br.ReadUInt32()
+      rec.Adler32 = reader.ReadUInt32()
       Return rec
    End Function
 
@@ -289,14 +289,14 @@ Friend NotInheritable Class Ex01Image
    ''' </summary>
    ''' -----------------------------------------------------------------------------------------------------------------------
    Public Sub Dispose() Implements IDisposable.Dispose
-      Dispose2(True)
+      Dispose(True)
       GC.SuppressFinalize(Me)
    End Sub
 
-   Protected Sub Dispose2(ByVal disposing As Boolean)
+   Protected Sub Dispose(ByVal disposing As Boolean)
       ' Only the flag is set, because readers are opened and closed inside the methods and the
       ' class holds no streams.
-      Me.ass_disposed = True
+      Me.disposed = True
    End Sub
 
 End Class
