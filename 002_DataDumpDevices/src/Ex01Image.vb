@@ -122,7 +122,7 @@ Friend NotInheritable Class Ex01Image
             firstTag = CInt(rec.Tag)
             ' Only these three tags may open a segment file; any other value rejects the image
             ' before the chain is followed.
-            If firstTag <> &HD AndAlso firstTag <> &H7 AndAlso firstTag <> &HF Then
+            If firstTag <> Ex01Stream.LinkTag.Next AndAlso firstTag <> Ex01Stream.LinkTag.IncrementData AndAlso firstTag <> Ex01Stream.LinkTag.Done Then
                reader.Close()
                Me.asLastMessage = String.Format(StatusResources.GetStatusText9(), Me.asCurrentFile)
                Me.asActionSuggestion = StatusResources.GetStatusText11()
@@ -146,7 +146,7 @@ Friend NotInheritable Class Ex01Image
          ' A first tag of &HD with Next at zero means this segment ends here. The walk then opens
          ' the segment numbered one past the current header's number; for example, segment 1 leads
          ' to the file name with the extension for segment 2.
-         If rec.Next = 0UL AndAlso firstTag = &HD Then
+         If rec.Next = 0UL AndAlso firstTag = Ex01Stream.LinkTag.Next Then
             reader.Close()
             ' Resetting lastLoc makes the next pass re-read the new file's header and start again
             ' from its last record.
@@ -164,15 +164,15 @@ Friend NotInheritable Class Ex01Image
                Return False
             End Try
          End If
-      Loop While rec.Next <> 0UL OrElse (firstTag <> &HF AndAlso lastLoc = 0L)
+      Loop While rec.Next <> 0UL OrElse (firstTag <> Ex01Stream.LinkTag.Done AndAlso lastLoc = 0L)
 
       reader.Dispose()
       ' A chain that ends with first tag 7 still fails, but with its own message and resolution.
-      If firstTag = 7 Then
+      If firstTag = Ex01Stream.LinkTag.IncrementData Then
          Me.asLastMessage = String.Format(StatusResources.GetStatusText12(), Me.asCurrentFile)
          Me.asActionSuggestion = StatusResources.GetStatusText14()
          Return False
-      ElseIf firstTag <> &HF Then
+      ElseIf firstTag <> Ex01Stream.LinkTag.Done Then
          Me.asLastMessage = String.Format(StatusResources.GetStatusText9(), Me.asCurrentFile)
          Me.asActionSuggestion = StatusResources.GetStatusText11()
          Return False
