@@ -34,7 +34,7 @@ Friend NotInheritable Class FileHashJob
     ''' Starts signalled so a run is not paused. A pause persists across runs until Resume or Cancel
     ''' sets it again.
     ''' </summary>
-    Private ReadOnly _EventTimer As New ManualResetEvent(True)
+    Private ReadOnly _PauseEvent As New ManualResetEvent(True)
     Private ReadOnly _Worker As BackgroundWorker
     Private ReadOnly _ProgressTimer As Timers.Timer
 #End Region
@@ -46,7 +46,7 @@ Friend NotInheritable Class FileHashJob
     Private _StreamLength As Long
 
     Private _BytesToRead As Long
-    Private _BytesRead As Long
+    Private _ResumePosition As Long
 
     Private _StartPosition As Long
     Private _StopPosition As Long
@@ -102,7 +102,7 @@ Friend NotInheritable Class FileHashJob
     'Source position reached when the worker was cancelled
     Public Function GetResumePosition() As Long
         ' Updated only on cancel and never reset, so it keeps the value of the last cancelled run.
-        Return _BytesRead
+        Return _ResumePosition
     End Function
 
     'Source stream length
@@ -170,12 +170,12 @@ Friend NotInheritable Class FileHashJob
 
     'Pause the worker thread
     Public Sub Pause()
-        _EventTimer.Reset()
+        _PauseEvent.Reset()
     End Sub
 
     'Continue worker thread
     Public Sub [Resume]()
-        _EventTimer.Set()
+        _PauseEvent.Set()
     End Sub
 
     'Cancel worker thread
@@ -192,7 +192,7 @@ Friend NotInheritable Class FileHashJob
         _Worker.CancelAsync()
 
         ' Wakes a paused worker so it can see the cancel request instead of waiting forever.
-        _EventTimer.Set()
+        _PauseEvent.Set()
 
     End Sub
 
@@ -266,7 +266,7 @@ Friend NotInheritable Class FileHashJob
     Private Sub Worker_DoWork(sender As Object, e As DoWorkEventArgs)
         Dim worker = DirectCast(sender, BackgroundWorker)
 
-        e.Result = Delete(worker)
+        e.Result = CopyRange(worker)
 
         ' Set even when the cancel request came after the last block was written.
         If worker.CancellationPending Then
@@ -276,7 +276,7 @@ Friend NotInheritable Class FileHashJob
     End Sub
 
     'The the Working thread
-    Private Function Delete(worker As BackgroundWorker) As Boolean
+    Private Function CopyRange(worker As BackgroundWorker) As Boolean
 
         Update(worker, 0, JobState.Begin, Nothing)
 
@@ -301,13 +301,13 @@ Friend NotInheritable Class FileHashJob
 
                 ' Blocks here while paused. Checked before every full block, so a pause takes
                 ' effect between blocks.
-                _EventTimer.WaitOne(Timeout.Infinite)
+                _PauseEvent.WaitOne(Timeout.Infinite)
 
                 If worker.CancellationPending Then
 
                     ' This is an absolute source position, not a count. Start 1000 cancelled after
                     ' one block gives 66536.
-                    _BytesRead = sourceReader.BaseStream.Position
+                    _ResumePosition = sourceReader.BaseStream.Position
 
                     Return False
                 End If
