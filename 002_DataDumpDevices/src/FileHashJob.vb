@@ -203,8 +203,6 @@ Friend NotInheritable Class FileHashJob
     'Run worker completed event
     Private Sub Worker_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs)
 
-        Dim values As Boolean = True
-
         Dim worker = DirectCast(sender, BackgroundWorker)
 
         _ProgressTimer.Stop()
@@ -221,7 +219,7 @@ Friend NotInheritable Class FileHashJob
         Else
             Dim result As Boolean = DirectCast(e.Result, Boolean)
             ' Complete is reported only when the copy returned True.
-            If result AndAlso result = values Then
+            If result Then
                 Update(worker, _StopPosition, JobState.Complete, Nothing)
             End If
 

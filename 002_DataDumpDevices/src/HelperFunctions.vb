@@ -23,8 +23,7 @@ Friend NotInheritable Class FileNameHelper
         If kind = SourceType.BigFile Then
             ' fileName must not be Nothing here. Each Replace removes every occurrence; the second
             ' text removed is the VersionText separator.
-            Dim result = fileName.Replace(StringDecoder.Decode(1691303300), String.Empty).Replace(StringDecoder.Decode(1691303775), String.Empty).Replace(StringDecoder.Decode(1691303324), String.Empty)
-            Return result
+            Return fileName.Replace(StringDecoder.Decode(1691303300), String.Empty).Replace(StringDecoder.Decode(1691303775), String.Empty).Replace(StringDecoder.Decode(1691303324), String.Empty)
         Else
             Return IO.Path.GetFileNameWithoutExtension(fileName)
         End If

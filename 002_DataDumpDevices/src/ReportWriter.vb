@@ -139,14 +139,12 @@ Friend NotInheritable Class ReportWriter
     ''' <param name="kind"></param>
     ''' <param name="operation"></param>
     Public Shared Function FormatEntry(ByVal kind As LabelKind, ByVal operation As String) As String
-        Dim deviceInfo As String
         Dim header As String = DumperHeader()
-        Dim format As String = LabelMapper.GetLabel(kind)
-        deviceInfo = format
+        Dim label As String = LabelMapper.GetLabel(kind)
 
         ' Two spaces follow the timestamp, and the label is padded to 9 columns. For example,
         ' "INFO" becomes "INFO" plus 5 spaces. A longer label is not cut and shifts the text.
-        Return header.PadRight(header.Length + 2) + deviceInfo.PadRight(9) + _
+        Return header.PadRight(header.Length + 2) + label.PadRight(9) + _
                operation
     End Function
 
