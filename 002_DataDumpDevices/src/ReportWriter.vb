@@ -76,7 +76,7 @@ Friend NotInheritable Class ReportWriter
     Public Sub WriteReport(ByVal value As String)
         ' Every occurrence of the decoded text is removed before the block is written.
         value = value.Replace(StringDecoder.Decode(1691303567), String.Empty)
-        WriteLine(ResourceStrings4.GetMessageAai())
+        WriteLine(ReportResources.GetReportHeading())
         MyBase.WriteLine()
         MyBase.WriteLine(value)
         MyBase.WriteLine()
@@ -110,7 +110,7 @@ Friend NotInheritable Class ReportWriter
     ''' </summary>
     Private Sub WriteHeader()
 
-        Dim input As String = ResourceStrings4.GetMessageZb()
+        Dim input As String = ReportResources.GetCopyrightFormat()
         Dim now As DateTime = DateTime.Now
         ' The format receives the current year as {0} and the product name with version as {1}.
         Dim copyright As String = String.Format(input, now.Year, AppStrings.ProductNameWithFullVersion)

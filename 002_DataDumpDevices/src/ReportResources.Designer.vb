@@ -9,7 +9,7 @@ Imports System.Globalization
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "17.0.0.0"),  _
  Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
  Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
-Friend Module ResourceStrings4
+Friend Module ReportResources
     
     Private resourceMan As Global.System.Resources.ResourceManager
     
@@ -20,7 +20,7 @@ Friend Module ResourceStrings4
     '''</summary>
     Friend Function GetResourceManager() As Global.System.Resources.ResourceManager
         If Object.ReferenceEquals(resourceMan, Nothing) Then
-            Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager(StringDecoder.Decode(1691289437), GetType(ResourceStrings4).Assembly)
+            Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager(StringDecoder.Decode(1691289437), GetType(ReportResources).Assembly)
             resourceMan = temp
         End If
         Return resourceMan
@@ -41,11 +41,11 @@ Friend Module ResourceStrings4
         resourceCulture = culture
     End Sub
 
-    Friend Function GetMessageAai() As String
+    Friend Function GetReportHeading() As String
         Return GetResourceManager().GetString("", resourceCulture)
     End Function
 
-    Friend Function GetMessageZb() As String
+    Friend Function GetCopyrightFormat() As String
         Return GetResourceManager().GetString("", resourceCulture)
     End Function
 End Module
