@@ -5,27 +5,27 @@ Friend NotInheritable Class AppSettings
     Inherits SingletonBase(Of AppSettings)
 
     Private ReadOnly _config As XmlConfig
-    Private _dataBufferSizeInMB As Integer = 1
+    Private _hashAlgorithmIndex As Integer = 1
     Private _saveFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
     Private _exportFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
-    Private _maxHistoryItems As Integer = 12
+    Private _filterIndex As Integer = 12
     ''' <summary>
     ''' The field initializers act as defaults. LoadSavedSettings passes them as fallbacks for keys
     ''' missing from the XML file.
     ''' </summary>
-    Private _updateSource As String = "GitHub"
+    Private _paletteName As String = "GitHub"
 
-    Public Function GetMode() As Integer
-        Return _dataBufferSizeInMB
+    Public Function GetHashAlgorithmIndex() As Integer
+        Return _hashAlgorithmIndex
     End Function
 
     ''' <summary>
     ''' Each setter writes to the configuration at once. Values are stored as given, without range
     ''' checks.
     ''' </summary>
-    Public Sub SetMode(value As Integer)
-        _dataBufferSizeInMB = value
-        _config.SetValue("DataBufferSizeInMB", _dataBufferSizeInMB)
+    Public Sub SetHashAlgorithmIndex(value As Integer)
+        _hashAlgorithmIndex = value
+        _config.SetValue("DataBufferSizeInMB", _hashAlgorithmIndex)
     End Sub
 
     Public Function GetFolderPath() As String
@@ -46,22 +46,22 @@ Friend NotInheritable Class AppSettings
         _config.SetValue("ExportFolder", _exportFolder)
     End Sub
 
-    Public Function GetLimit() As Integer
-        Return _maxHistoryItems
+    Public Function GetFilterIndex() As Integer
+        Return _filterIndex
     End Function
 
-    Public Sub SetLimit(value As Integer)
-        _maxHistoryItems = value
-        _config.SetValue("MaxHistoryItems", _maxHistoryItems)
+    Public Sub SetFilterIndex(value As Integer)
+        _filterIndex = value
+        _config.SetValue("MaxHistoryItems", _filterIndex)
     End Sub
 
-    Public Function GetDefaultName() As String
-        Return _updateSource
+    Public Function GetPaletteName() As String
+        Return _paletteName
     End Function
 
-    Public Sub SetDefaultName(value As String)
-        _updateSource = value
-        _config.SetValue("UpdateSource", _updateSource)
+    Public Sub SetPaletteName(value As String)
+        _paletteName = value
+        _config.SetValue("UpdateSource", _paletteName)
     End Sub
 
     ''' <summary>
@@ -80,10 +80,10 @@ Friend NotInheritable Class AppSettings
     End Sub
 
     Private Sub LoadSavedSettings()
-        _dataBufferSizeInMB = _config.GetInt32("DataBufferSizeInMB", _dataBufferSizeInMB)
+        _hashAlgorithmIndex = _config.GetInt32("DataBufferSizeInMB", _hashAlgorithmIndex)
         _saveFolder = _config.GetString("SaveFolder", _saveFolder)
         _exportFolder = _config.GetString("ExportFolder", _exportFolder)
-        _maxHistoryItems = _config.GetInt32("MaxHistoryItems", _maxHistoryItems)
-        _updateSource = _config.GetString("UpdateSource", _updateSource)
+        _filterIndex = _config.GetInt32("MaxHistoryItems", _filterIndex)
+        _paletteName = _config.GetString("UpdateSource", _paletteName)
     End Sub
 End Class

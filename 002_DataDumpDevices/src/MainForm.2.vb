@@ -215,7 +215,7 @@ Partial Friend NotInheritable Class MainForm
         Me.Text = VersionText.GetTitle()
 
         ' Set last selected mode
-        GetImageChooser().SelectedIndex = SingletonBase(Of AppSettings).Instance.GetMode()
+        GetImageChooser().SelectedIndex = SingletonBase(Of AppSettings).Instance.GetHashAlgorithmIndex()
 
         ' Initially, there is NO source so disable all these controls
         SetNoSourceState(StringDecoder.Decode(1691296407))
@@ -451,7 +451,7 @@ Partial Friend NotInheritable Class MainForm
                 ' Get settings from last successful load
                 OpenFileDialog.InitialDirectory = SingletonBase(Of AppSettings).Instance.GetFolderPath()
                 OpenFileDialog.Filter = AppStrings.Banner
-                OpenFileDialog.FilterIndex = SingletonBase(Of AppSettings).Instance.GetLimit()
+                OpenFileDialog.FilterIndex = SingletonBase(Of AppSettings).Instance.GetFilterIndex()
 
                 If OpenFileDialog.ShowDialog() = DialogResult.OK Then
                     ' Clear errors
@@ -463,7 +463,7 @@ Partial Friend NotInheritable Class MainForm
                     ' Save setting for next time
                     SingletonBase(Of AppSettings).Instance.SetFolderPath(Path.GetDirectoryName(OpenFileDialog.FileName))
                     ' The chosen file type filter is remembered along with the folder.
-                    SingletonBase(Of AppSettings).Instance.SetLimit(OpenFileDialog.FilterIndex)
+                    SingletonBase(Of AppSettings).Instance.SetFilterIndex(OpenFileDialog.FilterIndex)
 
                     ' Load image file
                     OpenImageFile(OpenFileDialog.FileName)
@@ -542,7 +542,7 @@ Partial Friend NotInheritable Class MainForm
 
         ' The chosen algorithm is saved before the job starts, so ConfigureForm restores it on the
         ' next run.
-        SingletonBase(Of AppSettings).Instance.SetMode(GetImageChooser().SelectedIndex)
+        SingletonBase(Of AppSettings).Instance.SetHashAlgorithmIndex(GetImageChooser().SelectedIndex)
         Dim hashKind As HashAlgorithmKind = CType(CInt(GetImageChooser().EditValue), HashAlgorithmKind)
 
         ' Start a new async job

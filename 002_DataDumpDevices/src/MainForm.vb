@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class MainForm
         End If
 
         ' The palette name is saved on every closing attempt, including ones cancelled above.
-        Patterns.SingletonBase(Of AppSettings).Instance.SetDefaultName(UserLookAndFeel.Default.ActiveSvgPaletteName)
+        Patterns.SingletonBase(Of AppSettings).Instance.SetPaletteName(UserLookAndFeel.Default.ActiveSvgPaletteName)
     End Sub
 
     Private Sub HandleShown(ByVal sender As Object, ByVal e As EventArgs)

@@ -56,7 +56,7 @@ Partial Friend Class MyApplication
 
     Private Sub SetSkin()
 
-        UserLookAndFeel.Default.SetSkinStyle("DevExpress Style", SingletonBase(Of AppSettings).Instance.GetDefaultName())
+        UserLookAndFeel.Default.SetSkinStyle("DevExpress Style", SingletonBase(Of AppSettings).Instance.GetPaletteName())
         WindowsFormsSettings.EnableFormSkins()
         WindowsFormsSettings.UseAdvancedTextEdit = DefaultBoolean.True
         WindowsFormsSettings.AnimationMode = AnimationMode.DisableAll

@@ -79,7 +79,7 @@ Public Class StartTests
                      ' The hash chooser offers every algorithm and starts at the saved one.
                      Dim kinds = form.GetImageChooser().Properties.Items.Cast(Of ImageComboBoxItem)().Select(Function(i) i.Value)
                      Assert.Equal(New Object() {HashAlgorithmKind.None, HashAlgorithmKind.MD5, HashAlgorithmKind.SHA1, HashAlgorithmKind.SHA256, HashAlgorithmKind.SHA512}, kinds)
-                     Assert.Equal(SingletonBase(Of AppSettings).Instance.GetMode(), form.GetImageChooser().SelectedIndex)
+                     Assert.Equal(SingletonBase(Of AppSettings).Instance.GetHashAlgorithmIndex(), form.GetImageChooser().SelectedIndex)
                  End Sub)
     End Sub
 
@@ -150,11 +150,11 @@ Public Class StartTests
     <Fact>
     Public Sub SettingsComeBackInTheNextRun()
         Dim settings As AppSettings = SingletonBase(Of AppSettings).Instance
-        Dim saved = {settings.GetFolderPath(), settings.GetLimit(), settings.GetMode(), settings.GetDefaultName()}
+        Dim saved = {settings.GetFolderPath(), settings.GetFilterIndex(), settings.GetHashAlgorithmIndex(), settings.GetPaletteName()}
         Try
             settings.SetFolderPath(Path.GetTempPath())
-            settings.SetLimit(3)
-            settings.SetMode(CInt(HashAlgorithmKind.SHA512))
+            settings.SetFilterIndex(3)
+            settings.SetHashAlgorithmIndex(CInt(HashAlgorithmKind.SHA512))
             ' The palette is saved as the main window closes.
             UserLookAndFeel.Default.SetSkinStyle("DevExpress Style", "Dark Side")
             Dim separator As LabelSeparatorControl = Nothing
@@ -173,15 +173,15 @@ Public Class StartTests
 
             Dim nextRun As AppSettings = DirectCast(Activator.CreateInstance(GetType(AppSettings), True), AppSettings)
             Assert.Equal(Path.GetTempPath(), nextRun.GetFolderPath())
-            Assert.Equal(3, nextRun.GetLimit())
-            Assert.Equal(CInt(HashAlgorithmKind.SHA512), nextRun.GetMode())
-            Assert.Equal("Dark Side", nextRun.GetDefaultName())
+            Assert.Equal(3, nextRun.GetFilterIndex())
+            Assert.Equal(CInt(HashAlgorithmKind.SHA512), nextRun.GetHashAlgorithmIndex())
+            Assert.Equal("Dark Side", nextRun.GetPaletteName())
             WithForm(Sub(form) Assert.Equal(HashAlgorithmKind.SHA512, form.GetImageChooser().EditValue))
         Finally
             settings.SetFolderPath(CStr(saved(0)))
-            settings.SetLimit(CInt(saved(1)))
-            settings.SetMode(CInt(saved(2)))
-            settings.SetDefaultName(CStr(saved(3)))
+            settings.SetFilterIndex(CInt(saved(1)))
+            settings.SetHashAlgorithmIndex(CInt(saved(2)))
+            settings.SetPaletteName(CStr(saved(3)))
             UserLookAndFeel.Default.SetSkinStyle("DevExpress Style", CStr(saved(3)))
         End Try
     End Sub
