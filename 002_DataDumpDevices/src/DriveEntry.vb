@@ -58,21 +58,21 @@ Friend NotInheritable Class DriveEntry
     ''' <summary>
     ''' Builds the device information of a logical drive on a disk partition.
     ''' </summary>
-    Public Sub New(ByVal ID As Integer, ByVal uri As LogicalDriveInfo, ByVal index As Win32LogicalDiskToPartition)
+    Public Sub New(ByVal ID As Integer, ByVal volume As LogicalDriveInfo, ByVal partition As Win32LogicalDiskToPartition)
         Try
             _isReady = True
             _id = ID
             ' This matches the disk's one-based ID. For example, a volume on disk index 0 gets
             ' ParentID 1.
-            _parentID = index.DiskID + 1
-            _drive = CStr(index.LogicalDisk(0))
-            _identity = uri.DriveInfo.VolumeLabel
-            _type = GetDriveType(uri.DriveInfo.DriveType)
-            _format = uri.DriveInfo.DriveFormat
-            _deviceID = uri.DeviceID
+            _parentID = partition.DiskID + 1
+            _drive = CStr(partition.LogicalDisk(0))
+            _identity = volume.DriveInfo.VolumeLabel
+            _type = GetDriveType(volume.DriveInfo.DriveType)
+            _format = volume.DriveInfo.DriveFormat
+            _deviceID = volume.DeviceID
             ' DriveInfo.TotalSize throws when the drive is not ready, so such volumes end up with
             ' IsReady False.
-            _bytes = uri.DriveInfo.TotalSize
+            _bytes = volume.DriveInfo.TotalSize
             _deviceType = DeviceKind.Volume
         Catch
             _isReady = False
