@@ -13,7 +13,7 @@ Friend NotInheritable Class FileHashJob
 
 
 #Region " -----[ Delegate Methods ]------------------------------------------------------ "
-    Public Delegate Sub StatusCallback(args As FailureInfo)
+    Public Delegate Sub StatusCallback(args As JobReport)
 #End Region
 
 #Region " -----[ Constants ]------------------------------------------------------------ "
@@ -53,7 +53,7 @@ Friend NotInheritable Class FileHashJob
 
     Private _Destination As String
 
-    Private _SizedProgressEventArgs As FailureInfo
+    Private _SizedProgressEventArgs As JobReport
 
     Private _HashType As HashAlgorithmKind
     Private _Hash As String = String.Empty
@@ -231,7 +231,7 @@ Friend NotInheritable Class FileHashJob
 
         If e.UserState Is Nothing Then Return
 
-        Dim args = DirectCast(e.UserState, FailureInfo)
+        Dim args = DirectCast(e.UserState, JobReport)
 
         _OnRead(args)
 
@@ -240,9 +240,9 @@ Friend NotInheritable Class FileHashJob
     'Report to the worker thread progress
     Private Sub Update(worker As BackgroundWorker, position As Long, type As JobState, exception As Exception)
 
-        Dim args As New FailureInfo With {
+        Dim args As New JobReport With {
             .Offset = position,
-            .Source = type,
+            .State = type,
             .[Error] = exception
         }
 

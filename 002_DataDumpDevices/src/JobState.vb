@@ -1,5 +1,5 @@
 ''' <summary>
-''' States a FileHashJob reports through FailureInfo.Source. The job sends one name of each pair
+''' States a FileHashJob reports through JobReport.State. The job sends one name of each pair
 ''' and the main form handles the other, so both names of a pair hold the same value.
 ''' </summary>
 Friend Enum JobState As Integer

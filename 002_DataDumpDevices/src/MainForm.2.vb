@@ -546,8 +546,8 @@ Partial Friend NotInheritable Class MainForm
         Dim hashKind As HashAlgorithmKind = CType(CInt(GetImageChooser().EditValue), HashAlgorithmKind)
 
         ' Start a new async job
-        _importState = New FileHashJob(Sub(info As FailureInfo)
-                                           Select Case info.Source
+        _importState = New FileHashJob(Sub(info As JobReport)
+                                           Select Case info.State
                                                Case JobState.Started
                                                    SetBusyState(StringDecoder.Decode(1691296316))
                                                Case JobState.Cancelled

@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class MainForm
   ''' <summary>
   ''' Same header as WriteSystemReport, followed by the failure's message and stack trace.
   ''' </summary>
-  Private Sub WriteExceptionReport(ByVal job As FileHashJob, ByVal failure As FailureInfo)
+  Private Sub WriteExceptionReport(ByVal job As FileHashJob, ByVal failure As JobReport)
 
     Try
       Using writer As New ReportWriter(job.GetOutputPath())

@@ -291,7 +291,7 @@ Public Class SourcesTests
         Dim data = Pattern(70000)
         Dim target As String = Path.Combine(_folder, "copy.bin")
         Dim states As New List(Of JobState)
-        Dim job As New FileHashJob(Sub(info) states.Add(info.Source))
+        Dim job As New FileHashJob(Sub(info) states.Add(info.State))
         OnFormThread(Sub()
                          job.Begin(New MemoryStream(data), 0, data.Length, target, HashAlgorithmKind.None)
                          PumpUntil(Function() states.Contains(JobState.Completed), 10000)

@@ -1,8 +1,8 @@
 ''' <summary>
 ''' Value type: a default instance has Offset 0 and Error Nothing.
 ''' </summary>
-Friend Structure FailureInfo
+Friend Structure JobReport
     Public Offset As Long
-    Public Source As JobState
+    Public State As JobState
     Public [Error] As Exception
 End Structure
