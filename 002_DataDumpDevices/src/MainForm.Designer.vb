@@ -646,23 +646,23 @@ Partial Friend NotInheritable Class MainForm
     Private _sourceStream As Stream
 
     ' The controls under the names the form's code uses for them
-    Friend Function GetFirstSpin() As DevExpress.XtraEditors.SpinEdit
+    Friend Function GetStartSpin() As DevExpress.XtraEditors.SpinEdit
         Return _widthSpin
     End Function
 
-    Friend Function GetSecondSpin() As DevExpress.XtraEditors.SpinEdit
+    Friend Function GetEndSpin() As DevExpress.XtraEditors.SpinEdit
         Return _heightSpin
     End Function
 
-    Friend Function GetThirdSpin() As DevExpress.XtraEditors.SpinEdit
+    Friend Function GetLengthSpin() As DevExpress.XtraEditors.SpinEdit
         Return _countSpin
     End Function
 
-    Friend Function GetFirstTrackBar() As DevExpress.XtraEditors.TrackBarControl
+    Friend Function GetStartTrackBar() As DevExpress.XtraEditors.TrackBarControl
         Return _qualityTrack
     End Function
 
-    Friend Function GetSecondTrackBar() As DevExpress.XtraEditors.TrackBarControl
+    Friend Function GetEndTrackBar() As DevExpress.XtraEditors.TrackBarControl
         Return _sizeTrack
     End Function
 
@@ -674,7 +674,7 @@ Partial Friend NotInheritable Class MainForm
         Return _nameEdit
     End Function
 
-    Friend Function GetSecondEditor() As DevExpress.XtraEditors.TextEdit
+    Friend Function GetLengthBytesEditor() As DevExpress.XtraEditors.TextEdit
         Return _labelEdit
     End Function
 
@@ -742,63 +742,63 @@ Partial Friend NotInheritable Class MainForm
         Return _layoutControl
     End Function
 
-    Friend Function GetFirstButton() As BarButtonItem
+    Friend Function GetSaveAsItem() As BarButtonItem
         Return _saveItem
     End Function
 
-    Friend Function GetSecondButton() As BarButtonItem
+    Friend Function GetExitItem() As BarButtonItem
         Return _exitItem
     End Function
 
-    Friend Function GetThirdButton() As BarButtonItem
+    Friend Function GetOnlineHelpItem() As BarButtonItem
         Return _aboutItem
     End Function
 
-    Friend Function GetFourthButton() As BarButtonItem
+    Friend Function GetOpenImageItem() As BarButtonItem
         Return _openItem
     End Function
 
-    Friend Function GetFifthButton() As BarButtonItem
+    Friend Function GetOpenDeviceItem() As BarButtonItem
         Return _closeItem
     End Function
 
-    Friend Function GetFirstItem() As LayoutControlItem
+    Friend Function GetOutputFileItem() As LayoutControlItem
         Return _nameItem
     End Function
 
-    Friend Function GetSecondItem() As LayoutControlItem
+    Friend Function GetSourceItem() As LayoutControlItem
         Return _pathItem
     End Function
 
-    Friend Function GetThirdItem() As LayoutControlItem
+    Friend Function GetStartTrackBarItem() As LayoutControlItem
         Return _qualityItem
     End Function
 
-    Friend Function GetFourthItem() As LayoutControlItem
+    Friend Function GetEndTrackBarItem() As LayoutControlItem
         Return _sizeItem
     End Function
 
-    Friend Function GetFifthItem() As LayoutControlItem
+    Friend Function GetStartSpinItem() As LayoutControlItem
         Return _widthItem
     End Function
 
-    Friend Function GetSixthItem() As LayoutControlItem
+    Friend Function GetEndSpinItem() As LayoutControlItem
         Return _heightItem
     End Function
 
-    Friend Function GetSeventhItem() As LayoutControlItem
+    Friend Function GetHexViewItem() As LayoutControlItem
         Return _profileItem
     End Function
 
-    Friend Function GetEighthItem() As LayoutControlItem
+    Friend Function GetLengthSpinItem() As LayoutControlItem
         Return _countItem
     End Function
 
-    Friend Function GetNinthItem() As LayoutControlItem
+    Friend Function GetLengthBytesItem() As LayoutControlItem
         Return _labelItem
     End Function
 
-    Friend Function GetTenthItem() As LayoutControlItem
+    Friend Function GetHashAlgorithmItem() As LayoutControlItem
         Return _formatItem
     End Function
 End Class

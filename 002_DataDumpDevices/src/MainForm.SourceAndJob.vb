@@ -21,21 +21,21 @@ Partial Friend NotInheritable Class MainForm
         SetStatusCaption(text)
 
         ' Enable/disable tools
-        GetFourthButton().Enabled = True
-        GetFifthButton().Enabled = True
-        GetFirstButton().Enabled = True
+        GetOpenImageItem().Enabled = True
+        GetOpenDeviceItem().Enabled = True
+        GetSaveAsItem().Enabled = True
         GetValidateItem().Enabled = True
         GetPlayItem().Enabled = False
         GetStopItem().Enabled = False
 
         ' Source tab
         GetOpenFolderItem().Enabled = True
-        GetSecondButton().Enabled = True
-        GetFirstSpin().Enabled = True
-        GetSecondSpin().Enabled = True
-        GetThirdSpin().Enabled = True
-        GetFirstTrackBar().Enabled = True
-        GetSecondTrackBar().Enabled = True
+        GetExitItem().Enabled = True
+        GetStartSpin().Enabled = True
+        GetEndSpin().Enabled = True
+        GetLengthSpin().Enabled = True
+        GetStartTrackBar().Enabled = True
+        GetEndTrackBar().Enabled = True
         GetImageChooser().Enabled = True
         GetTopEditor().Enabled = True
         GetNameEditor().Enabled = True
@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class MainForm
         ' Update status
         SetStatusCaption(text)
 
-        GetFirstItem().Enabled = True
+        GetOutputFileItem().Enabled = True
         RefreshRanges()
     End Sub
 
@@ -72,32 +72,32 @@ Partial Friend NotInheritable Class MainForm
         SetStatusCaption(text)
 
         ' Enable/disable tools
-        GetFourthButton().Enabled = True
-        GetFifthButton().Enabled = True
-        GetFirstButton().Enabled = False
+        GetOpenImageItem().Enabled = True
+        GetOpenDeviceItem().Enabled = True
+        GetSaveAsItem().Enabled = False
         GetValidateItem().Enabled = False
         GetPlayItem().Enabled = False
         GetStopItem().Enabled = False
         GetOpenFolderItem().Enabled = False
-        GetSecondButton().Enabled = True
+        GetExitItem().Enabled = True
 
         ' Source tab
         GetTopEditor().EditValue = String.Empty
         GetNameEditor().EditValue = String.Empty
-        GetSecondItem().Enabled = False
-        GetFirstItem().Enabled = False
+        GetSourceItem().Enabled = False
+        GetOutputFileItem().Enabled = False
 
         ' Hide the progress panel
         GetProgressPanelItem().Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Never
 
-        GetFifthItem().Enabled = False
-        GetSixthItem().Enabled = False
-        GetEighthItem().Enabled = False
-        GetThirdItem().Enabled = False
-        GetFourthItem().Enabled = False
-        GetNinthItem().Enabled = False
-        GetTenthItem().Enabled = False
-        GetSeventhItem().Enabled = False
+        GetStartSpinItem().Enabled = False
+        GetEndSpinItem().Enabled = False
+        GetLengthSpinItem().Enabled = False
+        GetStartTrackBarItem().Enabled = False
+        GetEndTrackBarItem().Enabled = False
+        GetLengthBytesItem().Enabled = False
+        GetHashAlgorithmItem().Enabled = False
+        GetHexViewItem().Enabled = False
         GetPathEditItem().Enabled = False
         GetProgressBarItem().Enabled = False
     End Sub
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class MainForm
         ' Update status
         SetStatusCaption(text)
 
-        GetSecondItem().Enabled = True
+        GetSourceItem().Enabled = True
 
         ' Show the progress panel
         GetProgressPanelItem().Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Always
@@ -141,19 +141,19 @@ Partial Friend NotInheritable Class MainForm
         SetStatusCaption(text)
 
         ' Enable/disable tools
-        GetFourthButton().Enabled = False
-        GetFifthButton().Enabled = False
-        GetFirstButton().Enabled = False
+        GetOpenImageItem().Enabled = False
+        GetOpenDeviceItem().Enabled = False
+        GetSaveAsItem().Enabled = False
         GetValidateItem().Enabled = False
         GetPlayItem().Enabled = True
         GetStopItem().Enabled = True
 
         ' Source tab
-        GetFirstSpin().Enabled = False
-        GetSecondSpin().Enabled = False
-        GetThirdSpin().Enabled = False
-        GetFirstTrackBar().Enabled = False
-        GetSecondTrackBar().Enabled = False
+        GetStartSpin().Enabled = False
+        GetEndSpin().Enabled = False
+        GetLengthSpin().Enabled = False
+        GetStartTrackBar().Enabled = False
+        GetEndTrackBar().Enabled = False
         GetImageChooser().Enabled = False
 
         GetTaskbarAssistant().ProgressMode = TaskbarButtonProgressMode.Normal
@@ -167,20 +167,20 @@ Partial Friend NotInheritable Class MainForm
         ' Update status
         SetStatusCaption(text)
 
-        GetFirstButton().Enabled = True
-        GetSecondItem().Enabled = True
+        GetSaveAsItem().Enabled = True
+        GetSourceItem().Enabled = True
 
         ' Hide the progress panel
         GetProgressPanelItem().Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Never
 
-        GetFifthItem().Enabled = True
-        GetSixthItem().Enabled = True
-        GetEighthItem().Enabled = True
-        GetThirdItem().Enabled = True
-        GetFourthItem().Enabled = True
-        GetNinthItem().Enabled = True
-        GetTenthItem().Enabled = True
-        GetSeventhItem().Enabled = True
+        GetStartSpinItem().Enabled = True
+        GetEndSpinItem().Enabled = True
+        GetLengthSpinItem().Enabled = True
+        GetStartTrackBarItem().Enabled = True
+        GetEndTrackBarItem().Enabled = True
+        GetLengthBytesItem().Enabled = True
+        GetHashAlgorithmItem().Enabled = True
+        GetHexViewItem().Enabled = True
         GetPathEditItem().Enabled = True
         GetProgressBarItem().Enabled = True
     End Sub
@@ -257,24 +257,24 @@ Partial Friend NotInheritable Class MainForm
             _currentOffset = _byteRate
 
             ' Set track bars
-            GetFirstTrackBar().Properties.Maximum = 10000000
-            GetFirstTrackBar().Properties.TickFrequency = 1000000
-            SetTrackPosition(GetFirstTrackBar(), _byteOffset)
-            GetSecondTrackBar().Properties.Maximum = 10000000
-            GetSecondTrackBar().Properties.TickFrequency = 1000000
-            SetTrackPosition(GetSecondTrackBar(), _currentOffset)
+            GetStartTrackBar().Properties.Maximum = 10000000
+            GetStartTrackBar().Properties.TickFrequency = 1000000
+            SetTrackPosition(GetStartTrackBar(), _byteOffset)
+            GetEndTrackBar().Properties.Maximum = 10000000
+            GetEndTrackBar().Properties.TickFrequency = 1000000
+            SetTrackPosition(GetEndTrackBar(), _currentOffset)
 
             ' Set max. value of spinners (must be done before setting the value)
-            GetFirstSpin().Properties.MaxValue = _byteRate
-            GetSecondSpin().Properties.MaxValue = _byteRate
-            GetThirdSpin().Properties.MaxValue = _byteRate
+            GetStartSpin().Properties.MaxValue = _byteRate
+            GetEndSpin().Properties.MaxValue = _byteRate
+            GetLengthSpin().Properties.MaxValue = _byteRate
 
             ' Set new offset
-            GetFirstSpin().Value = _byteOffset
-            GetSecondSpin().Value = _currentOffset
+            GetStartSpin().Value = _byteOffset
+            GetEndSpin().Value = _currentOffset
 
             RefreshRanges()
-            GetFirstSpin().Select()
+            GetStartSpin().Select()
 
         Catch
         Finally
@@ -533,10 +533,10 @@ Partial Friend NotInheritable Class MainForm
         End If
 
         ' Validate length
-        If (GetThirdSpin().Value = 0) OrElse (_selectionLength = 0) Then
+        If (GetLengthSpin().Value = 0) OrElse (_selectionLength = 0) Then
             GetErrorProvider().ClearErrors()
-            GetErrorProvider().SetIconAlignment(GetThirdSpin(), ErrorIconAlignment.MiddleLeft)
-            GetErrorProvider().SetError(GetThirdSpin(), StringDecoder.Decode(1691296334))
+            GetErrorProvider().SetIconAlignment(GetLengthSpin(), ErrorIconAlignment.MiddleLeft)
+            GetErrorProvider().SetError(GetLengthSpin(), StringDecoder.Decode(1691296334))
             Return
         End If
 
@@ -652,9 +652,9 @@ Partial Friend NotInheritable Class MainForm
             SetStatusCaption(StringDecoder.Decode(1691296368))
         End If
 
-        GetThirdSpin().Value = _selectionLength
+        GetLengthSpin().Value = _selectionLength
         ' This shows the selected length in bytes, formatted for display.
-        GetSecondEditor().EditValue = StringExtension.ToFormattedString(_addressLength)
+        GetLengthBytesEditor().EditValue = StringExtension.ToFormattedString(_addressLength)
     End Sub
 
     ''' <summary>
@@ -680,7 +680,7 @@ Partial Friend NotInheritable Class MainForm
                 ' The clamped value is written back, so the spinner never shows an end outside the
                 ' range.
                 SetSpinValue(spin, _currentOffset)
-                SetTrackPosition(GetSecondTrackBar(), _currentOffset)
+                SetTrackPosition(GetEndTrackBar(), _currentOffset)
                 RefreshRanges()
             Catch
             Finally
@@ -712,9 +712,9 @@ Partial Friend NotInheritable Class MainForm
                     End If
 
                     SetSpinValue(spin, _selectionLength)
-                    SetTrackPosition(GetFirstTrackBar(), _byteOffset)
-                    SetSpinValue(GetSecondSpin(), _currentOffset)
-                    SetTrackPosition(GetSecondTrackBar(), _currentOffset)
+                    SetTrackPosition(GetStartTrackBar(), _byteOffset)
+                    SetSpinValue(GetEndSpin(), _currentOffset)
+                    SetTrackPosition(GetEndTrackBar(), _currentOffset)
                     RefreshRanges()
                 Catch
                 Finally
@@ -757,13 +757,13 @@ Partial Friend NotInheritable Class MainForm
                     ' Set new end, no further than the LBA count
                     If _byteOffset > _currentOffset Then
                         _currentOffset = Math.Min(_byteOffset + _selectionLength, _byteRate)
-                        SetSpinValue(GetSecondSpin(), _currentOffset)
-                        SetTrackPosition(GetSecondTrackBar(), _currentOffset)
+                        SetSpinValue(GetEndSpin(), _currentOffset)
+                        SetTrackPosition(GetEndTrackBar(), _currentOffset)
                     End If
 
                     ' Set new start
                     SetSpinValue(spin, _byteOffset)
-                    SetTrackPosition(GetFirstTrackBar(), _byteOffset)
+                    SetTrackPosition(GetStartTrackBar(), _byteOffset)
 
                     ' Update UI with new start
                     RefreshRanges()

@@ -164,19 +164,19 @@ Partial Friend NotInheritable Class MainForm
 
             ' The second slider may not fall below the first, so the first is pulled down to
             ' match. The start offset then changes, which is why the bytes are reloaded.
-            If Me.GetSecondTrackBar().Value <= Me.GetFirstTrackBar().Value Then
-                Me.GetFirstTrackBar().Value = Me.GetSecondTrackBar().Value
+            If Me.GetEndTrackBar().Value <= Me.GetStartTrackBar().Value Then
+                Me.GetStartTrackBar().Value = Me.GetEndTrackBar().Value
                 ' Trackbar positions map to byte offsets as value times _byteRate integer-divided
                 ' by 10,000,000, truncating. For example, value 5,000,000 with _byteRate 2,000
                 ' gives (5,000,000 × 2,000) \ 10,000,000 = 1,000.
-                Me._byteOffset = (Me.GetFirstTrackBar().Value * Me._byteRate) \ 10000000
-                Me.GetFirstSpin().Value = New Decimal(Me._byteOffset)
+                Me._byteOffset = (Me.GetStartTrackBar().Value * Me._byteRate) \ 10000000
+                Me.GetStartSpin().Value = New Decimal(Me._byteOffset)
 
                 Me.ShowDataAt(Me._reader, Me._byteOffset)
             End If
 
-            Me._currentOffset = (Me.GetSecondTrackBar().Value * Me._byteRate) \ 10000000
-            Me.GetSecondSpin().Value = New Decimal(Me._currentOffset)
+            Me._currentOffset = (Me.GetEndTrackBar().Value * Me._byteRate) \ 10000000
+            Me.GetEndSpin().Value = New Decimal(Me._currentOffset)
 
             Me.RefreshRanges()
         Catch ex As Exception
@@ -197,14 +197,14 @@ Partial Friend NotInheritable Class MainForm
 
             ' The mirror case: a start slider moved past the end drags the end slider up with it,
             ' keeping start at or below end.
-            If Me.GetFirstTrackBar().Value >= Me.GetSecondTrackBar().Value Then
-                Me.GetSecondTrackBar().Value = Me.GetFirstTrackBar().Value
-                Me._currentOffset = (Me.GetSecondTrackBar().Value * Me._byteRate) \ 10000000
-                Me.GetSecondSpin().Value = New Decimal(Me._currentOffset)
+            If Me.GetStartTrackBar().Value >= Me.GetEndTrackBar().Value Then
+                Me.GetEndTrackBar().Value = Me.GetStartTrackBar().Value
+                Me._currentOffset = (Me.GetEndTrackBar().Value * Me._byteRate) \ 10000000
+                Me.GetEndSpin().Value = New Decimal(Me._currentOffset)
             End If
 
-            Me._byteOffset = (Me.GetFirstTrackBar().Value * Me._byteRate) \ 10000000
-            Me.GetFirstSpin().Value = New Decimal(Me._byteOffset)
+            Me._byteOffset = (Me.GetStartTrackBar().Value * Me._byteRate) \ 10000000
+            Me.GetStartSpin().Value = New Decimal(Me._byteOffset)
 
             Me.RefreshRanges()
             ' Bytes load after the ranges refresh, always from the newly computed start offset.
@@ -219,28 +219,28 @@ Partial Friend NotInheritable Class MainForm
     Private Sub EnableLoadedControls(ByVal caption As String)
         Me.SetStatusCaption(caption)
 
-        Me.GetFourthButton().Enabled = True
-        Me.GetFifthButton().Enabled = True
-        Me.GetFirstButton().Enabled = True
+        Me.GetOpenImageItem().Enabled = True
+        Me.GetOpenDeviceItem().Enabled = True
+        Me.GetSaveAsItem().Enabled = True
         Me._cancelItem.Enabled = True
         ' These two items pause and cancel the job, so they stay off while no job is running.
         Me._documentationItem.Enabled = False
         Me._checkUpdatesItem.Enabled = False
         Me._openFolderItem.Enabled = True
-        Me.GetSecondButton().Enabled = True
-        Me.GetThirdButton().Enabled = True
-        Me.GetFirstItem().Enabled = True
+        Me.GetExitItem().Enabled = True
+        Me.GetOnlineHelpItem().Enabled = True
+        Me.GetOutputFileItem().Enabled = True
 
         Me._progressPanelItem.Visibility = LayoutVisibility.Never
 
-        Me.GetSecondItem().Enabled = True
-        Me.GetFifthItem().Enabled = True
-        Me.GetEighthItem().Enabled = True
-        Me.GetThirdItem().Enabled = True
-        Me.GetFourthItem().Enabled = True
-        Me.GetNinthItem().Enabled = True
-        Me.GetTenthItem().Enabled = True
-        Me.GetSeventhItem().Enabled = True
+        Me.GetSourceItem().Enabled = True
+        Me.GetStartSpinItem().Enabled = True
+        Me.GetLengthSpinItem().Enabled = True
+        Me.GetStartTrackBarItem().Enabled = True
+        Me.GetEndTrackBarItem().Enabled = True
+        Me.GetLengthBytesItem().Enabled = True
+        Me.GetHashAlgorithmItem().Enabled = True
+        Me.GetHexViewItem().Enabled = True
         Me._pathEditItem.Enabled = True
         Me._progressBarItem.Enabled = True
 

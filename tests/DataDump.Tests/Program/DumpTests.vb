@@ -87,7 +87,7 @@ Public Class DumpTests
 
         WithForm(Sub(form)
                      ' The whole image is selected once it is loaded.
-                     Assert.Equal(2048D, form.GetThirdSpin().Value)
+                     Assert.Equal(2048D, form.GetLengthSpin().Value)
                      For Each pair In algorithms
                          form.GetImageChooser().SelectedIndex = CInt(pair.Key)
                          Dim output As String = Dump(form, "whole-" & pair.Key.ToString() & ".bin")
@@ -99,14 +99,14 @@ Public Class DumpTests
                          Assert.Equal(expected, Job(form).GetHashValue())
                          Assert.True(New FileInfo(output & ".txt").Length > 0)
                          ' The window is back in its loaded state, ready for the next job.
-                         Assert.True(form.GetFourthButton().Enabled)
+                         Assert.True(form.GetOpenImageItem().Enabled)
                          Assert.Equal(100, form.GetProgressBar().Position)
                      Next
 
                      ' Sectors 512 to 1536 (exclusive), set with the two track bars.
-                     form.GetFirstTrackBar().Value = 2500000
-                     form.GetSecondTrackBar().Value = 7500000
-                     Assert.Equal(1024D, form.GetThirdSpin().Value)
+                     form.GetStartTrackBar().Value = 2500000
+                     form.GetEndTrackBar().Value = 7500000
+                     Assert.Equal(1024D, form.GetLengthSpin().Value)
                      form.GetImageChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA256)
                      Dim part As String = Dump(form, "part.bin")
                      Dim slice As Byte() = data.Skip(512 * 512).Take(1024 * 512).ToArray()
@@ -131,12 +131,12 @@ Public Class DumpTests
                      ' The end track bar pulled down to the start leaves nothing to copy.
                      Dim output As String = Path.Combine(_folder, "empty.bin")
                      [Call](form, "SetFilePath", output)
-                     form.GetSecondTrackBar().Value = 0
-                     Assert.Equal(0D, form.GetThirdSpin().Value)
+                     form.GetEndTrackBar().Value = 0
+                     Assert.Equal(0D, form.GetLengthSpin().Value)
                      Assert.False(form.GetValidateItem().Enabled)
                      [Call](form, "StartJob")
                      Assert.Null(Job(form))
-                     Assert.Equal(ErrorIconAlignment.MiddleLeft, form.GetErrorProvider().GetIconAlignment(form.GetThirdSpin()))
+                     Assert.Equal(ErrorIconAlignment.MiddleLeft, form.GetErrorProvider().GetIconAlignment(form.GetLengthSpin()))
                      Assert.False(IO.File.Exists(output))
                  End Sub, source)
     End Sub
@@ -189,7 +189,7 @@ Public Class DumpTests
                      Assert.InRange(position, 0L, (16L << 20) - 65536)
                      Assert.Equal(position, New FileInfo(output).Length)
                      Assert.True(New FileInfo(output & ".txt").Length > 0)
-                     Assert.True(form.GetFourthButton().Enabled)
+                     Assert.True(form.GetOpenImageItem().Enabled)
                  End Sub, source)
     End Sub
 

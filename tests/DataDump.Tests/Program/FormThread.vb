@@ -57,7 +57,7 @@ Friend Module FormThread
                              PumpUntil(Function() form.Text = VersionText.GetTitle())
                              If image IsNot Nothing Then
                                  GetType(MainForm).GetMethod("OpenImageFile", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {image})
-                                 PumpUntil(Function() form.GetFirstButton().Enabled)
+                                 PumpUntil(Function() form.GetSaveAsItem().Enabled)
                              End If
                              body(form)
                          End Using

@@ -70,11 +70,11 @@ Public Class StartTests
         WithForm(Sub(form)
                      Assert.StartsWith(Application.ProductName & " v", form.Text)
                      ' Only the two open items lead anywhere while no source is loaded.
-                     Assert.True(form.GetFourthButton().Enabled)
-                     Assert.True(form.GetFifthButton().Enabled)
-                     Assert.False(form.GetFirstButton().Enabled)
+                     Assert.True(form.GetOpenImageItem().Enabled)
+                     Assert.True(form.GetOpenDeviceItem().Enabled)
+                     Assert.False(form.GetSaveAsItem().Enabled)
                      Assert.False(form.GetValidateItem().Enabled)
-                     Assert.False(form.GetFirstItem().Enabled)
+                     Assert.False(form.GetOutputFileItem().Enabled)
                      Assert.Equal(String.Empty, form.GetTopEditor().Text)
                      ' The hash chooser offers every algorithm and starts at the saved one.
                      Dim kinds = form.GetImageChooser().Properties.Items.Cast(Of ImageComboBoxItem)().Select(Function(i) i.Value)
@@ -86,7 +86,7 @@ Public Class StartTests
     <Fact>
     Public Sub MenuItemsReachTheirHandlers()
         WithForm(Sub(form)
-                     Assert.StartsWith("DeviceDialog", Opens(form, form.GetFifthButton()))
+                     Assert.StartsWith("DeviceDialog", Opens(form, form.GetOpenDeviceItem()))
                      Assert.StartsWith("AboutDialog", Opens(form, form._aboutItem2))
                      ' A double click on the About logo copies the debug info, stamped with the build time.
                      Using about As New AboutDialog
@@ -96,12 +96,12 @@ Public Class StartTests
                      Dim stamp As Date = Date.Parse(Clipboard.GetText().Split({"TimeStamp: "}, StringSplitOptions.None)(1))
                      Assert.InRange(stamp, IO.File.GetLastWriteTimeUtc(GetType(MainForm).Assembly.Location).AddMinutes(-5), Date.UtcNow)
                      Assert.StartsWith("UpdateForm", Opens(form, form._donateItem))
-                     Assert.EndsWith(": Open", Opens(form, form.GetFourthButton()))
+                     Assert.EndsWith(": Open", Opens(form, form.GetOpenImageItem()))
                      ' The output file is chosen once a source is loaded.
-                     form.GetFirstButton().Enabled = True
-                     Assert.EndsWith(": Save As", Opens(form, form.GetFirstButton()))
+                     form.GetSaveAsItem().Enabled = True
+                     Assert.EndsWith(": Save As", Opens(form, form.GetSaveAsItem()))
 
-                     Click(form.GetSecondButton())
+                     Click(form.GetExitItem())
                      PumpUntil(Function() Not form.Visible)
                  End Sub)
     End Sub
@@ -125,9 +125,9 @@ Public Class StartTests
         IO.File.WriteAllBytes(image, Enumerable.Range(0, 16 * 512).Select(Function(i) CByte(i \ 512)).ToArray())
         Try
             WithForm(Sub(form)
-                         form.GetFirstTrackBar().Value = 5000000
+                         form.GetStartTrackBar().Value = 5000000
                          Dim shown = form.GetFilterSettings().ByteProvider
-                         Assert.Equal(8D, form.GetFirstSpin().Value)
+                         Assert.Equal(8D, form.GetStartSpin().Value)
                          Assert.Equal(512L, shown.Length)
                          Assert.Equal(8, shown.ReadByte(0))
                          Assert.Equal(8, shown.ReadByte(511))
@@ -135,11 +135,11 @@ Public Class StartTests
                          ' Sectors 8 to 12, then the start spinner moved to 14, past the end (its handler
                          ' called as the spinners' dispatch calls it): the end follows it by the length,
                          ' but no further than the 16 sectors.
-                         form.GetSecondTrackBar().Value = 7500000
-                         form.GetFirstSpin().Value = 14
-                         GetType(MainForm).GetMethod("OnOffsetChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {form.GetFirstSpin()})
-                         Assert.Equal(16D, form.GetSecondSpin().Value)
-                         Assert.Equal(2D, form.GetThirdSpin().Value)
+                         form.GetEndTrackBar().Value = 7500000
+                         form.GetStartSpin().Value = 14
+                         GetType(MainForm).GetMethod("OnOffsetChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {form.GetStartSpin()})
+                         Assert.Equal(16D, form.GetEndSpin().Value)
+                         Assert.Equal(2D, form.GetLengthSpin().Value)
                          Assert.Equal(14, form.GetFilterSettings().ByteProvider.ReadByte(0))
                      End Sub, image)
         Finally
