@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class MainForm
                                          MyBase.CenterToScreen()
                                      End Sub
         InitializeComponent()
-        GetFilterSettings().ConfigureReadOnlyView()
+        GetHexView().ConfigureReadOnlyView()
     End Sub
 
     'NOTE: The following procedure is required by the Windows Form Designer
@@ -666,11 +666,11 @@ Partial Friend NotInheritable Class MainForm
         Return _sizeTrack
     End Function
 
-    Friend Function GetTopEditor() As DevExpress.XtraEditors.TextEdit
+    Friend Function GetSourceEditor() As DevExpress.XtraEditors.TextEdit
         Return _pathEdit
     End Function
 
-    Friend Function GetNameEditor() As DevExpress.XtraEditors.TextEdit
+    Friend Function GetOutputEditor() As DevExpress.XtraEditors.TextEdit
         Return _nameEdit
     End Function
 
@@ -678,11 +678,11 @@ Partial Friend NotInheritable Class MainForm
         Return _labelEdit
     End Function
 
-    Friend Function GetFilterSettings() As BorderedHexBox
+    Friend Function GetHexView() As BorderedHexBox
         Return _profileSettings
     End Function
 
-    Friend Function GetImageChooser() As DevExpress.XtraEditors.ImageComboBoxEdit
+    Friend Function GetHashChooser() As DevExpress.XtraEditors.ImageComboBoxEdit
         Return _formatCombo
     End Function
 
@@ -690,11 +690,11 @@ Partial Friend NotInheritable Class MainForm
         Return _statusItem
     End Function
 
-    Friend Function GetValidateItem() As BarButtonItem
+    Friend Function GetStartItem() As BarButtonItem
         Return _cancelItem
     End Function
 
-    Friend Function GetPlayItem() As BarButtonItem
+    Friend Function GetPauseItem() As BarButtonItem
         Return _documentationItem
     End Function
 
@@ -710,7 +710,7 @@ Partial Friend NotInheritable Class MainForm
         Return _progressBar
     End Function
 
-    Friend Function GetPathEdit() As DevExpress.XtraEditors.TextEdit
+    Friend Function GetBlocksDoneEdit() As DevExpress.XtraEditors.TextEdit
         Return _pathEdit2
     End Function
 
@@ -722,7 +722,7 @@ Partial Friend NotInheritable Class MainForm
         Return _progressBarItem
     End Function
 
-    Friend Function GetPathEditItem() As LayoutControlItem
+    Friend Function GetBlocksDoneItem() As LayoutControlItem
         Return _pathEditItem
     End Function
 

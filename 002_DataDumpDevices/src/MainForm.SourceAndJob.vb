@@ -24,8 +24,8 @@ Partial Friend NotInheritable Class MainForm
         GetOpenImageItem().Enabled = True
         GetOpenDeviceItem().Enabled = True
         GetSaveAsItem().Enabled = True
-        GetValidateItem().Enabled = True
-        GetPlayItem().Enabled = False
+        GetStartItem().Enabled = True
+        GetPauseItem().Enabled = False
         GetStopItem().Enabled = False
 
         ' Source tab
@@ -36,18 +36,18 @@ Partial Friend NotInheritable Class MainForm
         GetLengthSpin().Enabled = True
         GetStartTrackBar().Enabled = True
         GetEndTrackBar().Enabled = True
-        GetImageChooser().Enabled = True
-        GetTopEditor().Enabled = True
-        GetNameEditor().Enabled = True
+        GetHashChooser().Enabled = True
+        GetSourceEditor().Enabled = True
+        GetOutputEditor().Enabled = True
 
         ' Complete progress
         GetProgressBar().Position = 100
         GetProgressBar().Visible = True
-        GetPathEdit().Visible = True
+        GetBlocksDoneEdit().Visible = True
 
         ' Disable unwanted menu tools
-        GetValidateItem().Enabled = True
-        GetPlayItem().Enabled = False
+        GetStartItem().Enabled = True
+        GetPauseItem().Enabled = False
         GetStopItem().Enabled = False
     End Sub
 
@@ -75,15 +75,15 @@ Partial Friend NotInheritable Class MainForm
         GetOpenImageItem().Enabled = True
         GetOpenDeviceItem().Enabled = True
         GetSaveAsItem().Enabled = False
-        GetValidateItem().Enabled = False
-        GetPlayItem().Enabled = False
+        GetStartItem().Enabled = False
+        GetPauseItem().Enabled = False
         GetStopItem().Enabled = False
         GetOpenFolderItem().Enabled = False
         GetExitItem().Enabled = True
 
         ' Source tab
-        GetTopEditor().EditValue = String.Empty
-        GetNameEditor().EditValue = String.Empty
+        GetSourceEditor().EditValue = String.Empty
+        GetOutputEditor().EditValue = String.Empty
         GetSourceItem().Enabled = False
         GetOutputFileItem().Enabled = False
 
@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class MainForm
         GetLengthBytesItem().Enabled = False
         GetHashAlgorithmItem().Enabled = False
         GetHexViewItem().Enabled = False
-        GetPathEditItem().Enabled = False
+        GetBlocksDoneItem().Enabled = False
         GetProgressBarItem().Enabled = False
     End Sub
 
@@ -124,8 +124,8 @@ Partial Friend NotInheritable Class MainForm
         ' Update status
         SetStatusCaption(text)
 
-        GetValidateItem().Enabled = True
-        GetPlayItem().Enabled = False
+        GetStartItem().Enabled = True
+        GetPauseItem().Enabled = False
         GetStopItem().Enabled = True
 
         ' The taskbar button shows the job as paused.
@@ -144,8 +144,8 @@ Partial Friend NotInheritable Class MainForm
         GetOpenImageItem().Enabled = False
         GetOpenDeviceItem().Enabled = False
         GetSaveAsItem().Enabled = False
-        GetValidateItem().Enabled = False
-        GetPlayItem().Enabled = True
+        GetStartItem().Enabled = False
+        GetPauseItem().Enabled = True
         GetStopItem().Enabled = True
 
         ' Source tab
@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class MainForm
         GetLengthSpin().Enabled = False
         GetStartTrackBar().Enabled = False
         GetEndTrackBar().Enabled = False
-        GetImageChooser().Enabled = False
+        GetHashChooser().Enabled = False
 
         GetTaskbarAssistant().ProgressMode = TaskbarButtonProgressMode.Normal
     End Sub
@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class MainForm
         GetLengthBytesItem().Enabled = True
         GetHashAlgorithmItem().Enabled = True
         GetHexViewItem().Enabled = True
-        GetPathEditItem().Enabled = True
+        GetBlocksDoneItem().Enabled = True
         GetProgressBarItem().Enabled = True
     End Sub
 
@@ -215,7 +215,7 @@ Partial Friend NotInheritable Class MainForm
         Me.Text = VersionText.GetTitle()
 
         ' Set last selected mode
-        GetImageChooser().SelectedIndex = SingletonBase(Of AppSettings).Instance.GetHashAlgorithmIndex()
+        GetHashChooser().SelectedIndex = SingletonBase(Of AppSettings).Instance.GetHashAlgorithmIndex()
 
         ' Initially, there is NO source so disable all these controls
         SetNoSourceState(StringDecoder.Decode(1691296407))
@@ -227,7 +227,7 @@ Partial Friend NotInheritable Class MainForm
     Private Sub SetSourceName(sourceName As String)
 
         _reportTitle = sourceName
-        GetTopEditor().Text = sourceName
+        GetSourceEditor().Text = sourceName
     End Sub
 
     Private Sub SetSource(sourceName As String, sourceType As SourceType)
@@ -301,7 +301,7 @@ Partial Friend NotInheritable Class MainForm
 
         ' A null or empty buffer leaves the previous preview in place.
         If Not ByteArrayExtension.IsNullOrEmpty(data) Then
-            GetFilterSettings().ByteProvider = New Be.Windows.Forms.DynamicByteProvider(data)
+            GetHexView().ByteProvider = New Be.Windows.Forms.DynamicByteProvider(data)
         End If
     End Sub
 
@@ -324,14 +324,14 @@ Partial Friend NotInheritable Class MainForm
         _filePath = filePath
 
         ' Update UI
-        GetNameEditor().Text = _filePath
+        GetOutputEditor().Text = _filePath
 
         ' Checks
         SetMode(SourceMode.PathChanged, Nothing)
         ' When TextsDiffer returns False, an error icon is shown on the output file editor.
         If Not TextsDiffer() Then
-            GetErrorProvider().SetIconAlignment(GetNameEditor(), ErrorIconAlignment.MiddleLeft)
-            GetErrorProvider().SetError(GetNameEditor(), StringDecoder.Decode(1691297132))
+            GetErrorProvider().SetIconAlignment(GetOutputEditor(), ErrorIconAlignment.MiddleLeft)
+            GetErrorProvider().SetError(GetOutputEditor(), StringDecoder.Decode(1691297132))
         End If
 
     End Sub
@@ -351,7 +351,7 @@ Partial Friend NotInheritable Class MainForm
             GetProgressBar().Position = position
             GetTaskbarAssistant().ProgressCurrentValue = position
             ' This shows the count of 512-byte blocks done so far; 524,288 bytes done shows 1,024.
-            GetPathEdit().Text = FormatNumber((value - _importState.GetStartOffset()) \ 512, 0)
+            GetBlocksDoneEdit().Text = FormatNumber((value - _importState.GetStartOffset()) \ 512, 0)
 
         Catch ex As Exception
 
@@ -398,7 +398,7 @@ Partial Friend NotInheritable Class MainForm
     ''' </summary>
     Private Sub ClearFilePath()
         _filePath = String.Empty
-        GetNameEditor().Text = String.Empty
+        GetOutputEditor().Text = String.Empty
     End Sub
 
     ''' <summary>
@@ -407,7 +407,7 @@ Partial Friend NotInheritable Class MainForm
     Private Sub SaveAs()
 
         ' Clear errors
-        GetErrorProvider().SetError(GetNameEditor(), String.Empty)
+        GetErrorProvider().SetError(GetOutputEditor(), String.Empty)
 
         ' Request the user to specify a file for the extracted data
         Try
@@ -455,10 +455,10 @@ Partial Friend NotInheritable Class MainForm
 
                 If OpenFileDialog.ShowDialog() = DialogResult.OK Then
                     ' Clear errors
-                    GetErrorProvider().SetIconAlignment(GetTopEditor(), ErrorIconAlignment.MiddleLeft)
+                    GetErrorProvider().SetIconAlignment(GetSourceEditor(), ErrorIconAlignment.MiddleLeft)
                     ' The source error is cleared only after the user has picked a file, so
                     ' cancelling keeps any existing error.
-                    GetErrorProvider().SetError(GetTopEditor(), String.Empty)
+                    GetErrorProvider().SetError(GetSourceEditor(), String.Empty)
 
                     ' Save setting for next time
                     SingletonBase(Of AppSettings).Instance.SetFolderPath(Path.GetDirectoryName(OpenFileDialog.FileName))
@@ -496,8 +496,8 @@ Partial Friend NotInheritable Class MainForm
                     ApplyImageSize(OpenDeviceDialog.GetSelectedDevice().Bytes)
 
                     ' Clear errors
-                    GetErrorProvider().SetIconAlignment(GetTopEditor(), ErrorIconAlignment.MiddleLeft)
-                    GetErrorProvider().SetError(GetTopEditor(), String.Empty)
+                    GetErrorProvider().SetIconAlignment(GetSourceEditor(), ErrorIconAlignment.MiddleLeft)
+                    GetErrorProvider().SetError(GetSourceEditor(), String.Empty)
 
                     ' Open the device
                     SetMode(SourceMode.DeviceOpened, OpenDeviceDialog.GetSelectedDevice().DeviceID)
@@ -542,8 +542,8 @@ Partial Friend NotInheritable Class MainForm
 
         ' The chosen algorithm is saved before the job starts, so ConfigureForm restores it on the
         ' next run.
-        SingletonBase(Of AppSettings).Instance.SetHashAlgorithmIndex(GetImageChooser().SelectedIndex)
-        Dim hashKind As HashAlgorithmKind = CType(CInt(GetImageChooser().EditValue), HashAlgorithmKind)
+        SingletonBase(Of AppSettings).Instance.SetHashAlgorithmIndex(GetHashChooser().SelectedIndex)
+        Dim hashKind As HashAlgorithmKind = CType(CInt(GetHashChooser().EditValue), HashAlgorithmKind)
 
         ' Start a new async job
         _importState = New FileHashJob(Sub(info As JobReport)
@@ -640,14 +640,14 @@ Partial Friend NotInheritable Class MainForm
         ' Starting needs both a nonzero length and an output path. Only the first and last
         ' branches change the status text; the other two leave it as it was.
         If _addressLength = 0 AndAlso Not String.IsNullOrEmpty(_filePath) Then
-            GetValidateItem().Enabled = False
+            GetStartItem().Enabled = False
             SetStatusCaption(StringDecoder.Decode(1691296748))
         ElseIf _addressLength = 0 Then
-            GetValidateItem().Enabled = False
+            GetStartItem().Enabled = False
         ElseIf String.IsNullOrEmpty(_filePath) Then
-            GetValidateItem().Enabled = False
+            GetStartItem().Enabled = False
         Else
-            GetValidateItem().Enabled = True
+            GetStartItem().Enabled = True
             GetOpenFolderItem().Enabled = True
             SetStatusCaption(StringDecoder.Decode(1691296368))
         End If

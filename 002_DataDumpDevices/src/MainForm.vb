@@ -42,11 +42,11 @@ Partial Friend NotInheritable Class MainForm
     End Property
 
     Private Sub HandleOpenFolderClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _openFolderItem.ItemClick
-        ShellLauncher.OpenFolder(Path.GetDirectoryName(Me.GetNameEditor().Text))
+        ShellLauncher.OpenFolder(Path.GetDirectoryName(Me.GetOutputEditor().Text))
     End Sub
 
     Private Sub HandleCopyHexClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextCopyItem.ItemClick
-        Me.GetFilterSettings().CopyHex()
+        Me.GetHexView().CopyHex()
     End Sub
 
     Private Sub HandleClosing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.FormClosing
@@ -67,11 +67,11 @@ Partial Friend NotInheritable Class MainForm
     End Sub
 
     Private Sub HandleCopyClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextOpenItem.ItemClick
-        Me.GetFilterSettings().Copy()
+        Me.GetHexView().Copy()
     End Sub
 
     Private Sub HandleSelectAllClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextDeleteItem.ItemClick
-        Me.GetFilterSettings().SelectAll()
+        Me.GetHexView().SelectAll()
     End Sub
 
     Private Sub HandleSpinValueChanged(ByVal sender As Object, ByVal e As EventArgs)
@@ -137,9 +137,9 @@ Partial Friend NotInheritable Class MainForm
 
     Private Sub HandleValidateClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _cancelItem.ItemClick
         If Not Me.TextsDiffer() Then
-            ' Equal texts put an error on the name editor, and the job is not started.
-            Me._errorProvider.SetIconAlignment(Me.GetNameEditor(), ErrorIconAlignment.MiddleLeft)
-            Me._errorProvider.SetError(Me.GetNameEditor(), StringDecoder.Decode(1691297132))
+            ' Equal texts put an error on the output editor, and the job is not started.
+            Me._errorProvider.SetIconAlignment(Me.GetOutputEditor(), ErrorIconAlignment.MiddleLeft)
+            Me._errorProvider.SetError(Me.GetOutputEditor(), StringDecoder.Decode(1691297132))
 
             Return
         End If
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class MainForm
 
     Private Function TextsDiffer() As Boolean
         ' Compared case-insensitively, so texts differing only in letter case count as equal.
-        Return Me.GetTopEditor().Text.ToLowerInvariant() <> Me.GetNameEditor().Text.ToLowerInvariant()
+        Return Me.GetSourceEditor().Text.ToLowerInvariant() <> Me.GetOutputEditor().Text.ToLowerInvariant()
     End Function
 
     Private Sub HandleSyncFromPosition(ByVal sender As Object, ByVal e As EventArgs)

@@ -71,7 +71,7 @@ Public Class DumpTests
     Private Function Dump(form As MainForm, name As String) As String
         Dim output As String = Path.Combine(_folder, name)
         [Call](form, "SetFilePath", output)
-        Click(form.GetValidateItem())
+        Click(form.GetStartItem())
         PumpUntil(Function() IO.File.Exists(output & ".txt"))
         Return output
     End Function
@@ -89,7 +89,7 @@ Public Class DumpTests
                      ' The whole image is selected once it is loaded.
                      Assert.Equal(2048D, form.GetLengthSpin().Value)
                      For Each pair In algorithms
-                         form.GetImageChooser().SelectedIndex = CInt(pair.Key)
+                         form.GetHashChooser().SelectedIndex = CInt(pair.Key)
                          Dim output As String = Dump(form, "whole-" & pair.Key.ToString() & ".bin")
 
                          Assert.Equal(data, IO.File.ReadAllBytes(output))
@@ -107,7 +107,7 @@ Public Class DumpTests
                      form.GetStartTrackBar().Value = 2500000
                      form.GetEndTrackBar().Value = 7500000
                      Assert.Equal(1024D, form.GetLengthSpin().Value)
-                     form.GetImageChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA256)
+                     form.GetHashChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA256)
                      Dim part As String = Dump(form, "part.bin")
                      Dim slice As Byte() = data.Skip(512 * 512).Take(1024 * 512).ToArray()
                      Assert.Equal(slice, IO.File.ReadAllBytes(part))
@@ -122,10 +122,10 @@ Public Class DumpTests
         WithForm(Sub(form)
                      ' The output may not be the source, in any letter case: the error goes on the output field.
                      [Call](form, "SetFilePath", source.ToUpperInvariant())
-                     Assert.True(form.GetValidateItem().Enabled)
-                     Click(form.GetValidateItem())
+                     Assert.True(form.GetStartItem().Enabled)
+                     Click(form.GetStartItem())
                      Assert.Null(Job(form))
-                     Assert.Equal(ErrorIconAlignment.MiddleLeft, form.GetErrorProvider().GetIconAlignment(form.GetNameEditor()))
+                     Assert.Equal(ErrorIconAlignment.MiddleLeft, form.GetErrorProvider().GetIconAlignment(form.GetOutputEditor()))
                      Assert.Equal(1 << 20, New FileInfo(source).Length)
 
                      ' The end track bar pulled down to the start leaves nothing to copy.
@@ -133,7 +133,7 @@ Public Class DumpTests
                      [Call](form, "SetFilePath", output)
                      form.GetEndTrackBar().Value = 0
                      Assert.Equal(0D, form.GetLengthSpin().Value)
-                     Assert.False(form.GetValidateItem().Enabled)
+                     Assert.False(form.GetStartItem().Enabled)
                      [Call](form, "StartJob")
                      Assert.Null(Job(form))
                      Assert.Equal(ErrorIconAlignment.MiddleLeft, form.GetErrorProvider().GetIconAlignment(form.GetLengthSpin()))
@@ -150,20 +150,20 @@ Public Class DumpTests
 
         WithForm(Sub(form)
                      ' Paused at once: the job holds until the start item resumes it.
-                     form.GetImageChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA512)
+                     form.GetHashChooser().SelectedIndex = CInt(HashAlgorithmKind.SHA512)
                      Dim output As String = Path.Combine(_folder, "paused.bin")
                      [Call](form, "SetFilePath", output)
-                     Click(form.GetValidateItem())
-                     PumpUntil(Function() form.GetPlayItem().Enabled)
-                     Click(form.GetPlayItem())
+                     Click(form.GetStartItem())
+                     PumpUntil(Function() form.GetPauseItem().Enabled)
+                     Click(form.GetPauseItem())
                      Dim watch As Stopwatch = Stopwatch.StartNew()
                      PumpUntil(Function() watch.ElapsedMilliseconds > 200)
                      Dim written As Long = New FileInfo(output).Length
                      PumpUntil(Function() watch.ElapsedMilliseconds > 500)
                      Assert.Equal(written, New FileInfo(output).Length)
                      Assert.True(written < 16L << 20 AndAlso Job(form).IsWorking())
-                     Assert.True(form.GetValidateItem().Enabled)
-                     Click(form.GetValidateItem())
+                     Assert.True(form.GetStartItem().Enabled)
+                     Click(form.GetStartItem())
                      PumpUntil(Function() IO.File.Exists(output & ".txt"))
                      Assert.Equal(16L << 20, New FileInfo(output).Length)
 
@@ -171,7 +171,7 @@ Public Class DumpTests
                      Answer(form, DialogResult.No)
                      output = Path.Combine(_folder, "closing.bin")
                      [Call](form, "SetFilePath", output)
-                     Click(form.GetValidateItem())
+                     Click(form.GetStartItem())
                      form.Close()
                      Assert.True(form.Visible)
                      PumpUntil(Function() IO.File.Exists(output & ".txt"))
@@ -181,7 +181,7 @@ Public Class DumpTests
                      Answer(form, DialogResult.Yes)
                      output = Path.Combine(_folder, "cancelled.bin")
                      [Call](form, "SetFilePath", output)
-                     Click(form.GetValidateItem())
+                     Click(form.GetStartItem())
                      PumpUntil(Function() form.GetStopItem().Enabled)
                      Click(form.GetStopItem())
                      PumpUntil(Function() IO.File.Exists(output & ".txt"))

@@ -73,13 +73,13 @@ Public Class StartTests
                      Assert.True(form.GetOpenImageItem().Enabled)
                      Assert.True(form.GetOpenDeviceItem().Enabled)
                      Assert.False(form.GetSaveAsItem().Enabled)
-                     Assert.False(form.GetValidateItem().Enabled)
+                     Assert.False(form.GetStartItem().Enabled)
                      Assert.False(form.GetOutputFileItem().Enabled)
-                     Assert.Equal(String.Empty, form.GetTopEditor().Text)
+                     Assert.Equal(String.Empty, form.GetSourceEditor().Text)
                      ' The hash chooser offers every algorithm and starts at the saved one.
-                     Dim kinds = form.GetImageChooser().Properties.Items.Cast(Of ImageComboBoxItem)().Select(Function(i) i.Value)
+                     Dim kinds = form.GetHashChooser().Properties.Items.Cast(Of ImageComboBoxItem)().Select(Function(i) i.Value)
                      Assert.Equal(New Object() {HashAlgorithmKind.None, HashAlgorithmKind.MD5, HashAlgorithmKind.SHA1, HashAlgorithmKind.SHA256, HashAlgorithmKind.SHA512}, kinds)
-                     Assert.Equal(SingletonBase(Of AppSettings).Instance.GetHashAlgorithmIndex(), form.GetImageChooser().SelectedIndex)
+                     Assert.Equal(SingletonBase(Of AppSettings).Instance.GetHashAlgorithmIndex(), form.GetHashChooser().SelectedIndex)
                  End Sub)
     End Sub
 
@@ -109,7 +109,7 @@ Public Class StartTests
     <Fact>
     Public Sub ContextMenuCopiesTheShownBytes()
         WithForm(Sub(form)
-                     form.GetFilterSettings().ByteProvider = New Be.Windows.Forms.DynamicByteProvider(New Byte() {&H4D, &H5A, 0})
+                     form.GetHexView().ByteProvider = New Be.Windows.Forms.DynamicByteProvider(New Byte() {&H4D, &H5A, 0})
                      Click(form._contextDeleteItem)
                      Click(form._contextCopyItem)
                      Assert.Equal("4D 5A 00", Clipboard.GetText())
@@ -126,7 +126,7 @@ Public Class StartTests
         Try
             WithForm(Sub(form)
                          form.GetStartTrackBar().Value = 5000000
-                         Dim shown = form.GetFilterSettings().ByteProvider
+                         Dim shown = form.GetHexView().ByteProvider
                          Assert.Equal(8D, form.GetStartSpin().Value)
                          Assert.Equal(512L, shown.Length)
                          Assert.Equal(8, shown.ReadByte(0))
@@ -140,7 +140,7 @@ Public Class StartTests
                          GetType(MainForm).GetMethod("OnOffsetChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {form.GetStartSpin()})
                          Assert.Equal(16D, form.GetEndSpin().Value)
                          Assert.Equal(2D, form.GetLengthSpin().Value)
-                         Assert.Equal(14, form.GetFilterSettings().ByteProvider.ReadByte(0))
+                         Assert.Equal(14, form.GetHexView().ByteProvider.ReadByte(0))
                      End Sub, image)
         Finally
             IO.File.Delete(image)
@@ -161,7 +161,7 @@ Public Class StartTests
             Dim hexView As BorderedHexBox = Nothing
             WithForm(Sub(form)
                          separator = DirectCast(form.Controls.Find("_viewSettings", True).Single(), LabelSeparatorControl)
-                         hexView = form.GetFilterSettings()
+                         hexView = form.GetHexView()
                          form.Close()
                      End Sub)
             ' The closed window's separator and hex view take no more style changes.
@@ -176,7 +176,7 @@ Public Class StartTests
             Assert.Equal(3, nextRun.GetFilterIndex())
             Assert.Equal(CInt(HashAlgorithmKind.SHA512), nextRun.GetHashAlgorithmIndex())
             Assert.Equal("Dark Side", nextRun.GetPaletteName())
-            WithForm(Sub(form) Assert.Equal(HashAlgorithmKind.SHA512, form.GetImageChooser().EditValue))
+            WithForm(Sub(form) Assert.Equal(HashAlgorithmKind.SHA512, form.GetHashChooser().EditValue))
         Finally
             settings.SetFolderPath(CStr(saved(0)))
             settings.SetFilterIndex(CInt(saved(1)))
