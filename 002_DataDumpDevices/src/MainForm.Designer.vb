@@ -51,25 +51,25 @@ Partial Friend NotInheritable Class MainForm
         _barDockRight = New BarDockControl()
         _fileMenu = New BarSubItem()
         _openItem = New BarButtonItem()
-        _closeItem = New BarButtonItem()
+        _openDeviceItem = New BarButtonItem()
         _saveItem = New BarButtonItem()
         _exitItem = New BarButtonItem()
-        _editMenu = New BarSubItem()
+        _jobMenu = New BarSubItem()
+        _startItem = New BarButtonItem()
+        _pauseItem = New BarButtonItem()
         _cancelItem = New BarButtonItem()
-        _documentationItem = New BarButtonItem()
-        _checkUpdatesItem = New BarButtonItem()
         _openFolderItem = New BarButtonItem()
-        _fileMenu2 = New BarSubItem()
+        _helpMenu = New BarSubItem()
+        _onlineHelpItem = New BarButtonItem()
+        _webSiteItem = New BarButtonItem()
+        _checkUpdatesItem = New BarButtonItem()
         _aboutItem = New BarButtonItem()
-        _exportItem = New BarButtonItem()
-        _donateItem = New BarButtonItem()
-        _aboutItem2 = New BarButtonItem()
         _skinPalette = New SkinPaletteDropDownButtonItem()
         _statusItem = New BarStaticItem()
         _contextMenu = New PopupMenu(_components)
-        _contextOpenItem = New BarButtonItem()
         _contextCopyItem = New BarButtonItem()
-        _contextDeleteItem = New BarButtonItem()
+        _contextCopyHexItem = New BarButtonItem()
+        _contextSelectAllItem = New BarButtonItem()
         _icons = New DevExpress.Utils.SvgImageCollection(_components)
         _taskbar = New TaskbarAssistant(_components)
         _errorProvider = New DXErrorProvider(_components)
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class MainForm
         _barManager.DockControls.Add(_barDockLeft)
         _barManager.DockControls.Add(_barDockRight)
         _barManager.Form = Me
-        _barManager.Items.AddRange(New BarItem() {_fileMenu, _openItem, _closeItem, _saveItem, _exitItem, _editMenu, _cancelItem, _documentationItem, _checkUpdatesItem, _openFolderItem, _fileMenu2, _aboutItem, _exportItem, _donateItem, _aboutItem2, _skinPalette, _statusItem, _contextOpenItem, _contextCopyItem, _contextDeleteItem})
+        _barManager.Items.AddRange(New BarItem() {_fileMenu, _openItem, _openDeviceItem, _saveItem, _exitItem, _jobMenu, _startItem, _pauseItem, _cancelItem, _openFolderItem, _helpMenu, _onlineHelpItem, _webSiteItem, _checkUpdatesItem, _aboutItem, _skinPalette, _statusItem, _contextCopyItem, _contextCopyHexItem, _contextSelectAllItem})
         _barManager.MainMenu = _mainBar
         _barManager.StatusBar = _statusBar
         _barManager.SetPopupContextMenu(_profileSettings, _contextMenu)
@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class MainForm
         '
         _mainBar.BarName = "Main menu"
         _mainBar.DockStyle = BarDockStyle.Top
-        _mainBar.AddItems(New BarItem() {_fileMenu, _editMenu, _fileMenu2, _skinPalette})
+        _mainBar.AddItems(New BarItem() {_fileMenu, _jobMenu, _helpMenu, _skinPalette})
         _mainBar.Text = "Main menu"
         '
         ' _statusBar
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class MainForm
         ' _fileMenu
         '
         _fileMenu.Caption = "File"
-        _fileMenu.AddItems(New BarItem() {_openItem, _closeItem, _saveItem, _exitItem})
+        _fileMenu.AddItems(New BarItem() {_openItem, _openDeviceItem, _saveItem, _exitItem})
         _fileMenu.Name = "_fileMenu"
         '
         ' _openItem
@@ -173,10 +173,10 @@ Partial Friend NotInheritable Class MainForm
         _openItem.Caption = "Open image file..."
         _openItem.Name = "_openItem"
         '
-        ' _closeItem
+        ' _openDeviceItem
         '
-        _closeItem.Caption = "Open device..."
-        _closeItem.Name = "_closeItem"
+        _openDeviceItem.Caption = "Open device..."
+        _openDeviceItem.Name = "_openDeviceItem"
         '
         ' _saveItem
         '
@@ -188,57 +188,57 @@ Partial Friend NotInheritable Class MainForm
         _exitItem.Caption = "Exit"
         _exitItem.Name = "_exitItem"
         '
-        ' _editMenu
+        ' _jobMenu
         '
-        _editMenu.Caption = "Job"
-        _editMenu.AddItems(New BarItem() {_cancelItem, _documentationItem, _checkUpdatesItem, _openFolderItem})
-        _editMenu.Name = "_editMenu"
+        _jobMenu.Caption = "Job"
+        _jobMenu.AddItems(New BarItem() {_startItem, _pauseItem, _cancelItem, _openFolderItem})
+        _jobMenu.Name = "_jobMenu"
+        '
+        ' _startItem
+        '
+        _startItem.Caption = "Start / resume"
+        _startItem.Name = "_startItem"
+        '
+        ' _pauseItem
+        '
+        _pauseItem.Caption = "Pause"
+        _pauseItem.Name = "_pauseItem"
         '
         ' _cancelItem
         '
-        _cancelItem.Caption = "Start / resume"
+        _cancelItem.Caption = "Cancel"
         _cancelItem.Name = "_cancelItem"
-        '
-        ' _documentationItem
-        '
-        _documentationItem.Caption = "Pause"
-        _documentationItem.Name = "_documentationItem"
-        '
-        ' _checkUpdatesItem
-        '
-        _checkUpdatesItem.Caption = "Cancel"
-        _checkUpdatesItem.Name = "_checkUpdatesItem"
         '
         ' _openFolderItem
         '
         _openFolderItem.Caption = "Open output folder"
         _openFolderItem.Name = "_openFolderItem"
         '
-        ' _fileMenu2
+        ' _helpMenu
         '
-        _fileMenu2.Caption = "Help"
-        _fileMenu2.AddItems(New BarItem() {_aboutItem, _exportItem, _donateItem, _aboutItem2})
-        _fileMenu2.Name = "_fileMenu2"
+        _helpMenu.Caption = "Help"
+        _helpMenu.AddItems(New BarItem() {_onlineHelpItem, _webSiteItem, _checkUpdatesItem, _aboutItem})
+        _helpMenu.Name = "_helpMenu"
+        '
+        ' _onlineHelpItem
+        '
+        _onlineHelpItem.Caption = "Online help"
+        _onlineHelpItem.Name = "_onlineHelpItem"
+        '
+        ' _webSiteItem
+        '
+        _webSiteItem.Caption = "Web site"
+        _webSiteItem.Name = "_webSiteItem"
+        '
+        ' _checkUpdatesItem
+        '
+        _checkUpdatesItem.Caption = "Check for updates..."
+        _checkUpdatesItem.Name = "_checkUpdatesItem"
         '
         ' _aboutItem
         '
-        _aboutItem.Caption = "Online help"
+        _aboutItem.Caption = "About..."
         _aboutItem.Name = "_aboutItem"
-        '
-        ' _exportItem
-        '
-        _exportItem.Caption = "Web site"
-        _exportItem.Name = "_exportItem"
-        '
-        ' _donateItem
-        '
-        _donateItem.Caption = "Check for updates..."
-        _donateItem.Name = "_donateItem"
-        '
-        ' _aboutItem2
-        '
-        _aboutItem2.Caption = "About..."
-        _aboutItem2.Name = "_aboutItem2"
         '
         ' _skinPalette
         '
@@ -251,24 +251,24 @@ Partial Friend NotInheritable Class MainForm
         '
         ' _contextMenu
         '
-        _contextMenu.AddItems(New BarItem() {_contextOpenItem, _contextCopyItem, _contextDeleteItem})
+        _contextMenu.AddItems(New BarItem() {_contextCopyItem, _contextCopyHexItem, _contextSelectAllItem})
         _contextMenu.Manager = _barManager
         _contextMenu.Name = "_contextMenu"
         '
-        ' _contextOpenItem
-        '
-        _contextOpenItem.Caption = "Copy"
-        _contextOpenItem.Name = "_contextOpenItem"
-        '
         ' _contextCopyItem
         '
-        _contextCopyItem.Caption = "Copy hex"
+        _contextCopyItem.Caption = "Copy"
         _contextCopyItem.Name = "_contextCopyItem"
         '
-        ' _contextDeleteItem
+        ' _contextCopyHexItem
         '
-        _contextDeleteItem.Caption = "Select all"
-        _contextDeleteItem.Name = "_contextDeleteItem"
+        _contextCopyHexItem.Caption = "Copy hex"
+        _contextCopyHexItem.Name = "_contextCopyHexItem"
+        '
+        ' _contextSelectAllItem
+        '
+        _contextSelectAllItem.Caption = "Select all"
+        _contextSelectAllItem.Name = "_contextSelectAllItem"
         '
         ' _taskbar
         '
@@ -570,10 +570,10 @@ Partial Friend NotInheritable Class MainForm
         ' The handlers that have no Handles clause
         AddHandler Me.Shown, AddressOf HandleShown
         AddHandler _openItem.ItemClick, AddressOf HandleSeekForwardClick
-        AddHandler _closeItem.ItemClick, AddressOf HandleVolumeClick
+        AddHandler _openDeviceItem.ItemClick, AddressOf HandleVolumeClick
         AddHandler _saveItem.ItemClick, AddressOf HandleSeekBackClick
         AddHandler _exitItem.ItemClick, AddressOf HandleExitClick
-        AddHandler _aboutItem.ItemClick, AddressOf HandleInfoClick
+        AddHandler _onlineHelpItem.ItemClick, AddressOf HandleInfoClick
         AddHandler _widthSpin.ValueChanged, AddressOf HandleSpinValueChanged
         AddHandler _heightSpin.ValueChanged, AddressOf HandleSpinValueChanged
         AddHandler _countSpin.ValueChanged, AddressOf HandleSpinValueChanged
@@ -596,9 +596,9 @@ Partial Friend NotInheritable Class MainForm
     Private _fileMenu As BarSubItem
     Private _openItem As BarButtonItem
     Private _saveItem As BarButtonItem
-    Private _closeItem As BarButtonItem
+    Private _openDeviceItem As BarButtonItem
     Private _exitItem As BarButtonItem
-    Private _aboutItem As BarButtonItem
+    Private _onlineHelpItem As BarButtonItem
     Private _layoutControl As LayoutControl
     Private _layoutRoot As LayoutControlGroup
     Private _topSpacer As EmptySpaceItem
@@ -691,15 +691,15 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetStartItem() As BarButtonItem
-        Return _cancelItem
+        Return _startItem
     End Function
 
     Friend Function GetPauseItem() As BarButtonItem
-        Return _documentationItem
+        Return _pauseItem
     End Function
 
     Friend Function GetStopItem() As BarButtonItem
-        Return _checkUpdatesItem
+        Return _cancelItem
     End Function
 
     Friend Function GetOpenFolderItem() As BarButtonItem
@@ -751,7 +751,7 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetOnlineHelpItem() As BarButtonItem
-        Return _aboutItem
+        Return _onlineHelpItem
     End Function
 
     Friend Function GetOpenImageItem() As BarButtonItem
@@ -759,7 +759,7 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetOpenDeviceItem() As BarButtonItem
-        Return _closeItem
+        Return _openDeviceItem
     End Function
 
     Friend Function GetOutputFileItem() As LayoutControlItem

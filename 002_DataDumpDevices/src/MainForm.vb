@@ -14,25 +14,25 @@ Partial Friend NotInheritable Class MainForm
     Friend WithEvents _progressPanelItem As DevExpress.XtraLayout.LayoutControlItem
     Friend WithEvents _progressBar As DevExpress.XtraEditors.ProgressBarControl
     Friend WithEvents _progressBarItem As DevExpress.XtraLayout.LayoutControlItem
-    Friend WithEvents _cancelItem As DevExpress.XtraBars.BarButtonItem
-    Friend WithEvents _fileMenu2 As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents _startItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _helpMenu As DevExpress.XtraBars.BarSubItem
     Friend WithEvents _skinPalette As DevExpress.XtraBars.SkinPaletteDropDownButtonItem
-    Friend WithEvents _editMenu As DevExpress.XtraBars.BarSubItem
-    Friend WithEvents _checkUpdatesItem As DevExpress.XtraBars.BarButtonItem
-    Friend WithEvents _documentationItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _jobMenu As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents _cancelItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _pauseItem As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents _openFolderItem As DevExpress.XtraBars.BarButtonItem
-    Friend WithEvents _exportItem As DevExpress.XtraBars.BarButtonItem
-    Friend WithEvents _donateItem As DevExpress.XtraBars.BarButtonItem
-    Friend WithEvents _aboutItem2 As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _webSiteItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _checkUpdatesItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _aboutItem As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents _icons As DevExpress.Utils.SvgImageCollection
     Friend WithEvents _pathEdit2 As DevExpress.XtraEditors.TextEdit
     Friend WithEvents _pathEditItem As DevExpress.XtraLayout.LayoutControlItem
     Friend WithEvents _statusItem As DevExpress.XtraBars.BarStaticItem
     Friend WithEvents _taskbar As DevExpress.Utils.Taskbar.TaskbarAssistant
     Friend WithEvents _contextMenu As DevExpress.XtraBars.PopupMenu
-    Friend WithEvents _contextOpenItem As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents _contextCopyItem As DevExpress.XtraBars.BarButtonItem
-    Friend WithEvents _contextDeleteItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _contextCopyHexItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _contextSelectAllItem As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents _errorProvider As DevExpress.XtraEditors.DXErrorProvider.DXErrorProvider
 
     Protected Overrides ReadOnly Property ShowMode As FormShowMode
@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class MainForm
         ShellLauncher.OpenFolder(Path.GetDirectoryName(Me.GetOutputEditor().Text))
     End Sub
 
-    Private Sub HandleCopyHexClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextCopyItem.ItemClick
+    Private Sub HandleCopyHexClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextCopyHexItem.ItemClick
         Me.GetHexView().CopyHex()
     End Sub
 
@@ -66,11 +66,11 @@ Partial Friend NotInheritable Class MainForm
         Me.ConfigureForm()
     End Sub
 
-    Private Sub HandleCopyClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextOpenItem.ItemClick
+    Private Sub HandleCopyClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextCopyItem.ItemClick
         Me.GetHexView().Copy()
     End Sub
 
-    Private Sub HandleSelectAllClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextDeleteItem.ItemClick
+    Private Sub HandleSelectAllClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _contextSelectAllItem.ItemClick
         Me.GetHexView().SelectAll()
     End Sub
 
@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class MainForm
         ShellLauncher.OpenPath(LabelResources2.GetLabel5())
     End Sub
 
-    Private Sub HandleStopClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _checkUpdatesItem.ItemClick
+    Private Sub HandleStopClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _cancelItem.ItemClick
         Me.ConfirmCancelJob()
     End Sub
 
@@ -103,23 +103,23 @@ Partial Friend NotInheritable Class MainForm
         Me.Close()
     End Sub
 
-    Private Sub HandleAboutClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _aboutItem2.ItemClick
+    Private Sub HandleAboutClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _aboutItem.ItemClick
         Using form = New AboutDialog()
             form.ShowDialog(Me)
         End Using
     End Sub
 
-    Private Sub HandleSettingsClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _donateItem.ItemClick
+    Private Sub HandleSettingsClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _checkUpdatesItem.ItemClick
         Using form = New UpdateForm()
             form.ShowDialog()
         End Using
     End Sub
 
-    Private Sub HandleExportClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _exportItem.ItemClick
+    Private Sub HandleExportClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _webSiteItem.ItemClick
         ShellLauncher.OpenPath(LabelResources2.GetLabel1())
     End Sub
 
-    Private Sub HandlePlayClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _documentationItem.ItemClick
+    Private Sub HandlePlayClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _pauseItem.ItemClick
         Me.PauseJob()
     End Sub
 
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class MainForm
         Me.OpenDevice()
     End Sub
 
-    Private Sub HandleValidateClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _cancelItem.ItemClick
+    Private Sub HandleValidateClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _startItem.ItemClick
         If Not Me.TextsDiffer() Then
             ' Equal texts put an error on the output editor, and the job is not started.
             Me._errorProvider.SetIconAlignment(Me.GetOutputEditor(), ErrorIconAlignment.MiddleLeft)
@@ -222,10 +222,10 @@ Partial Friend NotInheritable Class MainForm
         Me.GetOpenImageItem().Enabled = True
         Me.GetOpenDeviceItem().Enabled = True
         Me.GetSaveAsItem().Enabled = True
-        Me._cancelItem.Enabled = True
+        Me._startItem.Enabled = True
         ' These two items pause and cancel the job, so they stay off while no job is running.
-        Me._documentationItem.Enabled = False
-        Me._checkUpdatesItem.Enabled = False
+        Me._pauseItem.Enabled = False
+        Me._cancelItem.Enabled = False
         Me._openFolderItem.Enabled = True
         Me.GetExitItem().Enabled = True
         Me.GetOnlineHelpItem().Enabled = True

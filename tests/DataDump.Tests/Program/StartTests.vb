@@ -87,7 +87,7 @@ Public Class StartTests
     Public Sub MenuItemsReachTheirHandlers()
         WithForm(Sub(form)
                      Assert.StartsWith("DeviceDialog", Opens(form, form.GetOpenDeviceItem()))
-                     Assert.StartsWith("AboutDialog", Opens(form, form._aboutItem2))
+                     Assert.StartsWith("AboutDialog", Opens(form, form._aboutItem))
                      ' A double click on the About logo copies the debug info, stamped with the build time.
                      Using about As New AboutDialog
                          about.Show()
@@ -95,7 +95,7 @@ Public Class StartTests
                      End Using
                      Dim stamp As Date = Date.Parse(Clipboard.GetText().Split({"TimeStamp: "}, StringSplitOptions.None)(1))
                      Assert.InRange(stamp, IO.File.GetLastWriteTimeUtc(GetType(MainForm).Assembly.Location).AddMinutes(-5), Date.UtcNow)
-                     Assert.StartsWith("UpdateForm", Opens(form, form._donateItem))
+                     Assert.StartsWith("UpdateForm", Opens(form, form._checkUpdatesItem))
                      Assert.EndsWith(": Open", Opens(form, form.GetOpenImageItem()))
                      ' The output file is chosen once a source is loaded.
                      form.GetSaveAsItem().Enabled = True
@@ -110,10 +110,10 @@ Public Class StartTests
     Public Sub ContextMenuCopiesTheShownBytes()
         WithForm(Sub(form)
                      form.GetHexView().ByteProvider = New Be.Windows.Forms.DynamicByteProvider(New Byte() {&H4D, &H5A, 0})
-                     Click(form._contextDeleteItem)
-                     Click(form._contextCopyItem)
+                     Click(form._contextSelectAllItem)
+                     Click(form._contextCopyHexItem)
                      Assert.Equal("4D 5A 00", Clipboard.GetText())
-                     Click(form._contextOpenItem)
+                     Click(form._contextCopyItem)
                      Assert.Equal("MZ.", Clipboard.GetText())
                  End Sub)
     End Sub
