@@ -569,16 +569,16 @@ Partial Friend NotInheritable Class MainForm
         Me.Text = "Data dump"
         ' The handlers that have no Handles clause
         AddHandler Me.Shown, AddressOf HandleShown
-        AddHandler _openItem.ItemClick, AddressOf HandleSeekForwardClick
-        AddHandler _openDeviceItem.ItemClick, AddressOf HandleVolumeClick
-        AddHandler _saveItem.ItemClick, AddressOf HandleSeekBackClick
+        AddHandler _openItem.ItemClick, AddressOf HandleOpenImageClick
+        AddHandler _openDeviceItem.ItemClick, AddressOf HandleOpenDeviceClick
+        AddHandler _saveItem.ItemClick, AddressOf HandleSaveAsClick
         AddHandler _exitItem.ItemClick, AddressOf HandleExitClick
         AddHandler _onlineHelpItem.ItemClick, AddressOf HandleInfoClick
         AddHandler _widthSpin.ValueChanged, AddressOf HandleSpinValueChanged
         AddHandler _heightSpin.ValueChanged, AddressOf HandleSpinValueChanged
         AddHandler _countSpin.ValueChanged, AddressOf HandleSpinValueChanged
-        AddHandler _qualityTrack.ValueChanged, AddressOf HandleSyncFromSpin
-        AddHandler _sizeTrack.ValueChanged, AddressOf HandleSyncFromPosition
+        AddHandler _qualityTrack.ValueChanged, AddressOf HandleStartTrackBarChanged
+        AddHandler _sizeTrack.ValueChanged, AddressOf HandleEndTrackBarChanged
         CType(_barManager, System.ComponentModel.ISupportInitialize).EndInit()
         CType(_layoutControl, System.ComponentModel.ISupportInitialize).EndInit()
         _layoutControl.ResumeLayout(False)

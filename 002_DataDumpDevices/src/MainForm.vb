@@ -109,33 +109,33 @@ Partial Friend NotInheritable Class MainForm
         End Using
     End Sub
 
-    Private Sub HandleSettingsClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _checkUpdatesItem.ItemClick
+    Private Sub HandleCheckUpdatesClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _checkUpdatesItem.ItemClick
         Using form = New UpdateForm()
             form.ShowDialog()
         End Using
     End Sub
 
-    Private Sub HandleExportClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _webSiteItem.ItemClick
+    Private Sub HandleWebSiteClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _webSiteItem.ItemClick
         ShellLauncher.OpenPath(LabelResources2.GetLabel1())
     End Sub
 
-    Private Sub HandlePlayClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _pauseItem.ItemClick
+    Private Sub HandlePauseClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _pauseItem.ItemClick
         Me.PauseJob()
     End Sub
 
-    Private Sub HandleSeekBackClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
+    Private Sub HandleSaveAsClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
         Me.SaveAs()
     End Sub
 
-    Private Sub HandleSeekForwardClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
+    Private Sub HandleOpenImageClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
         Me.OpenFile()
     End Sub
 
-    Private Sub HandleVolumeClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
+    Private Sub HandleOpenDeviceClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
         Me.OpenDevice()
     End Sub
 
-    Private Sub HandleValidateClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _startItem.ItemClick
+    Private Sub HandleStartClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles _startItem.ItemClick
         If Not Me.TextsDiffer() Then
             ' Equal texts put an error on the output editor, and the job is not started.
             Me._errorProvider.SetIconAlignment(Me.GetOutputEditor(), ErrorIconAlignment.MiddleLeft)
@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class MainForm
         Return Me.GetSourceEditor().Text.ToLowerInvariant() <> Me.GetOutputEditor().Text.ToLowerInvariant()
     End Function
 
-    Private Sub HandleSyncFromPosition(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub HandleEndTrackBarChanged(ByVal sender As Object, ByVal e As EventArgs)
         ' A zero _byteRate would map every position to offset 0, so nothing is synced until it is
         ' set. _suppressEvents stops this handler reacting to values it sets itself.
         If Me._suppressEvents OrElse Me._byteRate = 0L Then
@@ -187,7 +187,7 @@ Partial Friend NotInheritable Class MainForm
         End Try
     End Sub
 
-    Private Sub HandleSyncFromSpin(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub HandleStartTrackBarChanged(ByVal sender As Object, ByVal e As EventArgs)
         If Me._suppressEvents Then
             Return
         End If
