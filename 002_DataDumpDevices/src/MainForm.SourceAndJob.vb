@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class MainForm
     ''' <summary>
     ''' The output file was changed
     ''' </summary>
-    Private Sub SetEmptyState(text As String)
+    Private Sub SetOutputChangedState(text As String)
 
         ' Update status
         SetStatusCaption(text)
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class MainForm
     ''' <summary>
     ''' The job was paused
     ''' </summary>
-    Private Sub SetProgressState(text As String)
+    Private Sub SetPausedState(text As String)
 
         ' Update status
         SetStatusCaption(text)
@@ -389,7 +389,7 @@ Partial Friend NotInheritable Class MainForm
             ' Only a working job is paused, so calling this with no job or a finished job changes
             ' nothing.
             _importState.Pause()
-            SetProgressState(StringDecoder.Decode(1691296508))
+            SetPausedState(StringDecoder.Decode(1691296508))
         End If
     End Sub
 
@@ -619,7 +619,7 @@ Partial Friend NotInheritable Class MainForm
                 _reader = New BinaryReader(_sourceStream)
                 ShowDataAt(_reader, 0)
             Case SourceMode.PathChanged
-                SetEmptyState(String.Empty)
+                SetOutputChangedState(String.Empty)
             Case SourceMode.Failed
                 SetNoSourceState(StringDecoder.Decode(1691296735))
                 XtraMessageBox.Show(message, StringDecoder.Decode(1691296288), MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -660,12 +660,12 @@ Partial Friend NotInheritable Class MainForm
     ''' <summary>
     ''' To be called when the end spin is changed
     ''' </summary>
-    Private Sub OnStartChanged(spin As SpinEdit)
+    Private Sub OnEndChanged(spin As SpinEdit)
 
         If Not _suppressEvents Then
             Try
                 SuspendEvents()
-                ' Despite its name, this handler sets the end of the range (_currentOffset). The
+                ' This handler sets the end of the range (_currentOffset). The
                 ' end is clamped first to the LBA count, then to no less than the start.
                 _currentOffset = CLng(spin.Value)
 

@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class MainForm
                 Me.OnOffsetChanged(be)
 
             Case StringDecoder.Decode(1691298244)
-                Me.OnStartChanged(be)
+                Me.OnEndChanged(be)
 
             Case StringDecoder.Decode(1691298287)
                 Me.OnLengthChanged(be)
