@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class MainForm
   ''' the output path, is logged and swallowed, so the caller gets no sign that the report is
   ''' missing.
   ''' </summary>
-  Private Sub WriteSystemReport(ByVal job As FileHashJob)
+  Private Sub WriteCancelledReport(ByVal job As FileHashJob)
 
     Try
       Using writer As New ReportWriter(job.GetOutputPath())
@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class MainForm
   End Sub
 
   ''' <summary>
-  ''' Same header as WriteSystemReport, followed by the failure's message and stack trace.
+  ''' Same header as WriteCancelledReport, followed by the failure's message and stack trace.
   ''' </summary>
   Private Sub WriteExceptionReport(ByVal job As FileHashJob, ByVal failure As JobReport)
 
@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class MainForm
 
   End Sub
 
-  Private Sub WriteReportWithComment(ByVal job As FileHashJob)
+  Private Sub WriteCompletedReport(ByVal job As FileHashJob)
 
     Try
       Using writer As New ReportWriter(job.GetOutputPath())

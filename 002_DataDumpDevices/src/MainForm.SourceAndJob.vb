@@ -552,7 +552,7 @@ Partial Friend NotInheritable Class MainForm
                                                    SetBusyState(StringDecoder.Decode(1691296316))
                                                Case JobState.Cancelled
                                                    EnableLoadedControls(StringDecoder.Decode(1691296368))
-                                                   WriteSystemReport(_importState)
+                                                   WriteCancelledReport(_importState)
                                                    ' A cancelled or failed job may leave no output
                                                    ' file, so it is opened only if it exists. The
                                                    ' report is written first.
@@ -574,7 +574,7 @@ Partial Friend NotInheritable Class MainForm
                                                Case JobState.Completed
                                                    UpdateProgress(info.Offset)
                                                    SetLoadedState(StringDecoder.Decode(1691296368))
-                                                   WriteReportWithComment(_importState)
+                                                   WriteCompletedReport(_importState)
                                                    If File.Exists(_importState.GetOutputPath()) Then
                                                        ShellLauncher.OpenFile(_importState.GetOutputPath())
                                                    End If
