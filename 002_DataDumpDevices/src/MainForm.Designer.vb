@@ -20,8 +20,7 @@ Partial Friend NotInheritable Class MainForm
                                          bounds = Screen.PrimaryScreen.Bounds
                                          Dim width As Integer = CInt(bounds.Width / 1.64)
                                          bounds = Screen.PrimaryScreen.Bounds
-                                         Dim formSize As New Size(width, CInt(bounds.Height / 1.5))
-                                         MyBase.Size = formSize
+                                         MyBase.Size = New Size(width, CInt(bounds.Height / 1.5))
                                          MyBase.CenterToScreen()
                                      End Sub
         InitializeComponent()

@@ -86,8 +86,7 @@ Partial Friend NotInheritable Class MainForm
         ' The algorithm and value lines are written only when a hash value exists. A null or empty
         ' value leaves the section heading with nothing under it.
         If Not String.IsNullOrEmpty(job.GetHashValue()) Then
-          Dim cache As HashAlgorithmKind = job.GetHashType()
-          writer.WriteHeading(String.Format(StringDecoder.Decode(1691296129), cache.ToString))
+          writer.WriteHeading(String.Format(StringDecoder.Decode(1691296129), job.GetHashType().ToString))
           writer.WriteHeading(String.Format(StringDecoder.Decode(1691296168), job.GetHashValue()))
         End If
       End Using
