@@ -19,8 +19,8 @@ Friend Class ErrorDialog
     ''' Call this before the dialog is shown. Load reads the text once, so later calls change
     ''' neither the memo nor the saved file.
     ''' </summary>
-    Public Sub SetReportText(ctbt As String)
-        Me._reportBodyText = ctbt
+    Public Sub SetReportText(reportText As String)
+        Me._reportBodyText = reportText
     End Sub
 
     Private Sub ErrorDialog_HandleCreated(sender As Object, e As EventArgs) Handles Me.HandleCreated

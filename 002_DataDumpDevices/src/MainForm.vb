@@ -75,18 +75,18 @@ Partial Friend NotInheritable Class MainForm
     End Sub
 
     Private Sub HandleSpinValueChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim be As SpinEdit = DirectCast(sender, SpinEdit)
+        Dim spin As SpinEdit = DirectCast(sender, SpinEdit)
 
         ' Dispatch by control name; a spin box whose name matches no case does nothing.
-        Select Case be.Name
+        Select Case spin.Name
             Case StringDecoder.Decode(1691298222)
-                Me.OnOffsetChanged(be)
+                Me.OnOffsetChanged(spin)
 
             Case StringDecoder.Decode(1691298244)
-                Me.OnEndChanged(be)
+                Me.OnEndChanged(spin)
 
             Case StringDecoder.Decode(1691298287)
-                Me.OnLengthChanged(be)
+                Me.OnLengthChanged(spin)
 
         End Select
     End Sub

@@ -36,17 +36,17 @@ Partial Friend Class MyApplication
         ' Resets any wait cursor before the error dialog opens.
         Cursor.Current = Cursors.Default
         Dim contextMessage As String = e.Exception.ToString()
-        Dim continueRunning As Boolean = False
+        Dim exitApplication As Boolean = False
 
-        Using f As New ErrorDialog
-            f.SetReportText(contextMessage)
+        Using dialog As New ErrorDialog
+            dialog.SetReportText(contextMessage)
             ' Only an Abort result ends the application; any other result keeps it running.
-            If f.ShowDialog() = DialogResult.Abort Then
-                continueRunning = True
+            If dialog.ShowDialog() = DialogResult.Abort Then
+                exitApplication = True
             End If
         End Using
 
-        e.ExitApplication = continueRunning
+        e.ExitApplication = exitApplication
 
     End Sub
 
