@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class DeviceDialog
         Me.Close()
     End Sub
 
-    Private Sub OnFlash(sender As Object, e As EventArgs) Handles OkButton.Click
+    Private Sub OnOk(sender As Object, e As EventArgs) Handles OkButton.Click
         _selectedDevice = CType(Me.DeviceTree.GetDataRecordByNode(Me.DeviceTree.FocusedNode), DriveEntry)
         MyBase.DialogResult = DialogResult.OK
         Me.Close()

@@ -56,7 +56,7 @@ Friend Class UpdateForm
 
     End Sub
 
-    Private Sub frmAbout_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub UpdateForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         ' This covers closing by the title bar or keyboard, which does not go through the Close
         ' button.
@@ -66,7 +66,7 @@ Friend Class UpdateForm
 
     End Sub
 
-    Private Sub frmAbout_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub UpdateForm_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         ' create BackgroundWorker instance, set it to support cancellation and add event code.
         _Bw = New BackgroundWorker()
@@ -89,7 +89,7 @@ Friend Class UpdateForm
     ''' <summary>
     ''' Starting the check here rather than in Load lets the dialog appear before any work begins.
     ''' </summary>
-    Private Sub frmAbout_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub UpdateForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
 
         ' Restore the default cursor.
         Cursor = Cursors.Default
@@ -129,7 +129,7 @@ Friend Class UpdateForm
         ' False shows the current build only, while True shows the new version and the download
         ' button.
         If update = False Then
-            DisplayAvailableUpdate(mUpdate)
+            DisplayUpToDate(mUpdate)
         Else
 
             If update = HasUpdate Then
@@ -206,7 +206,7 @@ Friend Class UpdateForm
 
     End Function
 
-    Private Sub DisplayAvailableUpdate(update As SoftwareUpdate)
+    Private Sub DisplayUpToDate(update As SoftwareUpdate)
 
         DownloadButton.Visible = False
         ' An empty response gets the same text as a failed check.
