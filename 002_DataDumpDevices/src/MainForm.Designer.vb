@@ -635,10 +635,10 @@ Partial Friend NotInheritable Class MainForm
     Private _reportTitle As String = String.Empty
     Private _currentOffset As Long
     Private _importState As FileHashJob
-    Private _fileIndex As SourceLoader
+    Private _sourceLoader As SourceLoader
     Private _suppressEvents As Boolean
     Private _selectionLength As Long
-    Private _byteRate As Long
+    Private _lbaCount As Long
     Private _filePath As String
     Private _sourceType As SourceType = SourceType.None
     Private _byteOffset As Long

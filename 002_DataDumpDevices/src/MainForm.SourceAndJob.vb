@@ -250,11 +250,11 @@ Partial Friend NotInheritable Class MainForm
 
             ' Calculate offset, LBA count and end
             _byteOffset = 0
-            ' _byteRate holds the LBA count of the source. It is the upper bound for the start,
+            ' _lbaCount holds the LBA count of the source. It is the upper bound for the start,
             ' the end and the length.
-            _byteRate = SourceUtils.Calculation.LbaFromAddress(address)
+            _lbaCount = SourceUtils.Calculation.LbaFromAddress(address)
             ' The end starts at the LBA count, so the whole source is selected after loading.
-            _currentOffset = _byteRate
+            _currentOffset = _lbaCount
 
             ' Set track bars
             GetStartTrackBar().Properties.Maximum = 10000000
@@ -265,9 +265,9 @@ Partial Friend NotInheritable Class MainForm
             SetTrackPosition(GetEndTrackBar(), _currentOffset)
 
             ' Set max. value of spinners (must be done before setting the value)
-            GetStartSpin().Properties.MaxValue = _byteRate
-            GetEndSpin().Properties.MaxValue = _byteRate
-            GetLengthSpin().Properties.MaxValue = _byteRate
+            GetStartSpin().Properties.MaxValue = _lbaCount
+            GetEndSpin().Properties.MaxValue = _lbaCount
+            GetLengthSpin().Properties.MaxValue = _lbaCount
 
             ' Set new offset
             GetStartSpin().Value = _byteOffset
@@ -288,10 +288,10 @@ Partial Friend NotInheritable Class MainForm
     ''' Load a disk image
     ''' </summary>
     Private Sub OpenImageFile(filePath As String)
-        ' _fileIndex is assigned before LoadSource runs, because SetMode reads
-        ' _fileIndex.GetSourcePath() when the loader reports Loading or Loaded.
-        _fileIndex = New SourceLoader(AddressOf SetMode)
-        _fileIndex.LoadSource(filePath)
+        ' _sourceLoader is assigned before LoadSource runs, because SetMode reads
+        ' _sourceLoader.GetSourcePath() when the loader reports Loading or Loaded.
+        _sourceLoader = New SourceLoader(AddressOf SetMode)
+        _sourceLoader.LoadSource(filePath)
     End Sub
 
     ''' <summary>
@@ -594,17 +594,17 @@ Partial Friend NotInheritable Class MainForm
         Select Case mode
             Case SourceMode.Loading
                 ShowLoadingState(StringDecoder.Decode(1691296663))
-                SetSourceName(_fileIndex.GetSourcePath())
+                SetSourceName(_sourceLoader.GetSourcePath())
             Case SourceMode.Loaded
                 SetSourceOpenState(StringDecoder.Decode(1691296678))
                 ' The range is sized from the new source before its stream and reader replace the
                 ' previous ones.
-                ApplyImageSize(_fileIndex.GetLength())
-                SetSource(_fileIndex.GetSourcePath(), _fileIndex.GetSourceType())
+                ApplyImageSize(_sourceLoader.GetLength())
+                SetSource(_sourceLoader.GetSourcePath(), _sourceLoader.GetSourceType())
                 ' A new source drops the previous output file, so the user must choose it again.
                 ClearFilePath()
                 _reader?.Close()
-                _sourceStream = _fileIndex.GetStream()
+                _sourceStream = _sourceLoader.GetStream()
                 _reader = New BinaryReader(_sourceStream)
                 ' The preview starts at LBA 0 of the new source.
                 ShowDataAt(_reader, 0)
@@ -670,8 +670,8 @@ Partial Friend NotInheritable Class MainForm
                 _currentOffset = CLng(spin.Value)
 
                 ' Validate changes
-                If _currentOffset > _byteRate Then
-                    _currentOffset = _byteRate
+                If _currentOffset > _lbaCount Then
+                    _currentOffset = _lbaCount
                 End If
                 If _currentOffset < _byteOffset Then
                     _currentOffset = _byteOffset
@@ -703,9 +703,9 @@ Partial Friend NotInheritable Class MainForm
                     _selectionLength = CLng(spin.Value)
 
                     ' Validate changes
-                    If _byteOffset + _selectionLength > _byteRate Then
+                    If _byteOffset + _selectionLength > _lbaCount Then
                         ' Just reset the length
-                        _currentOffset = _byteRate
+                        _currentOffset = _lbaCount
                         _selectionLength = _currentOffset - _byteOffset
                     Else
                         _currentOffset = _byteOffset + _selectionLength
@@ -750,13 +750,13 @@ Partial Friend NotInheritable Class MainForm
                         ' Just reset the values
                         _byteOffset = 0
                     End If
-                    If _byteOffset > _byteRate Then
-                        _byteOffset = _byteRate
+                    If _byteOffset > _lbaCount Then
+                        _byteOffset = _lbaCount
                     End If
 
                     ' Set new end, no further than the LBA count
                     If _byteOffset > _currentOffset Then
-                        _currentOffset = Math.Min(_byteOffset + _selectionLength, _byteRate)
+                        _currentOffset = Math.Min(_byteOffset + _selectionLength, _lbaCount)
                         SetSpinValue(GetEndSpin(), _currentOffset)
                         SetTrackPosition(GetEndTrackBar(), _currentOffset)
                     End If
@@ -785,7 +785,7 @@ Partial Friend NotInheritable Class MainForm
 
         ' An empty source has an LBA count of zero. Without this return the scaling below would
         ' divide by zero.
-        If _byteRate = 0 Then
+        If _lbaCount = 0 Then
             track.Value = 0
             Return
         End If
@@ -794,7 +794,7 @@ Partial Friend NotInheritable Class MainForm
         ' For example, 500,000 of 2,000,000 LBAs gives 2,500,000. Integer division drops the
         ' remainder, and the product fits in a Long only while the value stays below about 922
         ' billion.
-        Dim position As Long = (value * 10000000) \ _byteRate
+        Dim position As Long = (value * 10000000) \ _lbaCount
         track.Value = CInt(position)
     End Sub
 

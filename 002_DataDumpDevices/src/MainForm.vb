@@ -153,9 +153,9 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Private Sub HandleEndTrackBarChanged(ByVal sender As Object, ByVal e As EventArgs)
-        ' A zero _byteRate would map every position to offset 0, so nothing is synced until it is
+        ' A zero _lbaCount would map every position to offset 0, so nothing is synced until it is
         ' set. _suppressEvents stops this handler reacting to values it sets itself.
-        If Me._suppressEvents OrElse Me._byteRate = 0L Then
+        If Me._suppressEvents OrElse Me._lbaCount = 0L Then
             Return
         End If
 
@@ -166,16 +166,16 @@ Partial Friend NotInheritable Class MainForm
             ' match. The start offset then changes, which is why the bytes are reloaded.
             If Me.GetEndTrackBar().Value <= Me.GetStartTrackBar().Value Then
                 Me.GetStartTrackBar().Value = Me.GetEndTrackBar().Value
-                ' Trackbar positions map to byte offsets as value times _byteRate integer-divided
-                ' by 10,000,000, truncating. For example, value 5,000,000 with _byteRate 2,000
+                ' Trackbar positions map to byte offsets as value times _lbaCount integer-divided
+                ' by 10,000,000, truncating. For example, value 5,000,000 with _lbaCount 2,000
                 ' gives (5,000,000 × 2,000) \ 10,000,000 = 1,000.
-                Me._byteOffset = (Me.GetStartTrackBar().Value * Me._byteRate) \ 10000000
+                Me._byteOffset = (Me.GetStartTrackBar().Value * Me._lbaCount) \ 10000000
                 Me.GetStartSpin().Value = New Decimal(Me._byteOffset)
 
                 Me.ShowDataAt(Me._reader, Me._byteOffset)
             End If
 
-            Me._currentOffset = (Me.GetEndTrackBar().Value * Me._byteRate) \ 10000000
+            Me._currentOffset = (Me.GetEndTrackBar().Value * Me._lbaCount) \ 10000000
             Me.GetEndSpin().Value = New Decimal(Me._currentOffset)
 
             Me.RefreshRanges()
@@ -199,11 +199,11 @@ Partial Friend NotInheritable Class MainForm
             ' keeping start at or below end.
             If Me.GetStartTrackBar().Value >= Me.GetEndTrackBar().Value Then
                 Me.GetEndTrackBar().Value = Me.GetStartTrackBar().Value
-                Me._currentOffset = (Me.GetEndTrackBar().Value * Me._byteRate) \ 10000000
+                Me._currentOffset = (Me.GetEndTrackBar().Value * Me._lbaCount) \ 10000000
                 Me.GetEndSpin().Value = New Decimal(Me._currentOffset)
             End If
 
-            Me._byteOffset = (Me.GetStartTrackBar().Value * Me._byteRate) \ 10000000
+            Me._byteOffset = (Me.GetStartTrackBar().Value * Me._lbaCount) \ 10000000
             Me.GetStartSpin().Value = New Decimal(Me._byteOffset)
 
             Me.RefreshRanges()
