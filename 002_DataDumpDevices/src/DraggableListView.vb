@@ -1,14 +1,14 @@
 Friend NotInheritable Class DraggableListView
     Inherits ListView
 
-    Public Event ItemAdded As ItemMovedHandler
+    Public Event ItemMoved As ItemMovedHandler
     Private EnableDragDrop As Boolean = True
 
     Public Sub AddItemMovedHandler(handler As ItemMovedHandler)
-        AddHandler ItemAdded, handler
+        AddHandler ItemMoved, handler
     End Sub
     Public Sub RemoveItemMovedHandler(handler As ItemMovedHandler)
-        RemoveHandler ItemAdded, handler
+        RemoveHandler ItemMoved, handler
     End Sub
     Public Function IsDragEnabled() As Boolean
         Return EnableDragDrop
@@ -65,7 +65,7 @@ Friend NotInheritable Class DraggableListView
             ' original.
             SelectedItems(0).Remove()
             selectedItem.Selected = True
-            RaiseEvent ItemAdded(selectedItem.Index)
+            RaiseEvent ItemMoved(selectedItem.Index)
         End If
     End Sub
 
@@ -77,7 +77,7 @@ Friend NotInheritable Class DraggableListView
             Items.Insert(0, selectedItem)
             SelectedItems(0).Remove()
             selectedItem.Selected = True
-            RaiseEvent ItemAdded(0)
+            RaiseEvent ItemMoved(0)
         Catch ex As Exception
 
         End Try
@@ -93,7 +93,7 @@ Friend NotInheritable Class DraggableListView
             SelectedItems(0).EnsureVisible()
             ' Reports Items.Count, one past the last index; SelectItem treats that value as the
             ' last item.
-            RaiseEvent ItemAdded(Items.Count)
+            RaiseEvent ItemMoved(Items.Count)
         Catch ex As Exception
 
         End Try
@@ -107,7 +107,7 @@ Friend NotInheritable Class DraggableListView
             Items.Insert(SelectedIndices(0) - 1, selectedItem)
             SelectedItems(0).Remove()
             selectedItem.Selected = True
-            RaiseEvent ItemAdded(selectedItem.Index)
+            RaiseEvent ItemMoved(selectedItem.Index)
         Catch ex As Exception
 
         End Try
@@ -122,7 +122,7 @@ Friend NotInheritable Class DraggableListView
             Items.Insert(SelectedIndices(0) + 2, selectedItem)
             SelectedItems(0).Remove()
             selectedItem.Selected = True
-            RaiseEvent ItemAdded(selectedItem.Index)
+            RaiseEvent ItemMoved(selectedItem.Index)
         Catch ex As Exception
 
         End Try
