@@ -79,15 +79,15 @@ Partial Friend NotInheritable Class MainForm
         _nameEdit = New DevExpress.XtraEditors.TextEdit()
         _optionsSettings = New LabelSeparatorControl()
         _widthSpin = New DevExpress.XtraEditors.SpinEdit()
-        _qualityTrack = New DevExpress.XtraEditors.TrackBarControl()
+        _startTrackBar = New DevExpress.XtraEditors.TrackBarControl()
         _heightSpin = New DevExpress.XtraEditors.SpinEdit()
-        _sizeTrack = New DevExpress.XtraEditors.TrackBarControl()
+        _endTrackBar = New DevExpress.XtraEditors.TrackBarControl()
         _countSpin = New DevExpress.XtraEditors.SpinEdit()
-        _labelEdit = New DevExpress.XtraEditors.TextEdit()
-        _formatCombo = New DevExpress.XtraEditors.ImageComboBoxEdit()
-        _profileSettings = New BorderedHexBox()
+        _lengthBytesEdit = New DevExpress.XtraEditors.TextEdit()
+        _hashCombo = New DevExpress.XtraEditors.ImageComboBoxEdit()
+        _hexView = New BorderedHexBox()
         _progressBar = New DevExpress.XtraEditors.ProgressBarControl()
-        _pathEdit2 = New DevExpress.XtraEditors.TextEdit()
+        _blocksDoneEdit = New DevExpress.XtraEditors.TextEdit()
         _progressPanel = New DevExpress.XtraWaitForm.ProgressPanel()
         _topSpacer = New EmptySpaceItem()
         _viewSettingsItem = New LayoutControlItem()
@@ -96,18 +96,18 @@ Partial Friend NotInheritable Class MainForm
         _optionsItem = New LayoutControlItem()
         _optionsSpacer = New EmptySpaceItem()
         _widthItem = New LayoutControlItem()
-        _qualityItem = New LayoutControlItem()
+        _startTrackBarItem = New LayoutControlItem()
         _heightItem = New LayoutControlItem()
-        _sizeItem = New LayoutControlItem()
+        _endTrackBarItem = New LayoutControlItem()
         _sizeSpacer = New EmptySpaceItem()
         _countItem = New LayoutControlItem()
         _countSpacer = New EmptySpaceItem()
-        _labelItem = New LayoutControlItem()
-        _formatItem = New LayoutControlItem()
+        _lengthBytesItem = New LayoutControlItem()
+        _hashItem = New LayoutControlItem()
         _labelSpacer = New EmptySpaceItem()
-        _profileItem = New LayoutControlItem()
+        _hexViewItem = New LayoutControlItem()
         _progressBarItem = New LayoutControlItem()
-        _pathEditItem = New LayoutControlItem()
+        _blocksDoneItem = New LayoutControlItem()
         _progressPanelItem = New LayoutControlItem()
         CType(_barManager, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(_layoutControl, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class MainForm
         _barManager.Items.AddRange(New BarItem() {_fileMenu, _openItem, _openDeviceItem, _saveItem, _exitItem, _jobMenu, _startItem, _pauseItem, _cancelItem, _openFolderItem, _helpMenu, _onlineHelpItem, _webSiteItem, _checkUpdatesItem, _aboutItem, _skinPalette, _statusItem, _contextCopyItem, _contextCopyHexItem, _contextSelectAllItem})
         _barManager.MainMenu = _mainBar
         _barManager.StatusBar = _statusBar
-        _barManager.SetPopupContextMenu(_profileSettings, _contextMenu)
+        _barManager.SetPopupContextMenu(_hexView, _contextMenu)
         '
         ' _mainBar
         '
@@ -284,15 +284,15 @@ Partial Friend NotInheritable Class MainForm
         _layoutControl.Controls.Add(_nameEdit)
         _layoutControl.Controls.Add(_optionsSettings)
         _layoutControl.Controls.Add(_widthSpin)
-        _layoutControl.Controls.Add(_qualityTrack)
+        _layoutControl.Controls.Add(_startTrackBar)
         _layoutControl.Controls.Add(_heightSpin)
-        _layoutControl.Controls.Add(_sizeTrack)
+        _layoutControl.Controls.Add(_endTrackBar)
         _layoutControl.Controls.Add(_countSpin)
-        _layoutControl.Controls.Add(_labelEdit)
-        _layoutControl.Controls.Add(_formatCombo)
-        _layoutControl.Controls.Add(_profileSettings)
+        _layoutControl.Controls.Add(_lengthBytesEdit)
+        _layoutControl.Controls.Add(_hashCombo)
+        _layoutControl.Controls.Add(_hexView)
         _layoutControl.Controls.Add(_progressBar)
-        _layoutControl.Controls.Add(_pathEdit2)
+        _layoutControl.Controls.Add(_blocksDoneEdit)
         _layoutControl.Controls.Add(_progressPanel)
         _layoutControl.Dock = DockStyle.Fill
         _layoutControl.Name = "_layoutControl"
@@ -302,7 +302,7 @@ Partial Friend NotInheritable Class MainForm
         ' _layoutRoot
         '
         _layoutRoot.GroupBordersVisible = False
-        _layoutRoot.Items.AddRange(New BaseLayoutItem() {_topSpacer, _viewSettingsItem, _pathItem, _nameItem, _optionsItem, _optionsSpacer, _widthItem, _qualityItem, _heightItem, _sizeItem, _sizeSpacer, _countItem, _countSpacer, _labelItem, _formatItem, _labelSpacer, _profileItem, _progressBarItem, _pathEditItem, _progressPanelItem})
+        _layoutRoot.Items.AddRange(New BaseLayoutItem() {_topSpacer, _viewSettingsItem, _pathItem, _nameItem, _optionsItem, _optionsSpacer, _widthItem, _startTrackBarItem, _heightItem, _endTrackBarItem, _sizeSpacer, _countItem, _countSpacer, _lengthBytesItem, _hashItem, _labelSpacer, _hexViewItem, _progressBarItem, _blocksDoneItem, _progressPanelItem})
         _layoutRoot.Name = "_layoutRoot"
         _layoutRoot.TextVisible = False
         '
@@ -340,11 +340,11 @@ Partial Friend NotInheritable Class MainForm
         _widthSpin.Name = "_widthSpin"
         _widthSpin.Size = New Size(156, 20)
         '
-        ' _qualityTrack
+        ' _startTrackBar
         '
-        _qualityTrack.Location = New Point(272, 124)
-        _qualityTrack.Name = "_qualityTrack"
-        _qualityTrack.Size = New Size(700, 45)
+        _startTrackBar.Location = New Point(272, 124)
+        _startTrackBar.Name = "_startTrackBar"
+        _startTrackBar.Size = New Size(700, 45)
         '
         ' _heightSpin
         '
@@ -352,11 +352,11 @@ Partial Friend NotInheritable Class MainForm
         _heightSpin.Name = "_heightSpin"
         _heightSpin.Size = New Size(156, 20)
         '
-        ' _sizeTrack
+        ' _endTrackBar
         '
-        _sizeTrack.Location = New Point(272, 173)
-        _sizeTrack.Name = "_sizeTrack"
-        _sizeTrack.Size = New Size(700, 45)
+        _endTrackBar.Location = New Point(272, 173)
+        _endTrackBar.Name = "_endTrackBar"
+        _endTrackBar.Size = New Size(700, 45)
         '
         ' _countSpin
         '
@@ -364,25 +364,25 @@ Partial Friend NotInheritable Class MainForm
         _countSpin.Name = "_countSpin"
         _countSpin.Size = New Size(156, 20)
         '
-        ' _labelEdit
+        ' _lengthBytesEdit
         '
-        _labelEdit.Location = New Point(392, 230)
-        _labelEdit.Name = "_labelEdit"
-        _labelEdit.Properties.ReadOnly = True
-        _labelEdit.Size = New Size(580, 20)
+        _lengthBytesEdit.Location = New Point(392, 230)
+        _lengthBytesEdit.Name = "_lengthBytesEdit"
+        _lengthBytesEdit.Properties.ReadOnly = True
+        _lengthBytesEdit.Size = New Size(580, 20)
         '
-        ' _formatCombo
+        ' _hashCombo
         '
-        _formatCombo.Location = New Point(112, 253)
-        _formatCombo.Name = "_formatCombo"
-        _formatCombo.Properties.Items.AddRange(New ImageComboBoxItem() {New ImageComboBoxItem("None", HashAlgorithmKind.None), New ImageComboBoxItem("MD5", HashAlgorithmKind.MD5), New ImageComboBoxItem("SHA1", HashAlgorithmKind.SHA1), New ImageComboBoxItem("SHA256", HashAlgorithmKind.SHA256), New ImageComboBoxItem("SHA512", HashAlgorithmKind.SHA512)})
-        _formatCombo.Size = New Size(156, 21)
+        _hashCombo.Location = New Point(112, 253)
+        _hashCombo.Name = "_hashCombo"
+        _hashCombo.Properties.Items.AddRange(New ImageComboBoxItem() {New ImageComboBoxItem("None", HashAlgorithmKind.None), New ImageComboBoxItem("MD5", HashAlgorithmKind.MD5), New ImageComboBoxItem("SHA1", HashAlgorithmKind.SHA1), New ImageComboBoxItem("SHA256", HashAlgorithmKind.SHA256), New ImageComboBoxItem("SHA512", HashAlgorithmKind.SHA512)})
+        _hashCombo.Size = New Size(156, 21)
         '
-        ' _profileSettings
+        ' _hexView
         '
-        _profileSettings.Location = New Point(12, 278)
-        _profileSettings.Name = "_profileSettings"
-        _profileSettings.Size = New Size(960, 296)
+        _hexView.Location = New Point(12, 278)
+        _hexView.Name = "_hexView"
+        _hexView.Size = New Size(960, 296)
         '
         ' _progressBar
         '
@@ -390,12 +390,12 @@ Partial Friend NotInheritable Class MainForm
         _progressBar.Name = "_progressBar"
         _progressBar.Size = New Size(600, 18)
         '
-        ' _pathEdit2
+        ' _blocksDoneEdit
         '
-        _pathEdit2.Location = New Point(816, 578)
-        _pathEdit2.Name = "_pathEdit2"
-        _pathEdit2.Properties.ReadOnly = True
-        _pathEdit2.Size = New Size(156, 20)
+        _blocksDoneEdit.Location = New Point(816, 578)
+        _blocksDoneEdit.Name = "_blocksDoneEdit"
+        _blocksDoneEdit.Properties.ReadOnly = True
+        _blocksDoneEdit.Size = New Size(156, 20)
         '
         ' _progressPanel
         '
@@ -456,13 +456,13 @@ Partial Friend NotInheritable Class MainForm
         _widthItem.Size = New Size(260, 49)
         _widthItem.Text = "Start (LBA):"
         '
-        ' _qualityItem
+        ' _startTrackBarItem
         '
-        _qualityItem.Control = _qualityTrack
-        _qualityItem.Location = New Point(260, 112)
-        _qualityItem.Name = "_qualityItem"
-        _qualityItem.Size = New Size(704, 49)
-        _qualityItem.TextVisible = False
+        _startTrackBarItem.Control = _startTrackBar
+        _startTrackBarItem.Location = New Point(260, 112)
+        _startTrackBarItem.Name = "_startTrackBarItem"
+        _startTrackBarItem.Size = New Size(704, 49)
+        _startTrackBarItem.TextVisible = False
         '
         ' _heightItem
         '
@@ -472,13 +472,13 @@ Partial Friend NotInheritable Class MainForm
         _heightItem.Size = New Size(260, 49)
         _heightItem.Text = "End (LBA):"
         '
-        ' _sizeItem
+        ' _endTrackBarItem
         '
-        _sizeItem.Control = _sizeTrack
-        _sizeItem.Location = New Point(260, 161)
-        _sizeItem.Name = "_sizeItem"
-        _sizeItem.Size = New Size(704, 49)
-        _sizeItem.TextVisible = False
+        _endTrackBarItem.Control = _endTrackBar
+        _endTrackBarItem.Location = New Point(260, 161)
+        _endTrackBarItem.Name = "_endTrackBarItem"
+        _endTrackBarItem.Size = New Size(704, 49)
+        _endTrackBarItem.TextVisible = False
         '
         ' _sizeSpacer
         '
@@ -500,21 +500,21 @@ Partial Friend NotInheritable Class MainForm
         _countSpacer.Name = "_countSpacer"
         _countSpacer.Size = New Size(20, 24)
         '
-        ' _labelItem
+        ' _lengthBytesItem
         '
-        _labelItem.Control = _labelEdit
-        _labelItem.Location = New Point(280, 218)
-        _labelItem.Name = "_labelItem"
-        _labelItem.Size = New Size(684, 24)
-        _labelItem.Text = "Length (bytes):"
+        _lengthBytesItem.Control = _lengthBytesEdit
+        _lengthBytesItem.Location = New Point(280, 218)
+        _lengthBytesItem.Name = "_lengthBytesItem"
+        _lengthBytesItem.Size = New Size(684, 24)
+        _lengthBytesItem.Text = "Length (bytes):"
         '
-        ' _formatItem
+        ' _hashItem
         '
-        _formatItem.Control = _formatCombo
-        _formatItem.Location = New Point(0, 242)
-        _formatItem.Name = "_formatItem"
-        _formatItem.Size = New Size(260, 24)
-        _formatItem.Text = "Hash algorithm:"
+        _hashItem.Control = _hashCombo
+        _hashItem.Location = New Point(0, 242)
+        _hashItem.Name = "_hashItem"
+        _hashItem.Size = New Size(260, 24)
+        _hashItem.Text = "Hash algorithm:"
         '
         ' _labelSpacer
         '
@@ -522,13 +522,13 @@ Partial Friend NotInheritable Class MainForm
         _labelSpacer.Name = "_labelSpacer"
         _labelSpacer.Size = New Size(704, 24)
         '
-        ' _profileItem
+        ' _hexViewItem
         '
-        _profileItem.Control = _profileSettings
-        _profileItem.Location = New Point(0, 266)
-        _profileItem.Name = "_profileItem"
-        _profileItem.Size = New Size(964, 300)
-        _profileItem.TextVisible = False
+        _hexViewItem.Control = _hexView
+        _hexViewItem.Location = New Point(0, 266)
+        _hexViewItem.Name = "_hexViewItem"
+        _hexViewItem.Size = New Size(964, 300)
+        _hexViewItem.TextVisible = False
         '
         ' _progressBarItem
         '
@@ -538,13 +538,13 @@ Partial Friend NotInheritable Class MainForm
         _progressBarItem.Size = New Size(704, 24)
         _progressBarItem.Text = "Progress:"
         '
-        ' _pathEditItem
+        ' _blocksDoneItem
         '
-        _pathEditItem.Control = _pathEdit2
-        _pathEditItem.Location = New Point(704, 566)
-        _pathEditItem.Name = "_pathEditItem"
-        _pathEditItem.Size = New Size(260, 24)
-        _pathEditItem.Text = "Blocks done:"
+        _blocksDoneItem.Control = _blocksDoneEdit
+        _blocksDoneItem.Location = New Point(704, 566)
+        _blocksDoneItem.Name = "_blocksDoneItem"
+        _blocksDoneItem.Size = New Size(260, 24)
+        _blocksDoneItem.Text = "Blocks done:"
         '
         ' _progressPanelItem
         '
@@ -576,8 +576,8 @@ Partial Friend NotInheritable Class MainForm
         AddHandler _widthSpin.ValueChanged, AddressOf HandleSpinValueChanged
         AddHandler _heightSpin.ValueChanged, AddressOf HandleSpinValueChanged
         AddHandler _countSpin.ValueChanged, AddressOf HandleSpinValueChanged
-        AddHandler _qualityTrack.ValueChanged, AddressOf HandleStartTrackBarChanged
-        AddHandler _sizeTrack.ValueChanged, AddressOf HandleEndTrackBarChanged
+        AddHandler _startTrackBar.ValueChanged, AddressOf HandleStartTrackBarChanged
+        AddHandler _endTrackBar.ValueChanged, AddressOf HandleEndTrackBarChanged
         CType(_barManager, System.ComponentModel.ISupportInitialize).EndInit()
         CType(_layoutControl, System.ComponentModel.ISupportInitialize).EndInit()
         _layoutControl.ResumeLayout(False)
@@ -610,25 +610,25 @@ Partial Friend NotInheritable Class MainForm
     Private _optionsSettings As LabelSeparatorControl
     Private _optionsItem As LayoutControlItem
     Private _optionsSpacer As EmptySpaceItem
-    Private _qualityTrack As DevExpress.XtraEditors.TrackBarControl
-    Private _qualityItem As LayoutControlItem
-    Private _sizeTrack As DevExpress.XtraEditors.TrackBarControl
-    Private _sizeItem As LayoutControlItem
+    Private _startTrackBar As DevExpress.XtraEditors.TrackBarControl
+    Private _startTrackBarItem As LayoutControlItem
+    Private _endTrackBar As DevExpress.XtraEditors.TrackBarControl
+    Private _endTrackBarItem As LayoutControlItem
     Private _sizeSpacer As EmptySpaceItem
     Private _widthSpin As DevExpress.XtraEditors.SpinEdit
     Private _heightSpin As DevExpress.XtraEditors.SpinEdit
     Private _widthItem As LayoutControlItem
     Private _heightItem As LayoutControlItem
-    Private _profileSettings As BorderedHexBox
-    Private _profileItem As LayoutControlItem
+    Private _hexView As BorderedHexBox
+    Private _hexViewItem As LayoutControlItem
     Private _countSpin As DevExpress.XtraEditors.SpinEdit
     Private _countSpacer As EmptySpaceItem
     Private _countItem As LayoutControlItem
-    Private _labelEdit As DevExpress.XtraEditors.TextEdit
-    Private _labelItem As LayoutControlItem
+    Private _lengthBytesEdit As DevExpress.XtraEditors.TextEdit
+    Private _lengthBytesItem As LayoutControlItem
     Private _labelSpacer As EmptySpaceItem
-    Private _formatCombo As DevExpress.XtraEditors.ImageComboBoxEdit
-    Private _formatItem As LayoutControlItem
+    Private _hashCombo As DevExpress.XtraEditors.ImageComboBoxEdit
+    Private _hashItem As LayoutControlItem
     Private _reader As BinaryReader
     Private _addressLength As Long
     Private _addressOffset As Long
@@ -658,11 +658,11 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetStartTrackBar() As DevExpress.XtraEditors.TrackBarControl
-        Return _qualityTrack
+        Return _startTrackBar
     End Function
 
     Friend Function GetEndTrackBar() As DevExpress.XtraEditors.TrackBarControl
-        Return _sizeTrack
+        Return _endTrackBar
     End Function
 
     Friend Function GetSourceEditor() As DevExpress.XtraEditors.TextEdit
@@ -674,15 +674,15 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetLengthBytesEditor() As DevExpress.XtraEditors.TextEdit
-        Return _labelEdit
+        Return _lengthBytesEdit
     End Function
 
     Friend Function GetHexView() As BorderedHexBox
-        Return _profileSettings
+        Return _hexView
     End Function
 
     Friend Function GetHashChooser() As DevExpress.XtraEditors.ImageComboBoxEdit
-        Return _formatCombo
+        Return _hashCombo
     End Function
 
     Friend Function GetStatusItem() As BarStaticItem
@@ -710,7 +710,7 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetBlocksDoneEdit() As DevExpress.XtraEditors.TextEdit
-        Return _pathEdit2
+        Return _blocksDoneEdit
     End Function
 
     Friend Function GetProgressPanelItem() As LayoutControlItem
@@ -722,7 +722,7 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetBlocksDoneItem() As LayoutControlItem
-        Return _pathEditItem
+        Return _blocksDoneItem
     End Function
 
     Friend Function GetTaskbarAssistant() As TaskbarAssistant
@@ -770,11 +770,11 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetStartTrackBarItem() As LayoutControlItem
-        Return _qualityItem
+        Return _startTrackBarItem
     End Function
 
     Friend Function GetEndTrackBarItem() As LayoutControlItem
-        Return _sizeItem
+        Return _endTrackBarItem
     End Function
 
     Friend Function GetStartSpinItem() As LayoutControlItem
@@ -786,7 +786,7 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetHexViewItem() As LayoutControlItem
-        Return _profileItem
+        Return _hexViewItem
     End Function
 
     Friend Function GetLengthSpinItem() As LayoutControlItem
@@ -794,10 +794,10 @@ Partial Friend NotInheritable Class MainForm
     End Function
 
     Friend Function GetLengthBytesItem() As LayoutControlItem
-        Return _labelItem
+        Return _lengthBytesItem
     End Function
 
     Friend Function GetHashAlgorithmItem() As LayoutControlItem
-        Return _formatItem
+        Return _hashItem
     End Function
 End Class

@@ -25,8 +25,8 @@ Partial Friend NotInheritable Class MainForm
     Friend WithEvents _checkUpdatesItem As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents _aboutItem As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents _icons As DevExpress.Utils.SvgImageCollection
-    Friend WithEvents _pathEdit2 As DevExpress.XtraEditors.TextEdit
-    Friend WithEvents _pathEditItem As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents _blocksDoneEdit As DevExpress.XtraEditors.TextEdit
+    Friend WithEvents _blocksDoneItem As DevExpress.XtraLayout.LayoutControlItem
     Friend WithEvents _statusItem As DevExpress.XtraBars.BarStaticItem
     Friend WithEvents _taskbar As DevExpress.Utils.Taskbar.TaskbarAssistant
     Friend WithEvents _contextMenu As DevExpress.XtraBars.PopupMenu
@@ -241,7 +241,7 @@ Partial Friend NotInheritable Class MainForm
         Me.GetLengthBytesItem().Enabled = True
         Me.GetHashAlgorithmItem().Enabled = True
         Me.GetHexViewItem().Enabled = True
-        Me._pathEditItem.Enabled = True
+        Me._blocksDoneItem.Enabled = True
         Me._progressBarItem.Enabled = True
 
         ' The bar is shown full and the taskbar progress is cleared once loading is done.
