@@ -101,43 +101,43 @@ Friend NotInheritable Class AboutDialog
         ' Clearing first means a repeated call rebuilds the tree instead of duplicating rows.
         InfoTree.Nodes.Clear()
 
-        ' osBranch is the single root; fileBranch is reused for each child row.
-        Dim osBranch As TreeListNode = Nothing
-        Dim fileBranch As TreeListNode = Nothing
+        ' rootBranch is the single root; childBranch is reused for each child row.
+        Dim rootBranch As TreeListNode = Nothing
+        Dim childBranch As TreeListNode = Nothing
 
         'Aplication version
-        osBranch = InfoTree.AppendNode(Nothing, Nothing)
+        rootBranch = InfoTree.AppendNode(Nothing, Nothing)
 
-        osBranch.SetValue(NameColumn, ResourceStrings.GetResourceString37())
-        osBranch.SetValue(ValueColumn, String.Empty)
+        rootBranch.SetValue(NameColumn, ResourceStrings.GetResourceString37())
+        rootBranch.SetValue(ValueColumn, String.Empty)
 
-        osBranch.StateImageIndex = 0
+        rootBranch.StateImageIndex = 0
 
 
         ' Product
-        fileBranch = InfoTree.AppendNode(Nothing, osBranch)
+        childBranch = InfoTree.AppendNode(Nothing, rootBranch)
 
-        fileBranch.SetValue(NameColumn, ResourceStrings.GetResourceString45())
-        fileBranch.SetValue(ValueColumn, AppStrings.ProductNameWithVersion)
+        childBranch.SetValue(NameColumn, ResourceStrings.GetResourceString45())
+        childBranch.SetValue(ValueColumn, AppStrings.ProductNameWithVersion)
 
 
         ' Assembly version
-        fileBranch = InfoTree.AppendNode(Nothing, osBranch)
+        childBranch = InfoTree.AppendNode(Nothing, rootBranch)
 
-        fileBranch.SetValue(NameColumn, ResourceStrings.GetResourceString02())
-        fileBranch.SetValue(ValueColumn, Application.ProductVersion)
+        childBranch.SetValue(NameColumn, ResourceStrings.GetResourceString02())
+        childBranch.SetValue(ValueColumn, Application.ProductVersion)
 
         'Windows
-        fileBranch = InfoTree.AppendNode(Nothing, osBranch)
+        childBranch = InfoTree.AppendNode(Nothing, rootBranch)
 
-        fileBranch.SetValue(NameColumn, ResourceStrings.GetResourceString35())
-        fileBranch.SetValue(ValueColumn, String.Format("{0} {1}", My.Computer.Info.OSFullName.Trim(), EnvironmentHelper.GetArchitectureInfo()))
+        childBranch.SetValue(NameColumn, ResourceStrings.GetResourceString35())
+        childBranch.SetValue(ValueColumn, String.Format("{0} {1}", My.Computer.Info.OSFullName.Trim(), EnvironmentHelper.GetArchitectureInfo()))
 
-        fileBranch.StateImageIndex = 1
+        childBranch.StateImageIndex = 1
 
-        ' By this point fileBranch holds the OS node, so the OS version row nests under it. Keep
+        ' By this point childBranch holds the OS node, so the OS version row nests under it. Keep
         ' this after the OS node is created.
-        Dim osVerBranch As TreeListNode = InfoTree.AppendNode(Nothing, fileBranch)
+        Dim osVerBranch As TreeListNode = InfoTree.AppendNode(Nothing, childBranch)
 
         osVerBranch.SetValue(NameColumn, ResourceStrings.GetResourceString53())
         osVerBranch.SetValue(ValueColumn, My.Computer.Info.OSVersion.ToString())
