@@ -633,15 +633,15 @@ Partial Friend NotInheritable Class MainForm
     Private _addressLength As Long
     Private _addressOffset As Long
     Private _reportTitle As String = String.Empty
-    Private _currentOffset As Long
-    Private _importState As FileHashJob
+    Private _endLba As Long
+    Private _hashJob As FileHashJob
     Private _sourceLoader As SourceLoader
     Private _suppressEvents As Boolean
     Private _selectionLength As Long
     Private _lbaCount As Long
     Private _filePath As String
     Private _sourceType As SourceType = SourceType.None
-    Private _byteOffset As Long
+    Private _startLba As Long
     Private _sourceStream As Stream
 
     ' The controls under the names the form's code uses for them

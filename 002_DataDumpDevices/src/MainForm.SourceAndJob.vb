@@ -249,20 +249,20 @@ Partial Friend NotInheritable Class MainForm
             GetTaskbarAssistant().ProgressMode = TaskbarButtonProgressMode.NoProgress
 
             ' Calculate offset, LBA count and end
-            _byteOffset = 0
+            _startLba = 0
             ' _lbaCount holds the LBA count of the source. It is the upper bound for the start,
             ' the end and the length.
             _lbaCount = SourceUtils.Calculation.LbaFromAddress(address)
             ' The end starts at the LBA count, so the whole source is selected after loading.
-            _currentOffset = _lbaCount
+            _endLba = _lbaCount
 
             ' Set track bars
             GetStartTrackBar().Properties.Maximum = 10000000
             GetStartTrackBar().Properties.TickFrequency = 1000000
-            SetTrackPosition(GetStartTrackBar(), _byteOffset)
+            SetTrackPosition(GetStartTrackBar(), _startLba)
             GetEndTrackBar().Properties.Maximum = 10000000
             GetEndTrackBar().Properties.TickFrequency = 1000000
-            SetTrackPosition(GetEndTrackBar(), _currentOffset)
+            SetTrackPosition(GetEndTrackBar(), _endLba)
 
             ' Set max. value of spinners (must be done before setting the value)
             GetStartSpin().Properties.MaxValue = _lbaCount
@@ -270,8 +270,8 @@ Partial Friend NotInheritable Class MainForm
             GetLengthSpin().Properties.MaxValue = _lbaCount
 
             ' Set new offset
-            GetStartSpin().Value = _byteOffset
-            GetEndSpin().Value = _currentOffset
+            GetStartSpin().Value = _startLba
+            GetEndSpin().Value = _endLba
 
             RefreshRanges()
             GetStartSpin().Select()
@@ -347,11 +347,11 @@ Partial Friend NotInheritable Class MainForm
             ' This is the percent of the job's byte range already done. For example, start 0, end
             ' 1,048,576 and value 524,288 give 50. If end equals start the division throws, and
             ' the Catch below swallows it.
-            Dim position As Integer = CInt(((value - _importState.GetStartOffset()) * 100) \ (_importState.GetEndOffset() - _importState.GetStartOffset()))
+            Dim position As Integer = CInt(((value - _hashJob.GetStartOffset()) * 100) \ (_hashJob.GetEndOffset() - _hashJob.GetStartOffset()))
             GetProgressBar().Position = position
             GetTaskbarAssistant().ProgressCurrentValue = position
             ' This shows the count of 512-byte blocks done so far; 524,288 bytes done shows 1,024.
-            GetBlocksDoneEdit().Text = FormatNumber((value - _importState.GetStartOffset()) \ 512, 0)
+            GetBlocksDoneEdit().Text = FormatNumber((value - _hashJob.GetStartOffset()) \ 512, 0)
 
         Catch ex As Exception
 
@@ -364,17 +364,17 @@ Partial Friend NotInheritable Class MainForm
     ''' Ask user what to do if a job is in progress
     ''' </summary>
     Private Sub ConfirmCancelJob()
-        If _importState IsNot Nothing AndAlso _importState.IsWorking() Then
+        If _hashJob IsNot Nothing AndAlso _hashJob.IsWorking() Then
 
             ' Ask the user what to do
-            _importState.Pause()
+            _hashJob.Pause()
             Dim result = XtraMessageBox.Show(StringDecoder.Decode(1691296420), StringDecoder.Decode(1691296464),
                                               MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2)
             Select Case result
                 Case DialogResult.Yes
-                    _importState.Cancel()
+                    _hashJob.Cancel()
                 Case DialogResult.No
-                    _importState.Resume()
+                    _hashJob.Resume()
             End Select
         End If
     End Sub
@@ -385,10 +385,10 @@ Partial Friend NotInheritable Class MainForm
     Private Sub PauseJob()
 
         ' Pause job
-        If _importState IsNot Nothing AndAlso _importState.IsWorking() Then
+        If _hashJob IsNot Nothing AndAlso _hashJob.IsWorking() Then
             ' Only a working job is paused, so calling this with no job or a finished job changes
             ' nothing.
-            _importState.Pause()
+            _hashJob.Pause()
             SetPausedState(StringDecoder.Decode(1691296508))
         End If
     End Sub
@@ -419,7 +419,7 @@ Partial Friend NotInheritable Class MainForm
                 SaveFileDialog.InitialDirectory = SingletonBase(Of AppSettings).Instance.GetOutputFolder()
                 ' The suggested name is built from the source name, its type and the current start
                 ' and end.
-                SaveFileDialog.FileName = FileNameHelper.GetDisplayName(_reportTitle, _sourceType, _byteOffset, _currentOffset)
+                SaveFileDialog.FileName = FileNameHelper.GetDisplayName(_reportTitle, _sourceType, _startLba, _endLba)
                 SaveFileDialog.OverwritePrompt = True
 
                 If SaveFileDialog.ShowDialog() = DialogResult.OK Then
@@ -526,8 +526,8 @@ Partial Friend NotInheritable Class MainForm
 
         ' A job that is still working, including a paused one, is resumed rather than replaced by
         ' a new one.
-        If _importState IsNot Nothing AndAlso _importState.IsWorking() Then
-            _importState.Resume()
+        If _hashJob IsNot Nothing AndAlso _hashJob.IsWorking() Then
+            _hashJob.Resume()
             SetBusyState(StringDecoder.Decode(1691296316))
             Return
         End If
@@ -546,44 +546,44 @@ Partial Friend NotInheritable Class MainForm
         Dim hashKind As HashAlgorithmKind = CType(CInt(GetHashChooser().EditValue), HashAlgorithmKind)
 
         ' Start a new async job
-        _importState = New FileHashJob(Sub(info As JobReport)
+        _hashJob = New FileHashJob(Sub(info As JobReport)
                                            Select Case info.State
                                                Case JobState.Started
                                                    SetBusyState(StringDecoder.Decode(1691296316))
                                                Case JobState.Cancelled
                                                    EnableLoadedControls(StringDecoder.Decode(1691296368))
-                                                   WriteCancelledReport(_importState)
+                                                   WriteCancelledReport(_hashJob)
                                                    ' A cancelled or failed job may leave no output
                                                    ' file, so it is opened only if it exists. The
                                                    ' report is written first.
-                                                   If File.Exists(_importState.GetOutputPath()) Then
-                                                       ShellLauncher.OpenFile(_importState.GetOutputPath())
+                                                   If File.Exists(_hashJob.GetOutputPath()) Then
+                                                       ShellLauncher.OpenFile(_hashJob.GetOutputPath())
                                                    End If
                                                Case JobState.Failed
                                                    EnableLoadedControls(StringDecoder.Decode(1691296652))
                                                    XtraMessageBox.Show(info.Error.Message, StringDecoder.Decode(1691296652), MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                    GetTaskbarAssistant().ProgressMode = TaskbarButtonProgressMode.Error
-                                                   WriteExceptionReport(_importState, info)
-                                                   If File.Exists(_importState.GetOutputPath()) Then
-                                                       ShellLauncher.OpenFile(_importState.GetOutputPath())
+                                                   WriteExceptionReport(_hashJob, info)
+                                                   If File.Exists(_hashJob.GetOutputPath()) Then
+                                                       ShellLauncher.OpenFile(_hashJob.GetOutputPath())
                                                    End If
                                                Case JobState.Progress
                                                    UpdateProgress(info.Offset)
                                                Case JobState.DataAvailable
-                                                   ShowBytes(_importState.GetBufferPreview())
+                                                   ShowBytes(_hashJob.GetBufferPreview())
                                                Case JobState.Completed
                                                    UpdateProgress(info.Offset)
                                                    SetLoadedState(StringDecoder.Decode(1691296368))
-                                                   WriteCompletedReport(_importState)
-                                                   If File.Exists(_importState.GetOutputPath()) Then
-                                                       ShellLauncher.OpenFile(_importState.GetOutputPath())
+                                                   WriteCompletedReport(_hashJob)
+                                                   If File.Exists(_hashJob.GetOutputPath()) Then
+                                                       ShellLauncher.OpenFile(_hashJob.GetOutputPath())
                                                    End If
                                            End Select
                                        End Sub)
 
         ' The job receives the byte offset and byte length, not the LBA values shown in the
         ' spinners.
-        _importState.Begin(_sourceStream, _addressOffset, _addressLength, _filePath, hashKind)
+        _hashJob.Begin(_sourceStream, _addressOffset, _addressLength, _filePath, hashKind)
     End Sub
 
     ''' <summary>
@@ -633,8 +633,8 @@ Partial Friend NotInheritable Class MainForm
 
         ' The start, end and length are in LBAs. Only the byte addresses computed here are passed
         ' to the job in StartJob.
-        _selectionLength = _currentOffset - _byteOffset
-        _addressOffset = SourceUtils.Calculation.AddressFromLba(_byteOffset)
+        _selectionLength = _endLba - _startLba
+        _addressOffset = SourceUtils.Calculation.AddressFromLba(_startLba)
         _addressLength = SourceUtils.Calculation.AddressFromLba(_selectionLength)
 
         ' Starting needs both a nonzero length and an output path. Only the first and last
@@ -665,22 +665,22 @@ Partial Friend NotInheritable Class MainForm
         If Not _suppressEvents Then
             Try
                 SuspendEvents()
-                ' This handler sets the end of the range (_currentOffset). The
+                ' This handler sets the end of the range (_endLba). The
                 ' end is clamped first to the LBA count, then to no less than the start.
-                _currentOffset = CLng(spin.Value)
+                _endLba = CLng(spin.Value)
 
                 ' Validate changes
-                If _currentOffset > _lbaCount Then
-                    _currentOffset = _lbaCount
+                If _endLba > _lbaCount Then
+                    _endLba = _lbaCount
                 End If
-                If _currentOffset < _byteOffset Then
-                    _currentOffset = _byteOffset
+                If _endLba < _startLba Then
+                    _endLba = _startLba
                 End If
 
                 ' The clamped value is written back, so the spinner never shows an end outside the
                 ' range.
-                SetSpinValue(spin, _currentOffset)
-                SetTrackPosition(GetEndTrackBar(), _currentOffset)
+                SetSpinValue(spin, _endLba)
+                SetTrackPosition(GetEndTrackBar(), _endLba)
                 RefreshRanges()
             Catch
             Finally
@@ -695,7 +695,7 @@ Partial Friend NotInheritable Class MainForm
     Private Sub OnLengthChanged(spin As SpinEdit)
 
         If Not _suppressEvents Then
-            If _importState Is Nothing OrElse Not _importState.IsWorking() Then
+            If _hashJob Is Nothing OrElse Not _hashJob.IsWorking() Then
                 Try
                     SuspendEvents()
                     ' The length is ignored while a job is working. Events stay suppressed so that
@@ -703,18 +703,18 @@ Partial Friend NotInheritable Class MainForm
                     _selectionLength = CLng(spin.Value)
 
                     ' Validate changes
-                    If _byteOffset + _selectionLength > _lbaCount Then
+                    If _startLba + _selectionLength > _lbaCount Then
                         ' Just reset the length
-                        _currentOffset = _lbaCount
-                        _selectionLength = _currentOffset - _byteOffset
+                        _endLba = _lbaCount
+                        _selectionLength = _endLba - _startLba
                     Else
-                        _currentOffset = _byteOffset + _selectionLength
+                        _endLba = _startLba + _selectionLength
                     End If
 
                     SetSpinValue(spin, _selectionLength)
-                    SetTrackPosition(GetStartTrackBar(), _byteOffset)
-                    SetSpinValue(GetEndSpin(), _currentOffset)
-                    SetTrackPosition(GetEndTrackBar(), _currentOffset)
+                    SetTrackPosition(GetStartTrackBar(), _startLba)
+                    SetSpinValue(GetEndSpin(), _endLba)
+                    SetTrackPosition(GetEndTrackBar(), _endLba)
                     RefreshRanges()
                 Catch
                 Finally
@@ -738,38 +738,38 @@ Partial Friend NotInheritable Class MainForm
     Private Sub OnOffsetChanged(spin As SpinEdit)
 
         If Not _suppressEvents Then
-            If _importState Is Nothing OrElse Not _importState.IsWorking() Then
+            If _hashJob Is Nothing OrElse Not _hashJob.IsWorking() Then
                 Try
                     SuspendEvents()
                     ' The start is clamped to the range from 0 to the LBA count. It is ignored
                     ' while a job is working.
-                    _byteOffset = CLng(spin.Value)
+                    _startLba = CLng(spin.Value)
 
                     ' Validate changes
-                    If _byteOffset < 0 Then
+                    If _startLba < 0 Then
                         ' Just reset the values
-                        _byteOffset = 0
+                        _startLba = 0
                     End If
-                    If _byteOffset > _lbaCount Then
-                        _byteOffset = _lbaCount
+                    If _startLba > _lbaCount Then
+                        _startLba = _lbaCount
                     End If
 
                     ' Set new end, no further than the LBA count
-                    If _byteOffset > _currentOffset Then
-                        _currentOffset = Math.Min(_byteOffset + _selectionLength, _lbaCount)
-                        SetSpinValue(GetEndSpin(), _currentOffset)
-                        SetTrackPosition(GetEndTrackBar(), _currentOffset)
+                    If _startLba > _endLba Then
+                        _endLba = Math.Min(_startLba + _selectionLength, _lbaCount)
+                        SetSpinValue(GetEndSpin(), _endLba)
+                        SetTrackPosition(GetEndTrackBar(), _endLba)
                     End If
 
                     ' Set new start
-                    SetSpinValue(spin, _byteOffset)
-                    SetTrackPosition(GetStartTrackBar(), _byteOffset)
+                    SetSpinValue(spin, _startLba)
+                    SetTrackPosition(GetStartTrackBar(), _startLba)
 
                     ' Update UI with new start
                     RefreshRanges()
 
                     ' Show the data at the new start
-                    ShowDataAt(_reader, _byteOffset)
+                    ShowDataAt(_reader, _startLba)
                 Catch
                 Finally
                     ResumeEvents()

@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class MainForm
     Private Sub HandleClosing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.FormClosing
         ' Closing is refused while the hash job runs; the user is asked whether to cancel it
         ' instead.
-        If Me._importState IsNot Nothing AndAlso Me._importState.IsWorking() Then
+        If Me._hashJob IsNot Nothing AndAlso Me._hashJob.IsWorking() Then
             e.Cancel = True
 
             Me.ConfirmCancelJob()
@@ -169,14 +169,14 @@ Partial Friend NotInheritable Class MainForm
                 ' Trackbar positions map to byte offsets as value times _lbaCount integer-divided
                 ' by 10,000,000, truncating. For example, value 5,000,000 with _lbaCount 2,000
                 ' gives (5,000,000 × 2,000) \ 10,000,000 = 1,000.
-                Me._byteOffset = (Me.GetStartTrackBar().Value * Me._lbaCount) \ 10000000
-                Me.GetStartSpin().Value = New Decimal(Me._byteOffset)
+                Me._startLba = (Me.GetStartTrackBar().Value * Me._lbaCount) \ 10000000
+                Me.GetStartSpin().Value = New Decimal(Me._startLba)
 
-                Me.ShowDataAt(Me._reader, Me._byteOffset)
+                Me.ShowDataAt(Me._reader, Me._startLba)
             End If
 
-            Me._currentOffset = (Me.GetEndTrackBar().Value * Me._lbaCount) \ 10000000
-            Me.GetEndSpin().Value = New Decimal(Me._currentOffset)
+            Me._endLba = (Me.GetEndTrackBar().Value * Me._lbaCount) \ 10000000
+            Me.GetEndSpin().Value = New Decimal(Me._endLba)
 
             Me.RefreshRanges()
         Catch ex As Exception
@@ -199,16 +199,16 @@ Partial Friend NotInheritable Class MainForm
             ' keeping start at or below end.
             If Me.GetStartTrackBar().Value >= Me.GetEndTrackBar().Value Then
                 Me.GetEndTrackBar().Value = Me.GetStartTrackBar().Value
-                Me._currentOffset = (Me.GetEndTrackBar().Value * Me._lbaCount) \ 10000000
-                Me.GetEndSpin().Value = New Decimal(Me._currentOffset)
+                Me._endLba = (Me.GetEndTrackBar().Value * Me._lbaCount) \ 10000000
+                Me.GetEndSpin().Value = New Decimal(Me._endLba)
             End If
 
-            Me._byteOffset = (Me.GetStartTrackBar().Value * Me._lbaCount) \ 10000000
-            Me.GetStartSpin().Value = New Decimal(Me._byteOffset)
+            Me._startLba = (Me.GetStartTrackBar().Value * Me._lbaCount) \ 10000000
+            Me.GetStartSpin().Value = New Decimal(Me._startLba)
 
             Me.RefreshRanges()
             ' Bytes load after the ranges refresh, always from the newly computed start offset.
-            Me.ShowDataAt(Me._reader, Me._byteOffset)
+            Me.ShowDataAt(Me._reader, Me._startLba)
         Catch ex As Exception
             XtraMessageBox.Show(ex.Message, StringDecoder.Decode(1691296288), MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

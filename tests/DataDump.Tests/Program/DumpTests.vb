@@ -44,7 +44,7 @@ Public Class DumpTests
     End Function
 
     Private Shared Function Job(form As MainForm) As FileHashJob
-        Return DirectCast(DirectCast(Member("_importState"), FieldInfo).GetValue(form), FileHashJob)
+        Return DirectCast(DirectCast(Member("_hashJob"), FieldInfo).GetValue(form), FileHashJob)
     End Function
 
     ''' <summary>Calls a private step of the form, as the dialog handlers call it.</summary>
