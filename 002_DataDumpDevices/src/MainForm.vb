@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class MainForm
             ' match. The start offset then changes, which is why the bytes are reloaded.
             If Me.GetEndTrackBar().Value <= Me.GetStartTrackBar().Value Then
                 Me.GetStartTrackBar().Value = Me.GetEndTrackBar().Value
-                ' Trackbar positions map to byte offsets as value times _lbaCount integer-divided
+                ' Trackbar positions map to LBAs as value times _lbaCount integer-divided
                 ' by 10,000,000, truncating. For example, value 5,000,000 with _lbaCount 2,000
                 ' gives (5,000,000 × 2,000) \ 10,000,000 = 1,000.
                 Me._startLba = (Me.GetStartTrackBar().Value * Me._lbaCount) \ 10000000
